@@ -1,0 +1,26 @@
+Imports ValmeZo
+Imports Sydadex.Sql
+
+''' <summary>
+''' Created by CronoFile through reflection for FUNCTION statements, so the (CronoFile,
+''' IStatement) constructor must keep this signature.
+''' </summary>
+<TipoCreate(InstructionType.FUNCTION)>
+Public Class FunctionStatementInfo
+    Inherits StatementInfo
+
+    Public Sub New(file As CronoFile, create As IStatement)
+        MyBase.New(file, create)
+
+    End Sub
+
+    Public Overrides ReadOnly Property Icon As Images16
+        Get
+            Return Images16.Function
+        End Get
+    End Property
+
+    Public Overrides Function GetInstructionType() As String
+        Return Language.Literals._Function
+    End Function
+End Class

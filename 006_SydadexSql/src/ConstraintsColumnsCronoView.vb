@@ -1,0 +1,11 @@
+<Name(CronoViewName.ConstraintsColumns)>
+Public Class ConstraintsColumnsCronoView : Inherits InformationSchemaCronoView
+    Implements MetadataDatabaseCronoView
+
+
+    Public Overrides Function RenreVo(context As ISharedContext) As String
+        ' The dialect object itself supplies the query text for the dialect.
+        Return context.GetSqlDialect.Dialect.ConstraintsColumnsSql
+    End Function
+
+End Class

@@ -1,0 +1,15 @@
+''' <summary>
+''' Base class for views whose rows come from CSV text; subclasses supply only that text.
+''' </summary>
+Public MustInherit Class CsvCronoView : Implements ICronoView, IWithSourceLocation
+
+    Public MustOverride ReadOnly Property CSV As String
+
+    Public Function RenreVo(context As ISharedContext) As String Implements ICronoView.RenreVo
+        ' CSV is read again on every call, so derived views that compute it repeat their lookup
+        ' each time.
+        Return String.Format("sql`{0}`", CSV.CsvToSql(context.GetSqlDialect))
+    End Function
+
+    Public Property SourceLocation As ISharedLocation Implements IWithSourceLocation.SourceLocation
+End Class

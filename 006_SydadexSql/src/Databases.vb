@@ -1,0 +1,22 @@
+<Name("crono$database_extended_properties")>
+Public Class DatabaseExtendedPropertiesCronoView : Implements ICronoView, MetadataDatabaseCronoView
+
+    ''' <summary>
+    ''' The same embedded script is returned for every dialect.
+    ''' </summary>
+    Public Function RenreVo(context As ISharedContext) As String Implements ICronoView.RenreVo
+        Return EmbeddedResources.DatabaseExtendedProperties
+    End Function
+
+End Class
+
+<Name(CronoViewName.Databases)>
+Public Class DatabasesCronoView : Implements ICronoView, MetadataDatabaseCronoView
+
+    Public Function RenreVo(context As ISharedContext) As String Implements ICronoView.RenreVo
+        ' A null context or an unset dialect falls back to SQL Server, as in AnsiColumnsCronoView.
+        Dim dialect = (context?.ParseOptions?.SqlDialect).IfIsNull(SqlDialect.SQLServer).Value.Dialect
+        Return dialect.DatabaseSql
+    End Function
+
+End Class

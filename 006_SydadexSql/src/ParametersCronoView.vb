@@ -1,0 +1,10 @@
+<Name(CronoViewName.Parameters)>
+Public Class ParametersCronoView : Inherits InformationSchemaCronoView
+    Implements MetadataDatabaseCronoView
+
+    Public Overrides Function RenreVo(context As ISharedContext) As String
+        ' The embedded script is returned unchanged, and the dialect is not consulted.
+        Return EmbeddedResources.Parameters
+    End Function
+
+End Class

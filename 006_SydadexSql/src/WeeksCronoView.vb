@@ -1,0 +1,11 @@
+<Name(CronoViewName.Weeks)>
+Public Class WeeksCronoView : Implements ICronoView, CalendarCronoView, StableCronoView
+
+    ''' <summary>
+    ''' The embedded script is returned unchanged, and the context is not used.
+    ''' </summary>
+    Public Function RenreVo(context As ISharedContext) As String Implements ICronoView.RenreVo
+        Return EmbeddedResources.Weeks
+    End Function
+
+End Class

@@ -1,0 +1,18 @@
+Imports System.DirectoryServices
+
+Public MustInherit Class ActiveDirectoryEntity : Implements IUserBase
+
+    Protected Sub New(de As DirectoryEntry)
+        DirEntry = de
+        Path = de.Path
+    End Sub
+
+    Public DirEntry As DirectoryServices.DirectoryEntry
+
+    Public Property Path As String Implements IUserBase.Path
+
+    Public Function EsGrupo() As Boolean
+        ' Any schema class other than "user" counts as a group, and the test ignores case.
+        Return DirEntry.SchemaClassName.ToLower <> "user"
+    End Function
+End Class

@@ -1,0 +1,11 @@
+Imports System.Text.Json.Serialization
+
+Public Class BellaLinServerProperties
+  Implements IBindingProperties
+
+  ''' <summary>
+  ''' Users is the only binding property here and stays Nothing until it is assigned.
+  ''' </summary>
+  Property Users As IUserGroup Implements IBindingProperties.Users
+
+End Class

@@ -1,0 +1,4 @@
+Partial Module ConfiguracionGlobal
+
+
+End Module

@@ -1,0 +1,3 @@
+Imports Sydadex.Sql.CoreModule
+Imports Sydadex.Sql
+Imports System.Net.Mail

@@ -1,0 +1,12 @@
+Public Interface IAICatalog
+    ReadOnly Property Items As IEnumerable(Of IAIBusinessItem)
+End Interface
+
+''' <summary>
+''' Items holds the same type, so business items form a tree of any depth.
+''' </summary>
+Public Interface IAIBusinessItem
+
+    ReadOnly Property Items As IEnumerable(Of IAIBusinessItem)
+
+End Interface

@@ -1,0 +1,8 @@
+Public Interface IJoinModel
+
+    ''' <summary>
+    ''' The name matches IForeignKey.IsNullable, but the two interfaces share nothing else.
+    ''' </summary>
+    Property IsNullable As Boolean
+
+End Interface

@@ -1,0 +1,20 @@
+Imports Sydadex.Sql
+
+''' <summary>
+''' Detailed mode with Highest priority, the same as IQueryMultiPredicate.
+''' </summary>
+<SDL("QUERY PREDICATE", Sql.SerializationModes.Detailed)>
+<SerializationPriority(Sql.SerializationPriorities.Highest)>
+Public Interface IQueryPredicate
+    Inherits IQueryPredicateBase
+
+    Property LeftPart As Sql.IExpression
+    Property LeftPartPredicates As IEnumerable(Of IQueryPredicateBase)
+
+    ''' <summary>
+    ''' An empty Expressions list is not written.
+    ''' </summary>
+    <DontSerializeEmpty>
+    Property Expressions As IEnumerable(Of Sql.IExpression)
+
+End Interface

@@ -1,0 +1,11 @@
+Imports Sydadex.Sql
+
+''' <summary>
+''' Serialized in Detailed mode under "REGISTERED FILE", which differs from the interface name.
+''' </summary>
+<SDL("REGISTERED FILE", Sql.SerializationModes.Detailed)>
+Public Interface IRegisteredJob
+
+    Property Name As String
+    Property File As FileLocation
+End Interface

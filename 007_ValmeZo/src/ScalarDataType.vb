@@ -1,0 +1,9 @@
+''' <summary>
+''' String is 0 and is the default scalar type.
+''' </summary>
+Public Enum ScalarDataType
+    [String]
+    Number
+    [Boolean]
+    [Date]
+End Enum

@@ -1,0 +1,218 @@
+Imports ValmeZo
+Imports ValmeZo.Language
+Imports Sydadex.Sql
+Imports DorsaVel
+Imports System.IO
+Imports Sydadex.Etl.View
+
+Namespace Sydadex.Etl
+Module ExtensionesDeFileInfo
+
+    <Runtime.CompilerServices.Extension()>
+    Public Sub ShowDataModelDiagram(fs As FileInfo, project As Proyecto)
+        ' If deserialization gives Nothing, no diagram is shown and no error is raised.
+        Dim m As IDataModel = fs.TryCronoDeserialize(Of IDataModel)
+        If m IsNot Nothing Then
+            View.PanelDataModelDiagram.Show(m, project)
+        End If
+    End Sub
+
+    <Runtime.CompilerServices.Extension()>
+    Private Sub OpenJobExecutionPanel(file As FileInfo, proyecto As Proyecto)
+        Dim action = file.CronoDeserializeAction()
+        proyecto.ExecuteInteractive(action)
+    End Sub
+
+    <Runtime.CompilerServices.Extension()>
+    Public Sub OpenSendMailJob(md As FileInfo, proyecto As Proyecto)
+        If md.IsMarkdown Then
+            Dim action As New SendMarkdownMailAction(md)
+            proyecto.ExecuteInteractive(action)
+        Else
+            ' Commands offers this only for markdown mail files, so reaching this branch means a
+            ' caller outside that menu passed another file.
+            Throw New NotExpectedException(Literals.ItIsNotAMarkdownMail)
+        End If
+    End Sub
+
+    <Runtime.CompilerServices.Extension()>
+    Public Function IsTempFilename(file As FileInfo) As Boolean
+        ' Example: with the Crono extension, a name without extension of "report.bak" contains a
+        ' dot and yields True, while "report" yields False. A null file gives False.
+        Return file IsNot Nothing AndAlso file.FileExtension = FileExtensions.CronoFile AndAlso file.NameWithoutExtension.Contains(".")
+    End Function
+
+    <Runtime.CompilerServices.Extension()>
+    Public Sub EncryptFileAskingPassword(file As FileInfo, codeView As View.CodeView, onFileChangedHandler As Action(Of FileInfo))
+        ' Refused while an editor has the file open; no password is asked for in that case.
+        Dim editor = codeView.BuscarEditor(file)
+        If editor IsNot Nothing Then
+            UserInteraction.Box(Literals.YouMustCloseTheFileBeforeEncryptingOrDecriptingIt)
+        Else
+            ' The handler runs only when encryption returns True.
+            If file.EncryptFileAskingPassword() Then
+                If onFileChangedHandler IsNot Nothing Then onFileChangedHandler(file)
+            End If
+        End If
+    End Sub
+
+    <Runtime.CompilerServices.Extension()>
+    Public Sub DecryptFileAskingPasswordIfNeeded(file As FileInfo, codeView As View.CodeView, onFileChangedHandler As Action(Of FileInfo))
+        Dim editor = codeView.BuscarEditor(file)
+        If editor IsNot Nothing Then
+            UserInteraction.Box(Literals.YouMustCloseTheFileBeforeEncryptingOrDecriptingIt)
+        Else
+            If file.DecryptFileAskingPasswordIfNeeded() Then
+                ' Once decryption succeeds, the file no longer needs a password, so the one stored
+                ' for its location is removed.
+                codeView.Proyecto.PasswordManager.DeletePassword(file.ToFileLocation)
+                If onFileChangedHandler IsNot Nothing Then onFileChangedHandler(file)
+            End If
+        End If
+    End Sub
+
+    <Runtime.CompilerServices.Extension()>
+    Public Function ReadFileHandlingEncryption(file As FileInfo, p As Proyecto) As ReadFileOutput
+        Return New ReadFileOutput(file, p.PasswordManager)
+    End Function
+
+    <Runtime.CompilerServices.Extension()>
+    Private Sub GenerateApiServiceCache(file As FileInfo, p As Proyecto)
+        Dim apiService = file.CronoDeserialize(Of ApiService)
+        Dim action As New Data.GenerateApiCacheAction(apiService)
+        ' Prepend(Nothing) puts an empty first option in the list, so the user can pick no file
+        ' store.
+        Dim meta As New Dictionary(Of String, PropertyDisplayMetadata) From {
+                        {"FileStoreName", New PropertyDisplayMetadata With {
+                            .AvailableOptions = p.AvailableFileStoresNames.Prepend(Nothing)}
+                        }
+                   }
+        ' The dialog exposes only FileStoreName and DeleteAll, and the action runs only if the
+        ' dialog returns True.
+        If Paneles.PanelEditObject.ShowDialog(action, New Paneles.PanelEditObjectOptions With {.Title = Literals.Cache,
+                                                                                              .DisplayProperties = {"FileStoreName", "DeleteAll"},
+                                                                                              .PropertiesMetadata = meta
+                                                                                              }) Then
+            p.ExecuteInteractive(action)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Lazy iterator: nothing runs until the caller enumerates, and every lambda captures File, so
+    ''' its checks run when the command is queried, not here.
+    ''' </summary>
+    <Runtime.CompilerServices.Extension()>
+    Public Iterator Function Commands(File As FileInfo, codeView As View.CodeView, p As Proyecto, Optional onFileChangedHandler As Action(Of FileInfo) = Nothing) As IEnumerable(Of Comando)
+
+        Yield New Comando(Literals.Open,
+                      Sub() codeView.AbrirFichero(File),
+                      Function() File IsNot Nothing AndAlso Sql.ExtensionesDeDirectoryInfo.ExistsNow(File)) With {
+                         .Id = "OpenInEditor"
+                        }
+        Dim x = File.FileExtension
+        Select Case x
+            Case FileExtensions.CronoJobFile
+                Yield New Comando(Literals.OpenInWindow,
+                                  Sub() codeView.OpenJobEditor(File),
+                                  Function() File IsNot Nothing AndAlso Sql.ExtensionesDeDirectoryInfo.ExistsNow(File))
+            Case FileExtensions.RenreVoTable
+                Yield New Comando(Literals.OpenInWindow,
+                                  Sub() File.ToFileLocation.EditDisplayFile(p.CreateEngineContext, p.CatalogsDefinitions)) With {
+                                      .Icono = Recursos.BitmapImage("/Resources/img/16x16/pencil.png")
+                                  }
+            Case FileExtensions.ApiServiceFile
+                Yield New Comando(Literals.OpenInWindow,
+                                  Sub() Paneles.PanelJsonViewer.ShowDialog(File.ReadAllText, File.ToFileLocation)) With {
+                                        .Icono = Recursos.BitmapImage("/Resources/img/16x16/view.png")
+                                        }
+
+            Case FileExtensions.CronoApiServiceFile
+                Yield New Comando(Literals.OpenInWindow,
+                                  Sub() PanelApiServiceEditor.ShowDialog(File, p))
+
+                Yield New Comando(Literals.GenerateCache, Sub() GenerateApiServiceCache(File, p))
+
+            Case FileExtensions.CSV
+                Yield New Comando(Literals.OpenInWindow,
+                                  Sub() Wpf.ExtensionesDeFileInfo.EditCSV(File))
+        End Select
+
+        ' Encryption is offered only for SQL files and files without an extension.
+        If x.IsIn(FileExtensions.Sql, FileExtensions.Nothing) Then
+            ' Nothing entries are yielded between groups of commands, so anyone enumerating this
+            ' list receives null items and must tolerate them.
+            Yield Nothing
+
+            ' Encrypt is enabled only while the file is not encrypted and Decrypt only while it
+            ' is, so exactly one of the pair applies at a time.
+            Yield New Comando(Literals.Encrypt,
+                      Sub() File.EncryptFileAskingPassword(codeView, onFileChangedHandler),
+                      Function() Not File.IsEncrypted()) With {.Icono = Recursos.BitmapImage("/Resources/img/16x16/lock.png"), .BindVisibility = True}
+
+            Yield New Comando(Literals.Decrypt,
+                      Sub() File.DecryptFileAskingPasswordIfNeeded(codeView, onFileChangedHandler),
+                      Function() File.IsEncrypted()) With {.Icono = Recursos.BitmapImage("/Resources/img/16x16/lock_open.png"), .BindVisibility = True}
+
+        End If
+        Yield Nothing
+
+        Yield New Comando(Literals.CopyFileFullPath, Sub() File.CopyFullPath(), Function() File IsNot Nothing)
+        Yield New Comando(Literals.CopyFileName, Sub() File.CopyFileName, Function() File IsNot Nothing)
+        Yield New Comando(Literals.CopyFolderPath, Sub() Wpf.ExtensionesDeFileInfo.CopyDirectoryPath(File), Function() File IsNot Nothing)
+        Yield Nothing
+        Yield New Comando(Literals.OpenFileLocation, Sub() File.AbrirUbicacion, Function() File IsNot Nothing AndAlso File.Directory?.ExistsNow())
+        Yield New Comando(Literals.OpenInTextEditor, Sub() File.OpenWithTextEditor(), Function() File IsNot Nothing AndAlso Sql.ExtensionesDeDirectoryInfo.ExistsNow(File))
+        Yield New Comando(Literals.OpenInDefaultApplication, Sub() File.Start, Function() File IsNot Nothing AndAlso Sql.ExtensionesDeDirectoryInfo.ExistsNow(File))
+
+        ' Job, CSV and mail or JSON commands come after the generic copy and open commands.
+        If x = FileExtensions.CronoJobFile Then
+            For Each cmd In Jobcommands(File, p)
+                Yield cmd
+            Next
+        ElseIf x = FileExtensions.CSV Then
+            Yield Nothing
+
+            Yield New Comando(Literals.ImportCsv, Sub() p.ExecuteInteractive(New BulkCsvAction(File.ToFileLocation)), Nothing) With {.Icono = Recursos.BitmapImage("/Resources/img/16x16/media_play.png")}
+
+        Else
+            ' The markdown mail check comes first, so a file that passes it never gets the data
+            ' model command, even if its extension is JSON.
+            If File.IsMarkdownMail Then
+                Yield New Comando(Literals.SendMail, Sub() OpenSendMailJob(File, p), Function() File IsNot Nothing)
+            ElseIf x = FileExtensions.JSON Then
+                Yield New Comando(Literals.ShowDataModel,
+                              Sub() File.ShowDataModelDiagram(p),
+                              Nothing) With {.Icono = Recursos.BitmapImage("/Resources/img/16x16/branch.png")}
+
+            End If
+
+        End If
+
+    End Function
+
+    <Runtime.CompilerServices.Extension()>
+    Public Iterator Function Jobcommands(File As FileInfo, proyecto As Proyecto) As IEnumerable(Of Comando)
+
+        Yield Nothing
+
+        Dim action As New Comando(Literals.ExecuteThisJob, Sub() OpenJobExecutionPanel(File, proyecto), Function() File IsNot Nothing)
+        Yield ExtensionesDeComando.SetAsExecuteCommand(action)
+
+        ' The console commands appear only on a 64-bit OS and only when a "crono" executable is
+        ' found.
+        If System.Environment.Is64BitOperatingSystem Then
+            Dim pathconsole = Common.Files.FindExecutable("crono")
+            If Common.ExtensionesDeFileInfo.IsNotNullAndExists(pathconsole) Then
+                ' The path is wrapped in double quotes so that a path containing spaces reaches
+                ' the console as a single argument.
+                Yield New Comando(Literals.ExecuteOnCommandLine, {
+                    New Comando("Crono Console x86 (32 bits)", Sub() pathconsole.Start($"run32 {File.FullName.EntrecomillaDoble}".NoTranslate), Nothing),
+                    New Comando("Crono Console x64 (64 bits)", Sub() pathconsole.Start($"run {File.FullName.EntrecomillaDoble}".NoTranslate), Nothing)
+                         }) With {.Icono = Recursos.BitmapImage("/Resources/img/16x16/console.png")}
+            End If
+        End If
+
+    End Function
+
+End Module
+End Namespace

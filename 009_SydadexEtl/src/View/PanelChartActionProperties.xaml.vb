@@ -1,0 +1,5 @@
+Namespace Sydadex.Etl.View
+    Partial Public Class PanelChartActionProperties
+
+    End Class
+End Namespace

@@ -1,0 +1,5 @@
+Namespace Sydadex.Etl.View
+Partial Class PanelRowsDescriptions
+    Inherits DorsaVel.Paneles.PanelBase
+End Class
+End Namespace

@@ -1,0 +1,57 @@
+Imports System.IO
+
+Public Class BaseClassDeserializer(Of T) : Implements IDeserializer, IFileSystemSerializer
+
+    Public Property BaseDirectory As GenericPathString Implements IFileSystemSerializer.BaseDirectory
+    Private ReadOnly Origin As Object
+
+    Public Sub New(origin As Object)
+        Me.Origin = origin
+    End Sub
+
+    ''' <summary>
+    ''' Returns obj unchanged when it is already a T. Otherwise it uses the first inheritor or
+    ''' implementor whose constructor takes obj's runtime type. A string can also fall back to any
+    ''' inheritor built from a FileInfo, resolved against BaseDirectory. It returns Nothing when
+    ''' nothing matches.
+    ''' </summary>
+    Private Function Create(obj As Object) As T
+        If TypeOf obj Is T Then Return obj
+        For Each schema In GetType(T).InheritorsOrImplementatorsWithSdl
+            schema.GetConstructorOf(obj.GetType)
+            If schema.HasConstructorOf(obj.GetType) Then Return schema.CreateFrom(obj, BaseDirectory)
+        Next
+        If TypeOf obj Is String Then
+            For Each schema In GetType(T).InheritorsOrImplementatorsWithSdl
+                If schema.HasConstructor(Of FileInfo)() Then
+                    Dim f = obj.ToString.ToFileInfo(BaseDirectory)
+                    Return schema.CreateFrom(f, BaseDirectory)
+                End If
+            Next
+        ElseIf GetType(T) Is GetType(IDataSource) AndAlso TypeOf obj Is GenericObjectValue Then
+            Dim ossv = DirectCast(obj, GenericObjectValue)
+            Return ossv.Value
+        End If
+        Return Nothing
+    End Function
+
+    Public Function Deserialize() As Object Implements IDeserializer.Deserialize
+        Dim OutTry = Origin
+        Dim OutItem = Create(OutTry)
+        'parche para que funcione con escalar subqueries
+        If OutItem Is Nothing AndAlso TypeOf Origin Is IExpression Then
+            OutTry = DirectCast(Origin, IExpression).Evaluate(BaseDirectory)
+            OutItem = Create(OutTry)
+        End If
+        If OutItem IsNot Nothing Then Return OutItem
+        ' A DBNull result, including one produced by evaluation, deserializes to Nothing instead
+        ' of raising the error below.
+        If OutTry Is DBNull.Value Then Return Nothing
+
+        ' The message names the type of OutTry, which is the evaluated value when the expression
+        ' retry ran.
+        Throw New CronoException($"No existe ninguna clase que implemente {GetType(T).ToString} con un constructor de {OutTry.GetType.ToString}")
+    End Function
+
+
+End Class

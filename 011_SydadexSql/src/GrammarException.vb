@@ -1,0 +1,14 @@
+''' <summary>
+''' A query error. The inner exception is kept, but ShowInnerExceptionMessage stays false.
+''' </summary>
+<Serializable()>
+Public Class GrammarException
+    Inherits QueryException
+    Public Sub New(message As String)
+        MyBase.New(message)
+    End Sub
+
+    Public Sub New(message As String, innerException As Exception)
+        MyBase.New(message, innerException)
+    End Sub
+End Class

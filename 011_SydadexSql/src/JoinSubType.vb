@@ -1,0 +1,13 @@
+Imports System.ComponentModel
+
+''' <summary>
+''' Lookup is 0, the default; each Description is the member name in uppercase.
+''' </summary>
+Public Enum JoinSubType
+	<Description("LOOKUP")>
+	Lookup
+	<Description("MULTI")>
+       Multi
+       <Description("FILTER")>
+       Filter
+End Enum

@@ -1,0 +1,9 @@
+Class TableAliasName
+    Inherits SimpleName
+
+    Public Property MaterializeInto As Materialize
+    Public Sub New(ByVal nombreCompleto As String)
+        MyBase.New(nombreCompleto)
+    End Sub
+
+End Class

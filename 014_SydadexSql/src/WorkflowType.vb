@@ -1,0 +1,12 @@
+''' <summary>
+''' Workflow is 0 and therefore the default. There is no None member.
+''' </summary>
+Public Enum WorkflowType
+Workflow
+Parallel
+Async
+Table
+Procedure
+File
+Bulk
+End Enum

@@ -1,0 +1,47 @@
+Imports DorsaVel
+Imports ValmeZo
+Imports Sydadex.Sql
+Imports DorsaVel.Paneles
+
+Namespace BellaLin.View
+Partial Public Class PanelReportContainerProperties
+    Inherits PanelBase
+
+    ''' <summary>
+    ''' Shadows hides the inherited Name, so the check in GuardarCambios reads this property.
+    ''' </summary>
+    <ModelProperty>
+    Public Shadows Property Name As String
+
+    <ModelProperty>
+    Public Property Icon16 As IImageBytes
+
+    <ModelProperty>
+    Public Property Icon32 As IImageBytes
+
+    Sub New(reportContainer As ReportContainer)
+        MyBase.New(Common.Language.Literals.Folder)
+
+        ' Esta llamada es exigida por el diseñador.
+        InitializeComponent()
+        IsHeightSizable = False
+        AcceptIconVisible = False
+        ' Agregue cualquier inicialización después de la llamada a InitializeComponent().
+        Call EstablecerViewModel(reportContainer, False)
+    End Sub
+
+    Shared Function Show(reportContainer As ReportContainer) As Boolean
+        Return VentanaBase.MostrarVentana(New PanelReportContainerProperties(reportContainer))
+    End Function
+
+    Public Overrides Function GuardarCambios() As Boolean
+        ' A blank or whitespace-only name returns False before MyBase.GuardarCambios runs, so the
+        ' base save never sees it and the dialog stays open.
+        If Name.IsNullOrWhiteSpace Then
+            Call Common.UserInteraction.Box(Common.Language.Literals.YouMustSpecifyANameForThisFolder)
+            Return False
+        End If
+        Return MyBase.GuardarCambios()
+    End Function
+End Class
+End Namespace

@@ -1,0 +1,5 @@
+Namespace Reports
+Partial Class PanelSeleccionCatalogo
+
+End Class
+End Namespace

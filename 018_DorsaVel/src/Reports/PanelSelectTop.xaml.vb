@@ -1,0 +1,5 @@
+Namespace Reports
+Partial Public Class PanelSelectTop
+
+End Class
+End Namespace

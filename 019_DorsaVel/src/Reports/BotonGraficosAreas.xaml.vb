@@ -1,0 +1,22 @@
+Imports ValmeZo
+
+Namespace Reports
+    Partial Public Class BotonGraficosAreas
+        Inherits BotonesPanelType
+
+        ''' <summary>
+        ''' Checked only for FamilyPaneles_Areas. It is read during the base constructor, so avoid
+        ''' instance state.
+        ''' </summary>
+        Protected Overrides ReadOnly Property SuperTypes As IEnumerable(Of Common.PanelSuperType)
+            Get
+                Return {PanelSuperType.FamilyPaneles_Areas}
+            End Get
+        End Property
+
+        Public Sub New()
+            MyBase.New()
+            Call InitializeComponent()
+        End Sub
+    End Class
+End Namespace
