@@ -2,12 +2,12 @@ Imports ValmeZo
 Imports Sydadex.Sql
 
 ''' <summary>
-''' Created by CronoFile through reflection for DATABASE statements, so the (CronoFile,
+''' Created by SydadexFile through reflection for DATABASE statements, so the (SydadexFile,
 ''' IStatement) constructor must keep this signature.
 ''' </summary>
 <TipoCreate(InstructionType.DATABASE)>
 Public Class DatabaseStatementInfo : Inherits StatementInfo
-    Public Sub New(file As CronoFile, create As IStatement)
+    Public Sub New(file As SydadexFile, create As IStatement)
         MyBase.New(file, create)
     End Sub
 

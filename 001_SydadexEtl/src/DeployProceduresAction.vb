@@ -29,7 +29,7 @@ Public Class DeployProceduresAction
     End Sub
 
     Public Overrides Sub Invoke(engine As EngineContext)
-        Execute(SubActions(), engine)
+        SubActions().Execute(engine)
     End Sub
 
     Protected Overrides Function CreateActions() As IEnumerable(Of EngineAction)

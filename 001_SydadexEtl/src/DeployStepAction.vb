@@ -8,7 +8,7 @@ Public Class DeployStepAction
     Private Readonly DeployProject As DeployProjectAction
 
     Public Overrides Sub Invoke(engine As EngineContext)
-        Execute(SubActions(), engine)
+        SubActions().Execute(engine)
     End Sub
 
     Public Sub New(deploy As DeployProjectAction, insType As InstructionType)

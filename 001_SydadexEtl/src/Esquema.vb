@@ -3,13 +3,13 @@ Imports System.IO
 Imports Sydadex.Sql
 
 ''' <summary>
-''' Created for SCHEMA statements through reflection, so the (CronoFile, IStatement) constructor
+''' Created for SCHEMA statements through reflection, so the (SydadexFile, IStatement) constructor
 ''' must keep this signature.
 ''' </summary>
 <TipoCreate(InstructionType.SCHEMA)>
 Public Class Esquema : Inherits StatementInfo
 
-    Public Sub New(file As CronoFile, create As IStatement)
+    Public Sub New(file As SydadexFile, create As IStatement)
         MyBase.New(file, create)
     End Sub
 

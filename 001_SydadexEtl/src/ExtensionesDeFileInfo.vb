@@ -21,7 +21,7 @@ Public Module ExtensionesDeFileInfo
 	Public Sub CreateIfNotExists(fi As FileInfo, template As FileInfo)
 		' Fills the template, replacing @@TABLENAME with the file name without extension:
 		' "Customers.sql" gives "Customers".
-		fi.CreateIfNotExists(template.ReadAllText, { New Replacement("@@TABLENAME", fi.NameWithoutExtension)})
+		ValmeZo.ExtensionesDeFileInfo.CreateIfNotExists(fi, template.ReadAllText, { New Replacement("@@TABLENAME", fi.NameWithoutExtension)})
 	End Sub
 
 End Module

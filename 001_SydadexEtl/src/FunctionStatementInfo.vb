@@ -2,14 +2,14 @@ Imports ValmeZo
 Imports Sydadex.Sql
 
 ''' <summary>
-''' Created by CronoFile through reflection for FUNCTION statements, so the (CronoFile,
+''' Created by SydadexFile through reflection for FUNCTION statements, so the (SydadexFile,
 ''' IStatement) constructor must keep this signature.
 ''' </summary>
 <TipoCreate(InstructionType.FUNCTION)>
 Public Class FunctionStatementInfo
     Inherits StatementInfo
 
-    Public Sub New(file As CronoFile, create As IStatement)
+    Public Sub New(file As SydadexFile, create As IStatement)
         MyBase.New(file, create)
 
     End Sub

@@ -6,7 +6,7 @@ Public Class IndexStatementInfo
 
     Public Property Index As IIndex
 
-    Public Sub New(file As CronoFile, i As IStatement)
+    Public Sub New(file As SydadexFile, i As IStatement)
         MyBase.New(file, i)
         ' The statement must implement IIndex, or this assignment fails at run time.
         Me.Index = i

@@ -6,7 +6,7 @@ Imports System.IO
 ''' A project folder with its settings, environment, connections and indexed source files.
 ''' </summary>
 Public Class Proyecto
-    Implements IEtlProject, ISaveable, ICustomSaveable, IDataModel
+    Implements IEtlProject, ISaveable, ICustomSaveable, IDataModel, IMultiCatalogModel, ICloneStorage
 
     Public Property NorterenId As String Implements IEtlProject.NorterenId
     Public Property NorterenToken As String Implements IEtlProject.NorterenToken
@@ -28,7 +28,7 @@ Public Class Proyecto
     End Property
     Private _DataSources As IEnumerable(Of IDataSource)
 
-    Public ReadOnly Property Name As String Implements IEtlProject.Name
+    Public ReadOnly Property Name As String Implements IEtlProject.Name, IDataModel.Name
         Get
             Return Carpeta.Name
         End Get
@@ -114,7 +114,7 @@ Public Class Proyecto
     ''' <summary>
     ''' A table wins over a view with the same name.
     ''' </summary>
-    Public Function FindTableOrViewByName(name As String) As StatementInfo Implements IEtlProject.FindTableOrViewByName
+    Public Function FindTableOrViewByName(name As String) As StatementInfo
         Dim result As StatementInfo = BuscarTabla(name)
         If result Is Nothing Then
             result = BuscarVista(name)
@@ -123,7 +123,7 @@ Public Class Proyecto
         Return result
     End Function
 
-    Public Function FindStatementByName(name As String) As StatementInfo Implements ISharedContext.FindStatementByName
+    Public Function FindStatementByName(name As String) As StatementInfo
         ' Files are searched in _ProjectFiles order, and the first statement found is returned.
         Dim query = From f In _ProjectFiles
                     Let Statement = f.FindStatementByName(name)
@@ -554,7 +554,7 @@ Public Class Proyecto
         End Get
     End Property
 
-    Public Property MaxRows As Integer = 100000
+    Public Property MaxRows As Integer = 100000 Implements IEtlProject.MaxRows
     Public ReadOnly Property MaxRowsEfectivo As Integer?
         Get
             ' Zero or a negative value means no row limit. For example, 100000 gives 100000, and 0
@@ -567,13 +567,13 @@ Public Class Proyecto
 
     Public Property EtlOptions As IEtlOptions Implements IEtlProject.EtlOptions
 
-    Public Property Reports As IEnumerable(Of IEtlReport)
+    Public Property Reports As IEnumerable(Of IEtlReport) Implements IEtlProject.Reports
 
     Public Event TableFilterChanged(sender As Object, e As EventArgs)
 
     Public Property AllowSaveWithErrors As Boolean Implements IEtlProject.AllowSaveWithErrors
 
-    Public Property TableFilter As String
+    Public Property TableFilter As String Implements IEtlProject.TableFilter
         Get
             ' Blank or whitespace input reads as "*", and other input is trimmed. For example, "
             ' " gives "*" and " a " gives "a".
@@ -644,10 +644,11 @@ Public Class Proyecto
 
     End Property
 
-    Public Property IsProceduresViewVisible As Boolean = True
-    Public Property IsSourceViewVisible As Boolean = False
-    Public Property IsOthersViewVisible As Boolean = False
-    Public Property IsJobViewVisible As Boolean = False
+    Public Property IsProceduresViewVisible As Boolean = True Implements IEtlProject.IsProceduresViewVisible
+    Public Property IsSourceViewVisible As Boolean = False Implements IEtlProject.IsSourceViewVisible
+    Public Property IsOthersViewVisible As Boolean = False Implements IEtlProject.IsOthersViewVisible
+    Public Property IsJobViewVisible As Boolean = False Implements IEtlProject.IsJobViewVisible
+    <Obsolete> Private Property LoadsLogQuery As IQueryStatement Implements IEtlProject.LoadsLogQuery
 
     Public Function ImportarTabla(name As String) As SydadexFile
         Dim existente As StatementInfo = FindTableOrViewByName(name)
@@ -816,7 +817,7 @@ Public Class Proyecto
 
     End Sub
 
-    Public Sub OnAfterSave()
+    Public Sub OnAfterSave() Implements ISaveable.OnAfterSave
         FileWatcher.Activate()
     End Sub
 
@@ -871,7 +872,7 @@ Public Class Proyecto
         TrySave()
     End Sub
 
-    Public Function CanSave() As Boolean Implements ISaveable.CanSave
+    Public Function CanSave() As Boolean Implements ICustomSaveable.CanSave
         Return True
     End Function
     Public Sub CustomSave() Implements ICustomSaveable.CustomSave

@@ -11,7 +11,7 @@ Imports Google.Apis.Bigquery.v2
 ''' Provider for BigQuery. The ADO.NET factories below always throw, and access goes only through
 ''' NewDataConnection or ExecuteBulkCopy.
 ''' </summary>
-<MarkAttribute(DataProviderType.BIG_QUERY)>
+<MarkAttribute(DataProviderType.BigQuery)>
 Public Class DataProviderBigQuery : Inherits DataProvider
 
     Public Sub New(ds As IDataSource)

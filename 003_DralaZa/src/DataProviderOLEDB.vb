@@ -4,7 +4,7 @@ Imports System.Data.Common
 Imports System.Data.OleDb
 Imports System.Text
 
-<MarkAttribute(DataProviderType.OLE_DB)>
+<MarkAttribute(DataProviderType.OLEDB)>
 Public Class DataProviderOLEDB : Inherits DataProvider
 
     Public Sub New(ds As IDataSource)

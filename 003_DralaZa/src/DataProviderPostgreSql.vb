@@ -5,7 +5,7 @@ Imports System.Data.Common
 Imports System.Data
 Imports System.Text
 
-<MarkAttribute(DataProviderType.POSTGRE_SQL)>
+<MarkAttribute(DataProviderType.PostgreSql)>
 Public Class DataProviderPostgreSql : Inherits DataProvider
 
     Public Sub New(ds As IDataSource)

@@ -11,7 +11,7 @@ Imports System.Security.Cryptography
 ''' <remarks>El nombre completo de esta CronoView es "aws.users".</remarks>
 <Name("Aws$users")>
 Public Class IAMUsersCronoView
-    Inherits AwsCronoView(Of User)
+    Inherits AwsCronoView(Of Amazon.IdentityManagement.Model.User)
     Implements CloudCronoView
 
     ''' <summary>

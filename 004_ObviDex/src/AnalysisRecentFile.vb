@@ -10,14 +10,14 @@ Public Class AnalysisRecentFile
         MyBase.New()
     End Sub
 
-    Public ReadOnly Property IsJob As Boolean
+    Public ReadOnly Property IsJob As Boolean Implements IAnalysisRecentFile.IsJob
         Get
             ' AndAlso keeps the Cast from running unless Location is an IFileLocation.
             Return TypeOf Location Is Common.IFileLocation AndAlso Location.Cast(Of Common.IFileLocation).FileExtension = Common.FileExtensions.Job
         End Get
     End Property
 
-    Public ReadOnly Property Image As Common.Images32
+    Public ReadOnly Property Image As Common.Images32 Implements IAnalysisRecentFile.Image
         Get
             ' Jobs get their own icon; every other recent entry shows the disk icon.
             If IsJob Then Return Common.Images32.Annotations5

@@ -11,5 +11,5 @@ Public MustInherit Class CsvCronoView : Implements ICronoView, IWithSourceLocati
         Return String.Format("sql`{0}`", CSV.CsvToSql(context.GetSqlDialect))
     End Function
 
-    Public Property SourceLocation As ISharedLocation Implements IWithSourceLocation.SourceLocation
+    Public Property SourceLocation As ISharedLocation Implements IWithSourceLocation.SourceFileLocation
 End Class

@@ -1,4 +1,4 @@
-Public Class DataType
+Partial Public Class DataType
 
     Public Property TypeName As TypeName
 

@@ -61,6 +61,11 @@ Class MergeEtlStm
 
 	End Sub
 
+	Sub New(tipo As EtlType, table As TableName, options As EtlOptionsClause, declares As DeclareList, Source As Source)
+		Me.New(tipo, table, options, Source)
+		DeclareList = declares
+	End Sub
+
 End Class
 
 Class InsertIfNewStm
@@ -113,6 +118,11 @@ Class UpdateStm
 	Sub New(etlType As EtlType, table As TableName, options As EtlOptionsClause, Source As Source)
 		MyBase.New(etlType, table, options.PartitionClause, Source)
 		EtlOptions = options
+	End Sub
+
+	Sub New(etlType As EtlType, table As TableName, options As EtlOptionsClause, declares As DeclareList, Source As Source)
+		Me.New(etlType, table, options, Source)
+		DeclareList = declares
 	End Sub
 
 End Class

@@ -10,6 +10,6 @@ Public MustInherit Class ExportStatement
     ''' Overloads hides any base member of the same name. This is the one exposed through
     ''' IWithSourceLocation.
     ''' </summary>
-    Public Overloads Property SourceLocation As ISharedLocation Implements IWithSourceLocation.SourceLocation
+    Public Overloads Property SourceLocation As ISharedLocation Implements IWithSourceLocation.SourceFileLocation
 
 End Class 'ExportStatement

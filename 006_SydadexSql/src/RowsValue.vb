@@ -4,7 +4,7 @@
 ''' UNION ALL.
 ''' </summary>
 Friend Class RowsValue
-    Inherits RenreVoScriptNode
+    Inherits br
     Implements CustomSelect
 
     Private Property Columns As ColumnsClause Implements CustomSelect.Columns
@@ -89,7 +89,7 @@ Friend Class RowsValue
         Return Me
     End Function
 
-    Function Nombres() As IEnumerable(Of String) Implements CustomSelect.Nombres
+    Function Nombres() As IEnumerable(Of String)
         Return Filas.First.Nombres
     End Function
 

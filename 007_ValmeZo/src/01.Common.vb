@@ -10,6 +10,15 @@ Public Enum SydadexAuthenticationMode As Integer
     Windows
     Sydadex
     Google
+    Http
+    ''' <summary>
+    ''' Names other callers give to the members above: Active Directory is the Windows mode, the
+    ''' mixed Google mode is Google, tokens of the Amazon (Cognito) issuer are Sydadex accounts.
+    ''' </summary>
+    ActiveDirectory = Windows
+    Active_Directory = Windows
+    Mixed_Google = Google
+    Amazon = Sydadex
 End Enum
 ''' <summary>
 ''' In this form the Description attribute receives the Literals type and a key name, not the
@@ -64,6 +73,16 @@ Public Enum ApiDirectoryKind As Integer
     Array
     Scalar
     Dictionary
+    ''' <summary>
+    ''' Names the API data and language generator give to the kinds above.
+    ''' </summary>
+    NoDirectory = None
+    Entity = [Object]
+    EntityArray = ObjectArray
+    ScalarArray = Array
+    ENTITIES_LIST = ObjectArray
+    REFERENCE = [Object]
+    REFERENCES_LIST = ObjectArray
 End Enum
 ''' <summary>
 ''' None is zero, the value of an unset field. Isnull and IsNotNull carry no description text.
@@ -226,6 +245,10 @@ Public Enum BasicFormatTypes As Integer
     [Default]
     TextWithoutFormat
     Hyperlink
+    ''' <summary>
+    ''' An empty format is the default one (it is not written out).
+    ''' </summary>
+    Empty = [Default]
 End Enum
 Public Enum ColumnDifference As Integer
     DataType
@@ -326,6 +349,11 @@ Public Enum CreateOrTableTableType As Integer
     <NonTranslatableDescription("CREATE OR ALTER TABLE")> CreateOrAlterTable
     <NonTranslatableDescription("CREATE TABLE IF NOT EXISTS")> CreateIfNotExists
     <NonTranslatableDescription("ALTER TABLE")> AlterTable
+    ''' <summary>
+    ''' The Description text is written verbatim as the start of the CREATE statement.
+    ''' </summary>
+    <Description("CREATE OR REPLACE TABLE")> CreateOrReplace
+    <Description("CREATE OR REPLACE TABLE IF NOT EXISTS")> CreateIfNeeded
 End Enum
 Public Enum CustomProtocols As Integer
     s3
@@ -333,6 +361,15 @@ Public Enum CustomProtocols As Integer
     zip
     gitlocal
     filestore
+    ''' <summary>
+    ''' Locations of Norteren projects and of secret files (NorterenFileLocation, SecretFileLocation).
+    ''' </summary>
+    norteren
+    secret
+    ''' <summary>
+    ''' Amazon locations are the s3 ones.
+    ''' </summary>
+    Amazon = s3
 End Enum
 Public Enum AIMessageType As Integer
     Text
@@ -379,6 +416,12 @@ End Enum
 Public Enum Architectures As Integer
     <NonTranslatableDescription("x32")> x32
     <NonTranslatableDescription("x64")> x64
+    <Description("Itanium (Obsolete)")> IA64
+    <Description("ARM (Mobile)")> ARM
+    ''' <summary>
+    ''' Other callers name x32 as x86 (32 bits).
+    ''' </summary>
+    x86 = x32
 End Enum
 Public Enum CustomSqlFunctions As Integer
     ''' <summary>

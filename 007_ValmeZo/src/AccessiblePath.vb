@@ -1,16 +1,7 @@
 Imports Sydadex.Sql
 
 <Serializable> _
-Public Class AccessiblePath
-    Implements IContainer(Of AccessiblePath)
-
-    ''' <summary>
-    ''' Path holds one name segment, not a full path; FindPath compares it to each slash-separated
-    ''' part with case-sensitive string equality.
-    ''' </summary>
-    Public Property Path As String Implements IItem.Name
-    Public Property IsFile As Boolean
-    Public Property Items As IEnumerable(Of AccessiblePath) Implements IContainer(Of AccessiblePath).Items
+Partial Public Class AccessiblePath
 End Class
 
 

@@ -11,6 +11,11 @@ Public MustInherit Class ActiveDirectoryEntity : Implements IUserBase
 
     Public Property Path As String Implements IUserBase.Path
 
+    ''' <summary>
+    ''' Groups and users each give their own name (a user's is DOMAIN\account).
+    ''' </summary>
+    Public MustOverride Property Name As String Implements IUserBase.Name
+
     Public Function EsGrupo() As Boolean
         ' Any schema class other than "user" counts as a group, and the test ignores case.
         Return DirEntry.SchemaClassName.ToLower <> "user"

@@ -48,7 +48,12 @@ Public Class AuthorizedBusinessItem
         Me.Definition = obj.Definition
         Me.AggregationFunction = obj.AggregationFunction
         Me.DataType = obj.DataType
-        Me.OpenModalWindowOnCellDoubleClick = obj.OpenModalWindowOnCellDoubleClick
+        Me.CellDoubleClickAction = obj.CellDoubleClickAction
+        Me.IdColumn = obj.IdColumn
+        Me.IdParentColumn = obj.IdParentColumn
+        Me.ShortName = obj.ShortName
+        Me.ShortcutTargetGuid = obj.ShortcutTargetGuid
+        Me.WrapText = obj.WrapText
         ' user is used only here. The children are passed through AuthorizedBusinessItems with
         ' that user instead of being copied as they are.
         Me.Items =
@@ -82,7 +87,13 @@ Public Class AuthorizedBusinessItem
     Public Property Items As IEnumerable(Of IBusinessItem) Implements ICommonBusinessItem.Items
     Public Property AggregationFunction As AggregationTypes Implements ICommonBusinessItem.AggregationFunction
     Public Property DataType As Type Implements ICommonBusinessItem.DataType
-    Public Property OpenModalWindowOnCellDoubleClick As Boolean Implements ICommonBusinessItem.OpenModalWindowOnCellDoubleClick
+    Public Property OpenModalWindowOnCellDoubleClick As Boolean
+    Public Property CellDoubleClickAction As CellDoubleClickAction Implements ICommonBusinessItem.CellDoubleClickAction
+    Public Property IdColumn As IExpression Implements ICommonBusinessItem.IdColumn
+    Public Property IdParentColumn As IExpression Implements ICommonBusinessItem.IdParentColumn
+    Public Property ShortName As String Implements ICommonBusinessItem.ShortName
+    Public Property ShortcutTargetGuid As String Implements ICommonBusinessItem.ShortcutTargetGuid
+    Public Property WrapText As Boolean Implements ICommonBusinessItem.WrapText
     Public Property Translations As List(Of ITranslation) Implements ICommonBusinessItem.Translations
     Public Property Description As String Implements ICommonBusinessItem.Description
     Public Property ObjectNature As ObjectNature Implements ICommonBusinessItem.ObjectNature

@@ -9,7 +9,7 @@ Public Class BackupDatabaseAction
     ''' <summary>
     ''' This field is obsolete use ConnectionName instead
     ''' </summary>
-    Public Property Connection As IDataSource Implements IHasDataProperty.Connection
+    Public Property Connection As IDataSource
         Get
             ' Reads always return Nothing; the live connection is looked up by ConnectionName at
             ' run time.
@@ -21,7 +21,7 @@ Public Class BackupDatabaseAction
             Throw New SydadexException($"La propiedad '{NameOf(Connection)}' está obsoleta, use '{NameOf(ConnectionName)}' en su lugar.")
         End Set
     End Property
-    Public Property ConnectionName As String Implements IHasDataProperty.ConnectionName
+    Public Property ConnectionName As String
     Public Property BakDirectory As String
     Public Property TargetFilename As String
     Public Property DatabaseName As String

@@ -10,7 +10,7 @@ Public Class BulkAccessAction
     Public Property CreateIfNotExists As Boolean = True Implements IBulkAction.CreateIfNotExists
     Public Property Driver As String = "{Microsoft Access Driver (*.mdb, *.accdb)}"
     Property AccessFile As FileInfo
-    Public Property TargetSchema As String = "access" Implements IBulkAction.TargetSchema
+    Public Property TargetSchema As String = "access"
     Public Property CommandTimeout As Integer = 30 Implements IBulkAction.CommandTimeout
     Property ExcludeTables As New List(Of String)
     Public Property SkipEmptyTables As Boolean Implements IBulkAction.SkipEmptyTables

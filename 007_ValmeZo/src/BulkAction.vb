@@ -11,7 +11,7 @@ Public Class BulkAction
     Public Property TargetConnection As IDataSource
     Public Property TargetDefaultSchema As String
     Public Property Tables As IEnumerable(Of TableModel)
-    Public Property Name As String
+    Public Property Name As String Implements IDataModel.Name
     Public Property CommandTimeout As Integer
 
     <NoSerialize>
@@ -23,7 +23,7 @@ Public Class BulkAction
 
     Private ReadOnly Property DicCatalogs As New Dictionary(Of CatalogDefinition, ICommonCatalog)
 
-    Public Function GetData(table As TableModel) As DataTable Implements IDataModel.GetData
+    Public Function GetData(table As TableModel) As DataTable
         Dim engine = GetEngineContext(table)
         Return table.GetRenreVo().ExecuteQuery(engine)
     End Function

@@ -23,8 +23,8 @@ Public Class BulkJsonAction
     Public Property Path As String
     Public Property Columns As String
     Public Property Data As IQueryStatement Implements IHasDataProperty.Data
-    Public Property ParallelExecution As Boolean = False
-    Public Property MaxDegreeOfParallelism As Integer = 10
+    Public Property ParallelExecution As Boolean = False Implements IHasDataProperty.ParallelExecution
+    Public Property MaxDegreeOfParallelism As Integer = 10 Implements IHasDataProperty.MaxDegreeOfParallelism
 
     Public Overrides Sub Invoke(engine As EngineContext)
         ' Checked before any request is made.

@@ -7,23 +7,23 @@ Public Class BulkOdbcDatabaseAction
     Implements IBulkAction, HiddenFeature
 
     Public Property ConnectionString As String
-    Public Property TargetConnection As IDataSource Implements IBulkAction.TargetConnection
+    Public Property TargetConnection As IDataSource
     Public Property Dialect As SqlDialect = SqlDialect.None
-    Public Property TargetSchema As String = "odbc" Implements IBulkAction.TargetSchemaName
+    Public Property TargetSchema As String = "odbc"
 
     Public Property CommandTimeout As Integer = 30 Implements IBulkAction.CommandTimeout
     Public Property SkipEmptyTables As Boolean = False Implements IBulkAction.SkipEmptyTables
     Public Property CleanMode As CleanTableMode = CleanTableMode.None Implements IBulkAction.CleanMode
     Public Property CreateIfNotExists As Boolean = True Implements IBulkAction.CreateIfNotExists
 
-    Public Property Tables As IEnumerable(Of String) Implements IBulkAction.Tables
+    Public Property Tables As IEnumerable(Of String)
 
     ''' <summary>
     ''' Consulta con las tablas a importar, por si se prefiere en lugar de especificarlas manualmente
     ''' </summary>
     Public Property TablesQuery As IQueryStatement
-    Public Property ParallelExecution As Boolean = False Implements IBulkAction.ParallelExecution
-    Public Property MaxDegreeOfParallelism As Integer = 5 Implements IBulkAction.MaxDegreeOfParallelism
+    Public Property ParallelExecution As Boolean = False
+    Public Property MaxDegreeOfParallelism As Integer = 5
     Public Overrides Sub Invoke(engine As EngineContext)
         ' The sub-action list is built before the Tables check, so anything building it does to
         ' Tables happens first.

@@ -7,7 +7,7 @@ Public Class BulkSqlServerDatabaseAction
     Inherits EngineAction
     Implements IBulkAction, HiddenFeature
 
-    Public Property TargetConnection As IDataSource Implements IBulkAction.TargetConnection
+    Public Property TargetConnection As IDataSource
     Public Property CleanMode As CleanTableMode = CleanTableMode.Drop Implements IBulkAction.CleanMode
     Public Property DataSource As DatasourceSqlServer
     Public Property Dialect As SqlDialect = SqlDialect.None
@@ -17,7 +17,7 @@ Public Class BulkSqlServerDatabaseAction
     ''' Esquema destino donde insertar las tablas
     ''' </summary>
     <ObsoleteName("TargetSchema")>
-    Public Property TargetSchemaName As String = "sql" Implements IBulkAction.TargetSchemaName
+    Public Property TargetSchemaName As String = "sql"
 
     ''' <summary>
     ''' Indica si hay que ir al siguiente proceso en caso de que no haya ninguna fila en la tabla origen de Coincidencias
@@ -25,13 +25,13 @@ Public Class BulkSqlServerDatabaseAction
     Public Property SkipEmptyTables As Boolean = False Implements IBulkAction.SkipEmptyTables
     Public Property CreateIfNotExists As Boolean = True Implements IBulkAction.CreateIfNotExists
 
-    Public Property Tables As IEnumerable(Of String) Implements IBulkAction.Tables
+    Public Property Tables As IEnumerable(Of String)
 
     ''' <summary>
     ''' Ejecutar esta tarea en paralelo
     ''' </summary>
-    Public Property ParallelExecution As Boolean = False Implements IBulkAction.ParallelExecution
-    Public Property MaxDegreeOfParallelism As Integer = 10 Implements IBulkAction.MaxDegreeOfParallelism
+    Public Property ParallelExecution As Boolean = False
+    Public Property MaxDegreeOfParallelism As Integer = 10
     Public Overrides Sub Invoke(engine As EngineContext)
         ' If no target connection is set, the engine's connection is used for schema creation
         ' only. Sub-actions still get TargetConnection as it is set, which may be Nothing.

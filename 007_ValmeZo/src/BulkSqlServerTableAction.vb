@@ -18,9 +18,9 @@ Public Class BulkSqlServerTableAction
 
     Public Property Data As IQueryStatement Implements IHasDataProperty.Data
 
-    Public Property ParallelExecution As Boolean = False
+    Public Property ParallelExecution As Boolean = False Implements IHasDataProperty.ParallelExecution
 
-    Public Property MaxDegreeOfParallelism As Integer = 10
+    Public Property MaxDegreeOfParallelism As Integer = 10 Implements IHasDataProperty.MaxDegreeOfParallelism
 
 
     ''' <summary>

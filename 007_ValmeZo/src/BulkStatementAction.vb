@@ -43,10 +43,10 @@ Public Class BulkStatementAction
     Public Property CommandTimeout As Integer = DefaultCommantTimeout Implements IBulkAction.CommandTimeout
     Public Property CreateIfNotExists As Boolean Implements IBulkAction.CreateIfNotExists
     Public Property SkipEmptyTables As Boolean Implements IBulkAction.SkipEmptyTables
-    Public Property Parameters As IEnumerable(Of ISydadexConsulta) Implements IBulkAction.Parameters
-    Public Property Dialect As SqlDialect = SqlDialect.ODBC Implements IBulkAction.Dialect
-    Public Property ConnectionString As String Implements IBulkAction.ConnectionString
-    Public Property TargetTable As IIdentifier Implements IBulkAction.TargetTable
+    Public Property Parameters As IEnumerable(Of ISydadexConsulta)
+    Public Property Dialect As SqlDialect = SqlDialect.ODBC
+    Public Property ConnectionString As String
+    Public Property TargetTable As IIdentifier
     Public ReadOnly Property SourceConnection As IDataSource Implements IBulkAction.SourceConnection
         Get
             Return New DatasourceGeneric With {
@@ -54,7 +54,7 @@ Public Class BulkStatementAction
             }
         End Get
     End Property
-    Public Property RenreVo As String Implements IBulkAction.RenreVo
+    Public Property RenreVo As String
     ''' <summary>
     ''' Enviamos los datos al servidor
     ''' </summary>

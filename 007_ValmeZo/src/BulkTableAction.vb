@@ -16,13 +16,13 @@ Public Class BulkTableAction
     <NoSerialize>
     Public Property TargetConnection As IDataSource
 
-    Public Property SourceConnectionName As String Implements IBulkAction.SourceConnectionName
-    Public Property TargetConnectionName As String Implements IBulkAction.TargetConnectionName
-    Public Property DatabaseName As String Implements IBulkAction.DatabaseName
-    Public Property SchemaName As String Implements IBulkAction.SchemaName
-    Public Property TableName As String Implements IBulkAction.TableName
+    Public Property SourceConnectionName As String
+    Public Property TargetConnectionName As String
+    Public Property DatabaseName As String
+    Public Property SchemaName As String
+    Public Property TableName As String
     <ObsoleteName("SourceQuery")>
-    Public Property Query As IQueryStatement Implements IBulkAction.Query
+    Public Property Query As IQueryStatement
 
     Public Property TargetSchemaName As String = "staging"
     Public Property TargetTableName As String
@@ -35,9 +35,9 @@ Public Class BulkTableAction
     Public Property CommandTimeout As Integer = 30 Implements IBulkAction.CommandTimeout
     Public Property SkipEmptyTables As Boolean = False Implements IBulkAction.SkipEmptyTables
     Public Property CreateIfNotExists As Boolean = True Implements IBulkAction.CreateIfNotExists
-    Public Property Collation As String Implements IBulkAction.Collation
+    Public Property Collation As String
 
-    Public Property Parameters As IEnumerable(Of IQueryStatement) Implements IBulkAction.Parameters
+    Public Property Parameters As IEnumerable(Of IQueryStatement)
 
     ''' <summary>
     ''' Copies only the clean, timeout, create, skip, parameter and source-connection settings. The

@@ -13,21 +13,21 @@ Public Class BundleColumn
     Public Function RenreVo() As String
 
         Select Case Me.BundleType
-            Case Sql.BundleType.NotSet
+            Case Sydadex.Sql.BundleType.NotSet
                 Return Nothing
 
-            Case Sql.BundleType.CalculateForEachGroup
+            Case Sydadex.Sql.BundleType.CalculateForEachGroup
                 Return "BUNDLE CALCULATE"
 
-            Case Sql.BundleType.AggregationFunction
+            Case Sydadex.Sql.BundleType.AggregationFunction
                 ' The function name is lower-cased. For example, Sum gives "BUNDLE FUNCTION
                 ' sum".
                 Return String.Format("BUNDLE FUNCTION {0}", Me.AggregationFunction.ToString.ToLower()).NoTranslate
 
-            Case Sql.BundleType.ShowOnlyOnceForEachGroup
+            Case Sydadex.Sql.BundleType.ShowOnlyOnceForEachGroup
                 Return "BUNDLE NONE"
 
-            Case Sql.BundleType.Hide
+            Case Sydadex.Sql.BundleType.Hide
                 Return "BUNDLE REMOVE"
 
             ' Any new BundleType value needs its own case here or it throws.

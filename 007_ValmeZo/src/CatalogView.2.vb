@@ -7,16 +7,16 @@ Partial Public Class CatalogView
     ''' <summary>
     ''' Set only by the constructors, through the backing field.
     ''' </summary>
-    Public ReadOnly Property Type As CatalogViewType Implements ICatalogView.Type
+    Public ReadOnly Property Type As CatalogViewType
     Public Property Name As String Implements IAICatalog.Name
-    Public Property Items As IEnumerable(Of BusinessItemView) Implements ICatalogView.Items
+    Public Property Items As IEnumerable(Of BusinessItemView)
     Public Sub New()
-        Me.Guid = Sql.Maths.CreateGuid(8)
+        Me.Guid = Sydadex.Sql.Maths.CreateGuid(8)
         _Type = CatalogViewType.View
     End Sub
 
     Public Sub New(cat As ICommonCatalog)
-        Me.Guid = Sql.Maths.CreateGuid(8)
+        Me.Guid = Sydadex.Sql.Maths.CreateGuid(8)
         Me.Name = cat.Name
         ' Items is Nothing rather than an empty list when the catalog has no items.
         Me.Items = DirectCast(cat, ICatalog).Items.EmptyIfNull.Select(Function(item) New BusinessItemView(DirectCast(item, ICommonBusinessItem))).ToList.NullIfEmpty
@@ -26,7 +26,7 @@ Partial Public Class CatalogView
     End Sub
 
     Public Sub New(table As ICommonTable)
-        Me.Guid = Sql.Maths.CreateGuid(8)
+        Me.Guid = Sydadex.Sql.Maths.CreateGuid(8)
         Me.Table = table
         _Type = CatalogViewType.Table
         Me.Name = table.ViewName
@@ -38,7 +38,7 @@ Partial Public Class CatalogView
     End Sub
 
     Public Sub New(bi As ICommonBusinessItem)
-        Me.Guid = Sql.Maths.CreateGuid(8)
+        Me.Guid = Sydadex.Sql.Maths.CreateGuid(8)
         Me.BusinessItem = bi
         Me.Name = bi.Name
         _Type = CatalogViewType.Folder
@@ -51,9 +51,9 @@ Partial Public Class CatalogView
         End Get
     End Property
 
-    Public Property Guid As String Implements ICatalogView.Guid
+    Public Property Guid As String
 
-    Public Sub RemoveDeletedBusinessItems()
+    Public Sub RemoveDeletedBusinessItems() Implements ICatalogView.RemoveDeletedBusinessItems
         ' Only plain views may be pruned. Other view types fail the assertion.
         NotExpectedException.Assert(Me.Type = ValmeZo.CatalogViewType.View, "Problema imprevisto.")
         For Each box In Me.AllContainerItems

@@ -10,7 +10,7 @@ Imports Sydadex.Sql
 ''' </summary>
 <Name("Sydadex$Catalogs")>
 Friend Class CatalogsSydadexView
-    Inherits DataTableSydadexView
+    Inherits DataTableCronoView
     Implements MetadataProjectSydadexView, StableSydadexView
 
 

@@ -2,7 +2,7 @@ Imports Sydadex.Sql
 
 <Name("crono$column_extended_properties")>
 Public Class ColumnExtendedPropertiesCronoView
-	Inherits DialectCronoView
+	Inherits DialectSydadexView
 	Implements MetadataDatabaseCronoView
 
 	Public Const ViewName As String = "crono.column_extended_properties"

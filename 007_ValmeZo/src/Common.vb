@@ -165,33 +165,3 @@ Public Enum CshtmlSufix
     Layout
     Special
 End Enum
-
-Public Class ExtensionDescription
-    Inherits DescriptionAttribute
-    ''' <summary>
-    ''' For example, "Text" with "*.txt | *.log" gives Pattern "*.txt" and ToFilter "Text (*.txt,
-    ''' *.log)|*.txt;*.log", the open/save dialog filter form.
-    ''' </summary>
-    Public Sub New(description As String, extension As String)
-        MyBase.New(description)
-        Extensiones = extension.Split("|").Select(Function(s) s.Trim)
-        Pattern = Extensiones.First
-
-        Dim extensionStr = String.Join(", ", Extensiones)
-        Dim filterStr = String.Join(";", Extensiones)
-        ToFilter = $"{description} ({extensionStr})|{filterStr}"
-
-        ' Every pattern must start with "*.", so an empty or malformed entry throws before the
-        ' attribute can be used.
-        For Each ext In Extensiones
-            If Not ext.StartsWith("*.") Then
-                Throw New SydadexException($"Extensión {description} mal definida")
-            End If
-        Next
-    End Sub
-
-    Public Property Pattern As String
-
-    Friend ReadOnly Extensiones As IEnumerable(Of String)
-    Public Property ToFilter As String
-End Class

@@ -133,40 +133,40 @@ Public Class CommonBusinessItem
     ''' <summary>
     ''' Overridable, so a subclass can report a different nature than the Default set here.
     ''' </summary>
-    Overridable Property ObjectNature As ObjectNature = ObjectNature.Default Implements IBusinessItem.ObjectNature
+    Overridable Property ObjectNature As ObjectNature = ObjectNature.Default Implements ICommonBusinessItem.ObjectNature
 
     Property Authorizations As IEnumerable(Of IAuthorization) Implements IBusinessItem.Authorizations
 
     Public Overridable Property Items As IEnumerable(Of IBusinessItem) Implements IBusinessItem.Items
 
-    Public Property LovPredicate As IExpression Implements IBusinessItem.LovPredicate
+    Public Property LovPredicate As IExpression Implements ICommonBusinessItem.LovPredicate
 
-    Public Property LovOrderMode As OrderMode = OrderMode.Asc Implements IBusinessItem.LovOrderMode
+    Public Property LovOrderMode As OrderMode = OrderMode.Asc Implements ICommonBusinessItem.LovOrderMode
 
-    Public Property Hyperlink As IExpression Implements IBusinessItem.Hyperlink
+    Public Property Hyperlink As IExpression Implements ICommonBusinessItem.Hyperlink
 
-    Public Property HyperlinkMode As HyperlinkMode Implements IBusinessItem.HyperlinkMode
+    Public Property HyperlinkMode As HyperlinkMode Implements ICommonBusinessItem.HyperlinkMode
 
-    Public Property ConditionalFormatting As String Implements IBusinessItem.ConditionalFormatting
+    Public Property ConditionalFormatting As String Implements ICommonBusinessItem.ConditionalFormatting
 
-    Public Property BackgroundColor As NamedColor Implements IBusinessItem.BackgroundColor
+    Public Property BackgroundColor As NamedColor Implements ICommonBusinessItem.BackgroundColor
 
-    Public Property AggregationFunction As AggregationTypes Implements IBusinessItem.AggregationFunction
+    Public Property AggregationFunction As AggregationTypes Implements ICommonBusinessItem.AggregationFunction
 
-    Public Property DataType As Type Implements IBusinessItem.DataType
+    Public Property DataType As Type Implements ICommonBusinessItem.DataType
 
-    Public Property CellDoubleClickAction As CellDoubleClickAction Implements IBusinessItem.CellDoubleClickAction
+    Public Property CellDoubleClickAction As CellDoubleClickAction Implements ICommonBusinessItem.CellDoubleClickAction
 
-    Public Property FontProperties As IFontProperties Implements IBusinessItem.FontProperties
+    Public Property FontProperties As IFontProperties Implements ICommonBusinessItem.FontProperties
 
     ''' <summary>
     ''' Only Serverside
     ''' </summary>
     Public Property UrlDocumentation As String Implements ICommonBusinessItem.UrlDocumentation
 
-    Property IdColumn As IExpression Implements IBusinessItem.IdColumn
+    Property IdColumn As IExpression Implements ICommonBusinessItem.IdColumn
 
-    Property IdParentColumn As IExpression Implements IBusinessItem.IdParentColumn
+    Property IdParentColumn As IExpression Implements ICommonBusinessItem.IdParentColumn
 
     Private ReadOnly Property BusinessItem1 As ICommonBusinessItem
         Get
@@ -178,7 +178,7 @@ Public Class CommonBusinessItem
 
     Public Property ShortName As String Implements ICommonBusinessItem.ShortName
 
-    Public Property WrapText As Boolean = False Implements IBusinessItem.WrapText
+    Public Property WrapText As Boolean = False Implements ICommonBusinessItem.WrapText
 
 #Region "BusinessItem IDocumentable"
 
@@ -228,7 +228,7 @@ Public Class CommonBusinessItem
         Return If(Me.ExistsDocumentation(), True, Me.AllDescendants.Any(Function(item As ICommonBusinessItem) item.IsDocumented))
     End Function
 
-    Function DocumentationItems() As IEnumerable(Of IDocumentableTreeItem) Implements IDocumentableTreeItemContainer.Items
+    Function DocumentationItems() As IEnumerable(Of IDocumentableTreeItem) Implements IDocumentableTreeItemContainer.DocumentationItems
 
         ' Children that do not implement IDocumentableTreeItem are skipped silently, so the
         ' documentation tree can show fewer children than Items holds.
@@ -236,7 +236,7 @@ Public Class CommonBusinessItem
 
     End Function
 
-    Function DocumentationParent() As IDocumentableTreeItemContainer Implements IDocumentableTreeItem.Parent
+    Function DocumentationParent() As IDocumentableTreeItemContainer Implements IDocumentableTreeItem.DocumentationParent
         ' The parent is not stored. It is found by searching the catalog on each call, which
         ' requires Catalog to implement IContainer(Of IBusinessItem).
         Return CType(Catalog, IContainer(Of IBusinessItem)).FindParentOf(Me)

@@ -7,11 +7,11 @@ Public Class CommonCatalog
 
 #Region "Configuration at SydadexAdmin"
 
-  Public Property DefaultFilterTypeForColumns As Sydadex.Sql.FilterType Implements ICommonCatalog.DefaultFilterTypeForColumns
-  Public Overridable Property Name As String Implements ICommonCatalog.Name
-  Public Property Guid As String Implements ICommonCatalog.Guid
+  Public Property DefaultFilterTypeForColumns As Sydadex.Sql.FilterType
+  Public Overridable Property Name As String Implements IDataModel.Name
+  Public Property Guid As String
 
-  Public Property DataSource As Sydadex.Sql.IDataSource Implements ICommonCatalog.DataSource
+  Public Property DataSource As Sydadex.Sql.IDataSource
     Get
       ' The catalog's Dialect is copied onto the source and its actual source on every read, so a
       ' Dialect set after the source still applies.
@@ -30,11 +30,11 @@ Public Class CommonCatalog
   End Property
   Private _DataSource As Sydadex.Sql.IDataSource
 
-  Public Property Tables As List(Of Sydadex.Sql.ITable) Implements ICommonCatalog.Tables
-  Public Property Joins As List(Of Sydadex.Sql.IJoin) Implements ICommonCatalog.Joins
-  Public Property Authorizations As IEnumerable(Of Sydadex.Sql.IAuthorization) Implements ICommonCatalog.Authorizations
+  Public Property Tables As List(Of Sydadex.Sql.ITable)
+  Public Property Joins As List(Of Sydadex.Sql.IJoin)
+  Public Property Authorizations As IEnumerable(Of Sydadex.Sql.IAuthorization)
 
-  Public Property Items As IEnumerable(Of Sydadex.Sql.IBusinessItem) Implements ICommonCatalog.Items
+  Public Property Items As IEnumerable(Of Sydadex.Sql.IBusinessItem)
 
   Public Property TableFilter As String Implements ICommonCatalog.TableFilter
 
@@ -44,7 +44,7 @@ Public Class CommonCatalog
 
   Public Property Parameters As IEnumerable(Of Parameter) Implements ICommonCatalog.Parameters
 
-  Public Property Dialect As Sydadex.Sql.SqlDialect Implements ICommonCatalog.Dialect
+  Public Property Dialect As Sydadex.Sql.SqlDialect
 
   Public Property DocumentationUrl As Uri Implements ICommonCatalog.DocumentationUrl
 
@@ -54,13 +54,15 @@ Public Class CommonCatalog
 
   Public Property ConnectionMode As ConnectionMode = ValmeZo.ConnectionMode.Default Implements ICommonCatalog.ConnectionMode
 
-  Public Property CustomConnection As Sydadex.Sql.IDataSource Implements ICommonCatalog.CustomConnection
+  Public Property CustomConnection As Sydadex.Sql.IDataSource
 
   Public Property MakeDirectConnection As Boolean Implements ICommonCatalog.MakeDirectConnection
 
   Public Property LocalAuthenticationMode As SydadexAuthenticationMode = SydadexAuthenticationMode.Windows Implements ICommonCatalog.LocalAuthenticationMode
 
   Public Property ApiEnabled As Boolean Implements ICommonCatalog.ApiEnabled
+    Public Property ShowWarningMessage As Boolean Implements ICommonCatalog.ShowWarningMessage
+    Public Property WarningMessage As ApplicationMessageDefinition Implements ICommonCatalog.WarningMessage
 
   Public Property ApiResourceRoot As IApiResource Implements ICommonCatalog.ApiResourceRoot
 
@@ -68,7 +70,7 @@ Public Class CommonCatalog
 
 #End Region
 
-  Public Property User As AuthenticatedUser
+  Public Property User As AuthenticatedUser Implements ICommonCatalog.User
     Get
       ' Without an explicitly set user, the user of the local authentication mode is used.
       Return If(_User, LocalAuthenticationMode.User)
@@ -150,7 +152,7 @@ Public Class CommonCatalog
     DiscardNotUsedTranslations(Me)
   End Sub
 
-  Public Sub OnParametersUpdated(updatedParameters As IEnumerable(Of Parameter))
+  Public Sub OnParametersUpdated(updatedParameters As IEnumerable(Of Parameter)) Implements ICommonCatalog.OnParametersUpdated
   End Sub
 
 #End Region

@@ -115,13 +115,13 @@ Public Class CommonTableColumn
     Sub New()
     End Sub
 
-    Property DataType As String Implements ITableColumn.DataType
+    Property DataType As String Implements ITableColumn.DataType, ICommonTableColumn.DataType
     Property Table As ITable Implements ITableColumn.Table
-    Overridable Property Name As String Implements ITableColumn.Name
+    Overridable Property Name As String Implements ITableColumn.Name, ICommonTableColumn.Name
     Overridable Property Guid As String Implements ISchemaElement.Guid
-    Property IsNullable As Boolean
-    Property IsIdentity As Boolean
-    Property IsPk As Boolean
+    Property IsNullable As Boolean Implements ICommonTableColumn.IsNullable
+    Property IsIdentity As Boolean Implements ICommonTableColumn.IsIdentity
+    Property IsPk As Boolean Implements ICommonTableColumn.IsPk
     Overridable Property Expression As IExpression Implements ITableColumn.Expression
 End Class
 

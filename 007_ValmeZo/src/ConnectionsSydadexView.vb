@@ -10,7 +10,7 @@ Imports Sydadex.Sql
 ''' </summary>
 <Name("Sydadex$Connections")>
 Friend Class ConnectionsSydadexView
-    Inherits DataTableSydadexView
+    Inherits DataTableCronoView
     Implements MetadataProjectSydadexView, StableSydadexView
 
 

@@ -10,7 +10,7 @@ Public Class ColumnInfo
     Public Const AutoincrementDataType As String = "autoincrement"
 
     'Se recupera con la vista columnas, cuando se crea la tabla al leer el INFORMATION_SCHEMA.
-    Public Property DatabaseName As String Implements ICommonTableColumn.DatabaseName
+    Public Property DatabaseName As String
     Public Property SchemaName As String Implements ITableColumn.SchemaName
     Public Property TableName As String Implements ITableColumn.TableName
 
@@ -93,7 +93,7 @@ Public Class ColumnInfo
     End Property
 
 
-    Public ReadOnly Property IsBk As Boolean Implements ICommonTableColumn.IsBk
+    Public ReadOnly Property IsBk As Boolean
         Get
             ' A definition column takes precedence. Otherwise the column is a business key when
             ' the table's BK index names it.
@@ -225,7 +225,7 @@ Public Class ColumnInfo
     ''' </summary>
     Public Function Differences(table As Common.TableInfo, goalColumn As Sql.IColumn, engine As EngineContext) As List(Of ColumnDifference)
         Dim engineLogger = engine.Logger
-        Dim dialect = Sql.SqlDialect.SqlServer
+        Dim dialect = Sydadex.Sql.SqlDialect.SqlServer
 
         Dim tableId As Sql.IIdentifier = table.Identifier
         ' The index is looked up by the table's default index name for this column, not through

@@ -9,10 +9,10 @@ Public Class CopyFileAction
 
     Public Property SourceLocation As String
     Public Property TargetLocation As String
-    Public Property Data As Sydadex.Sql.IQueryStatement Implements IHasDataProperty.Data
+    Public Property Data As Sydadex.Sql.IQueryStatement
 
-    Public Property ParallelExecution As Boolean = False
-    Public Property MaxDegreeOfParallelism As Integer = 10
+    Public Property ParallelExecution As Boolean = False Implements IHasDataProperty.ParallelExecution
+    Public Property MaxDegreeOfParallelism As Integer = 10 Implements IHasDataProperty.MaxDegreeOfParallelism
 
     Public Sub New()
         'por serialización

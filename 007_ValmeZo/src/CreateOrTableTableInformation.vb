@@ -14,11 +14,3 @@ Public Class CreateOrTableTableInformation
     End Sub
 
 End Class
-Public Enum CreateOrTableTableType
-    ''' <summary>
-    ''' The Description text is written verbatim as the start of the CREATE statement.
-    ''' </summary>
-    <Description("CREATE OR REPLACE TABLE")> CreateOrReplace
-    <Description("CREATE OR REPLACE TABLE IF NOT EXISTS")> CreateIfNotExists
-    <Description("CREATE OR REPLACE TABLE IF NOT EXISTS")> CreateIfNeeded
-End Enum

@@ -22,3 +22,26 @@ Public Class CronoTabla
     End Sub
 
 End Class
+
+''' <summary>
+''' Wraps a DataRow so its columns can be read late-bound by name.
+''' </summary>
+Public Class CronoFila
+    Inherits Dynamic.DynamicObject
+
+    Public Sub New(row As DataRow)
+        Me._row = row
+    End Sub
+    Private _row As DataRow
+
+    ''' <summary>
+    ''' Allows Dim value = DynamicRow.ColumnName
+    ''' </summary>
+    Public Overrides Function TryGetMember(binder As Dynamic.GetMemberBinder, ByRef result As Object) As Boolean
+        result = Nothing
+        ' Always returns True, so reading a missing column or a DBNull value yields Nothing rather
+        ' than a late-binding error.
+        If _row.Table.Columns.Contains(binder.Name) AndAlso Not _row.IsNull(binder.Name) Then result = _row(binder.Name)
+        Return True
+    End Function
+End Class

@@ -19,7 +19,7 @@ Friend Class CsvSydadexView
     Public Property IndexColumnName As String
     Public Property ParentIndexColumnName As String
 
-    Public Overrides Function Table(context As Sql.TranspileContext) As DataTable Implements EtlSydadexView.Table
+    Public Overrides Function Table(context As Sql.TranspileContext) As DataTable
         Dim csvText = CSV(context.EngineContext)
 
         ' Lines are trimmed here before parsing. The hierarchical view passes its text unchanged.

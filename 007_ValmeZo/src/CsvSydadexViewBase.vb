@@ -1,7 +1,7 @@
 Imports Sydadex.Sql
 
 Public MustInherit Class CsvSydadexViewBase
-    Inherits DataTableSydadexView
+    Inherits DataTableCronoView
     Implements EtlSydadexView
 
     <Index(0), ObsoleteName("filename")>
@@ -12,7 +12,7 @@ Public MustInherit Class CsvSydadexViewBase
 
     Public Property Limit As Integer?
 
-    Public Overrides ReadOnly Property EmptyTable As DataTable Implements EtlSydadexView.EmptyTable
+    Public Overrides ReadOnly Property EmptyTable As DataTable
         Get
             Return Nothing
         End Get

@@ -84,7 +84,7 @@ Public Class Cube : Implements ICube
     Public Sub New(cubeText As String)
         ' Deserialization must fill SourceCatalog before Initialize, which parses the
         ' expressions against it.
-        Sql.ExtensionesDeString.CronoDeserializeInto(cubeText, Me)
+        Sydadex.Sql.ExtensionesDeString.CronoDeserializeInto(cubeText, Me)
         Initialize()
     End Sub
 

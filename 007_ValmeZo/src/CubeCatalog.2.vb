@@ -94,7 +94,7 @@ Partial Public Class CubeCatalog
     Property Items As IEnumerable(Of IBusinessItem) Implements ICatalog.Items
 
     Property Dialect As SqlDialect Implements IDataSource.Dialect
-    Property Guid As String Implements ICommonCatalog.Guid
+    Property Guid As String
     Property Name As String Implements ICatalog.Name
     Property Tables As List(Of ITable) Implements ICatalog.Tables
 
@@ -103,9 +103,9 @@ Partial Public Class CubeCatalog
     ''' The constructor leaves Joins unset, so it stays Nothing until assigned.
     ''' </summary>
     Property Joins As List(Of IJoin) Implements ICatalog.Joins
-    Property DefaultFilterTypeForColumns As FilterType = FilterType.USE_FIRST_TABLE_ALIAS Implements ICatalog.DefaultFilterTypeForColumns
+    Property DefaultFilterTypeForColumns As FilterType = FilterType.USE_FIRST_TABLE_ALIAS Implements ICatalog.DefaultFilterTypeForColumns, ICommonCatalog.DefaultFilterTypeForColumns
 
-    Property TableFilter As String Implements ICatalog.TableFilter
+    Property TableFilter As String Implements ICatalog.TableFilter, ICommonCatalog.TableFilter
     Property DefaultLanguage As Languages Implements ICommonCatalog.DefaultLanguage
     Property SecondaryLanguages As IEnumerable(Of Languages) Implements ICommonCatalog.SecondaryLanguages
     Property Parameters As IEnumerable(Of Parameter) Implements ICommonCatalog.Parameters

@@ -26,7 +26,7 @@ Public Class CubeItem
         End If
     End Sub
 
-    Public Property Guid As String = Sql.Maths.CreateGuid(8) Implements ICubeItem.Guid
+    Public Property Guid As String = Sydadex.Sql.Maths.CreateGuid(8) Implements ICubeItem.Guid
 
     Public Property AutomaticName As Boolean Implements ICubeItem.AutomaticName
         Get

@@ -3,7 +3,7 @@ Imports System.Globalization
 ''' <summary>
 ''' Represents the system current thread.
 ''' </summary>
-Public MustInherit Class CurrentThread
+Partial Public MustInherit Class CurrentThread
 
     ''' <summary>
     ''' Gets the system current thread language <see cref="UICulture"/>.

@@ -1,7 +1,7 @@
 Imports Sydadex.Sql
 
 Public MustInherit Class DataTableWithDataPropertySydadexView
-    Inherits DataTableSydadexView
+    Inherits DataTableCronoView
     Implements IHasDataProperty
 
     Public Property Data As IQueryStatement Implements IHasDataProperty.Data

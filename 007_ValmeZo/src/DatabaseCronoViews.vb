@@ -196,7 +196,7 @@ End Class
 ''' </summary>
 <Name("crono$blocking")>
 Public Class BlockingCronoView
-    Inherits DialectCronoView
+    Inherits DialectSydadexView
     Implements DatabaseCronoView
 
     Public Const ViewName As String = "crono.blocking"

@@ -55,22 +55,22 @@ Public Class DatabaseTarget
         ''' <summary>
         ''' Que pasamos delete a la tabla
         ''' </summary>
-        Public Property CleanMode As CleanTableMode = CleanTableMode.Drop
+        Public Property CleanMode As CleanTableMode = CleanTableMode.Drop Implements IBulkAction.CleanMode
         ''' <summary>
         ''' Timeout para los comandos de drop/delete/insert... lo pasamos a 0 por defecto porque en fuentes
         ''' de miles de millones de registros podemos tardar mucho más que los 30 segundos default
         ''' </summary>
         Public Property CommandTimeout As Integer = 0 Implements IBulkAction.CommandTimeout
 
-        Public Property CreateIfNotExists As Boolean = True
+        Public Property CreateIfNotExists As Boolean = True Implements IBulkAction.CreateIfNotExists
         ''' <summary>
         ''' Si tiene esto a True sustituimos la creación de la tabla (que deliberadamente borra la tabla
         ''' si existe previamente) por un DELETE (que sólo se hace si la tabla tiene algún registro)
         ''' </summary>
-        Public Property SkipEmptyTables As Boolean = False
+        Public Property SkipEmptyTables As Boolean = False Implements IBulkAction.SkipEmptyTables
 
         Public Property Parameters As IEnumerable(Of ISydadexConsulta) Implements IBulkAction.Parameters
-        Public ReadOnly Property SourceConnection As IDataSource
+        Public ReadOnly Property SourceConnection As IDataSource Implements IBulkAction.SourceConnection
         Public Sub New(source As ExportSource, query As ExportQuery, schemaName As String)
             ' Callers must pass a query whose Query.Catalog is already set. AllQueriesWithCatalog
             ' does this; a query built any other way fails here.
@@ -97,7 +97,7 @@ Public Class DatabaseTarget
             End Get
         End Property
 
-        Public ReadOnly Property DataSource As IDataSource Implements IBulkAction.Destination
+        Public ReadOnly Property DataSource As IDataSource
             Get
                 ' Returns Nothing when no catalog matches the query's CatalogGuid.
                 Return Me.Source.GetCatalogByGuid(Query.CatalogGuid)?.DataSource

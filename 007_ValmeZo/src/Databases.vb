@@ -2,7 +2,7 @@ Imports System.Text
 Imports Sydadex.Sql
 <Name("crono$database_extended_properties")>
 Public Class DatabaseExtendedPropertiesCronoView
-	Inherits DialectCronoView
+	Inherits DialectSydadexView
 	Implements MetadataDatabaseCronoView
 
 	Public Const ViewName As String = "crono.database_extended_properties"
@@ -34,7 +34,7 @@ WHERE
 End Class
 <Name("crono$procedure_extended_properties")>
 Public Class ProcedureExtendedPropertiesCronoView
-	Inherits DialectCronoView
+	Inherits DialectSydadexView
 	Implements MetadataDatabaseCronoView
 
 	Public Const ViewName As String = "crono.procedure_extended_properties"
@@ -67,7 +67,7 @@ INNER JOIN sys.extended_properties filter (minor_id=0 AND class=1) AS p USING (o
 End Class
 <Name("crono$procedures")>
 Public Class ProceduresCronoView
-	Inherits DialectCronoView
+	Inherits DialectSydadexView
 	Implements MetadataDatabaseCronoView
 
 	Public Const ViewName As String = "crono.procedures"
@@ -121,7 +121,7 @@ left join crono.procedure_extended_properties filter (ExtendedPropertyName='Last
 End Class
 <Name("crono$table_extended_properties")>
 Public Class TableExtendedPropertiesCronoView
-	Inherits DialectCronoView
+	Inherits DialectSydadexView
 	Implements MetadataDatabaseCronoView
 
 	Public Const ViewName As String = "crono.table_extended_properties"
@@ -534,7 +534,7 @@ left join crono$table_constraints unique_constraint using fk(unique_database_nam
 End Class
    <Name("crono$databases")>
    Public Class DatabasesCronoView
-       Inherits DialectCronoView
+       Inherits DialectSydadexView
        Implements MetadataDatabaseCronoView
        Implements StableCronoView
 

@@ -5,7 +5,7 @@ Imports Sydadex.Sql
 ''' </summary>
 <Name("crono$default_constraints")>
 Public Class DefaultConstraintsCronoView
-  Inherits DialectCronoView
+  Inherits DialectSydadexView
   Implements MetadataDatabaseCronoView
 
   Public Const ViewName As String = "crono.default_constraints"

@@ -99,7 +99,7 @@ Public MustInherit Class DialectSydadexView
     ''' Aliases are taken from the first supported dialect whose SQL is not Nothing. Every dialect's
     ''' SQL should expose the same aliases in the same order.
     ''' </summary>
-    ReadOnly Property ColumnNames As IEnumerable(Of String)
+    ReadOnly Property ColumnNames As IEnumerable(Of String) Implements ISydadexView.ColumnNames
         Get
             For Each supportedDialect In Dialect.SupportedDialects
                 Dim sql = GetRenreVo(supportedDialect)

@@ -11,7 +11,7 @@ Public Class DwhGroup
     ''' A group has no separate display name, so both Name and FullName of the interface return the
     ''' group identifier.
     ''' </summary>
-    Public Property Name As String Implements IUserBase.Name, IUserBase.FullName
+    Public Property Name As String Implements IUserBase.Name
         Get
             Return _GroupId
         End Get
@@ -31,7 +31,7 @@ Public Class DwhGroup
     Public Property Parent As DwhGroup
 
     <Text.Json.Serialization.JsonIgnore>
-    Private Property Path As String Implements IUserGroup.Path
+    Private Property Path As String Implements IUserGroup.Path, IUserBase.Path
 
     <Text.Json.Serialization.JsonIgnore>
     Private Property IUserGroup_Users As List(Of IUserBase) Implements IUserGroup.Users

@@ -3,7 +3,7 @@ Imports System.Text.Json
 Imports System.Text.Json.Serialization
 Imports Sydadex.Sql
 
-Public Class EngineContext
+Partial Public Class EngineContext
     Implements ISharedContext
 
     Property Environment As IEtlEnvironment Implements ISharedContext.Environment

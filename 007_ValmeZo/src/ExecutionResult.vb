@@ -13,7 +13,7 @@ Public Class ExecutionResult
 
         Me.Message = message
         Me.Exception = ex
-        Me.Style = Sql.MessageStyle.Error
+        Me.Style = Sydadex.Sql.MessageStyle.Error
     End Sub
 
     Public Sub New(ex As Exception)
@@ -21,7 +21,7 @@ Public Class ExecutionResult
         Me.Exception = ex
         ' A Nothing exception leaves Message as Nothing.
         Me.Message = ex?.Message
-        Me.Style = Sql.MessageStyle.Error
+        Me.Style = Sydadex.Sql.MessageStyle.Error
     End Sub
 
     Public Sub New(message As String, resultType As MessageStyle)
@@ -34,7 +34,7 @@ Public Class ExecutionResult
 
         Me.Message = isValidResult.Message
         Me.Exception = isValidResult.Exception
-        Me.Style = If(isValidResult.IsValid, Sql.MessageStyle.Information, Sql.MessageStyle.Error)
+        Me.Style = If(isValidResult.IsValid, Sydadex.Sql.MessageStyle.Information, Sydadex.Sql.MessageStyle.Error)
     End Sub
 
     ''' <summary>
@@ -42,7 +42,7 @@ Public Class ExecutionResult
     ''' </summary>
     Public Function IsCorrect() As Boolean
 
-        Return Me.Style = Sql.MessageStyle.Information
+        Return Me.Style = Sydadex.Sql.MessageStyle.Information
     End Function
 End Class
 

@@ -6,13 +6,13 @@ Public Class ExportQuery
     Implements ITableModel
 
     <NoSerialize>
-    Public Property Source As ExportSource Implements IExportQueryBase.Source
+    Public Property Source As ExportSource
 
     ''' <summary>
     ''' Name is stored on Query, so the getter returns Nothing and the setter does nothing while
     ''' Query is unset.
     ''' </summary>
-    Public Property Name As String Implements ITableModel.Name
+    Public Property Name As String Implements ITableModel.Name, IExportQueryBase.Name
         Get
             Return Query?.Name
         End Get

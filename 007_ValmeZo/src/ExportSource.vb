@@ -10,7 +10,7 @@ Public Class ExportSource
     ''' <summary>
     ''' Name is fixed to the upper-cased localized literal and cannot be set.
     ''' </summary>
-    Public ReadOnly Property Name As String Implements INamed.Name
+    Public ReadOnly Property Name As String Implements INamed.Name, IDataModel.Name
         Get
             Return ValmeZo.Language.Literals.Name.ToUpper
         End Get

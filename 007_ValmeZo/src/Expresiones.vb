@@ -3,14 +3,14 @@ Imports System.Collections.Specialized
 Imports Sydadex.Sql
 
 Partial Public Class Expresiones
-    Inherits ObservableCollection(Of CronoExpression)
+    Inherits ObservableCollection(Of SydadexExpression)
 
     ''' <summary>
     ''' Cached select-all entry. InsertItem, SetItem, RemoveItem, PrepareToRemove and
     ''' OnExpressionValueChanged keep it in step, so ContainsSelectAll never has to scan the
     ''' list.
     ''' </summary>
-    Private _SelectAllExpresion As CronoExpression
+    Private _SelectAllExpresion As SydadexExpression
     Private ReadOnly Predicate As Predicate
     ''' <summary>
     ''' While this is true, OnCollectionChanged raises nothing. EndUpdate clears it and raises a
@@ -33,30 +33,30 @@ Partial Public Class Expresiones
     End Sub
 
     ''' <summary>
-    ''' CronoExpression and PredicateBase instances are added as they are. Query objects are
+    ''' SydadexExpression and PredicateBase instances are added as they are. Query objects are
     ''' wrapped. ICronoConsulta is converted through the last creator class registered for
     ''' Query. Predicate expressions become predicates. Constants, select-all and null store
     ''' their value, not the expression itself.
     ''' </summary>
     Public Sub AddNewExpression(obj As Object)
         If EsExpresionBellaLin(obj) Then
-            MyBase.Add(CType(obj, CronoExpression))
+            MyBase.Add(CType(obj, SydadexExpression))
         ElseIf TypeOf obj Is Query Then
-            MyBase.Add(New CronoExpression(obj))
+            MyBase.Add(New SydadexExpression(obj))
         ElseIf TypeOf obj Is Sql.ICronoConsulta Then
-            Dim consulta As Object = Sql.ExtensionesDeType.TryCreateFrom(ExtensionesDeType.CreatorClasses(GetType(Query)).Last, obj)
-            MyBase.Add(New CronoExpression(consulta))
+            Dim consulta As Object = Sydadex.Sql.ExtensionesDeType.TryCreateFrom(ExtensionesDeType.CreatorClasses(GetType(Query)).Last, obj)
+            MyBase.Add(New SydadexExpression(consulta))
         ElseIf TypeOf obj Is Sql.IExpression Then
             Dim expresion = DirectCast(obj, Sql.IExpression)
             If expresion.IsPredicate Then
-                MyBase.Add(DirectCast(ValmeZo.Predicate.CreatePredicate(expresion), CronoExpression))
+                MyBase.Add(DirectCast(ValmeZo.Predicate.CreatePredicate(expresion), SydadexExpression))
             ElseIf expresion.IsConstant OrElse expresion.IsSelectAll OrElse expresion.IsNull Then
-                MyBase.Add(New CronoExpression(expresion.GetExpressionValue))
+                MyBase.Add(New SydadexExpression(expresion.GetExpressionValue))
             Else
-                MyBase.Add(New CronoExpression(CObj(expresion)))
+                MyBase.Add(New SydadexExpression(CObj(expresion)))
             End If
         Else
-            MyBase.Add(New CronoExpression(obj))
+            MyBase.Add(New SydadexExpression(obj))
         End If
     End Sub
 
@@ -77,7 +77,7 @@ Partial Public Class Expresiones
     End Sub
 
     Private Shared Function EsExpresionBellaLin(value As Object) As Boolean
-        Return TypeOf value Is CronoExpression OrElse TypeOf value Is PredicateBase
+        Return TypeOf value Is SydadexExpression OrElse TypeOf value Is PredicateBase
     End Function
 
     Public Function Valores() As IEnumerable(Of Object)
@@ -102,7 +102,7 @@ Partial Public Class Expresiones
 
     Private ReadOnly Property PredicateOperatorIsThat As Boolean
         Get
-            Return {Sql.OperatorType.AllThat, Sql.OperatorType.AnyThat}.Contains(Me.Predicate.Operator)
+            Return {Sydadex.Sql.OperatorType.AllThat, Sydadex.Sql.OperatorType.AnyThat}.Contains(Me.Predicate.Operator)
         End Get
     End Property
 
@@ -127,15 +127,15 @@ Partial Public Class Expresiones
                 ' Pads with empty expressions. With a minimum of 2 and one value, the value
                 ' stays and one empty expression is added.
                 Do While Me.Count < Me.Predicate.Operator.MinimoSubInstrucciones
-                    MyBase.Add(New CronoExpression)
+                    MyBase.Add(New SydadexExpression)
                 Loop
             End If
             If Not Me.Predicate.Operator.EsLista And Not Me.Predicate.Operator.EsEspecial Then
                 ' Between keeps only the lowest and highest value. The order is the
                 ' list-of-values position when the business item defines one, otherwise the
                 ' SQL text. Values not found in the list sort as -1, so they count as lowest.
-                If Me.Predicate.Operator = Sql.OperatorType.Between Then
-                    Dim Ordenadas As IEnumerable(Of CronoExpression)
+                If Me.Predicate.Operator = Sydadex.Sql.OperatorType.Between Then
+                    Dim Ordenadas As IEnumerable(Of SydadexExpression)
                     If Me.Predicate.BusinessItem?.LovOrderBy IsNot Nothing Then
                         Dim ListaDeValores = Me.Predicate.BusinessItem.TryListOfValues
                         Ordenadas = Me.OrderBy(Function(exp) Sql.CoreModule.Try(Function() ListaDeValores.IndexOf(exp.Value), -1)).ToList
@@ -179,7 +179,7 @@ Partial Public Class Expresiones
     Private Sub SetQueryExpression()
         Me.Clear()
         Dim consulta As New Query
-        MyBase.Add(New CronoExpression(CObj(consulta)))
+        MyBase.Add(New SydadexExpression(CObj(consulta)))
         Dim predicado As IQueryPredicate = Me.Predicate
         If predicado?.LeftPart IsNot Nothing Then
             consulta.Columns.AddColumna(predicado.LeftPart)
@@ -192,7 +192,7 @@ Partial Public Class Expresiones
         Next
     End Sub
 
-    Protected Overrides Sub InsertItem(i As Integer, p As CronoExpression)
+    Protected Overrides Sub InsertItem(i As Integer, p As SydadexExpression)
         PrepareToInsert(p)
         ' When the operator has a maximum and the list is already full, the entry at index 0
         ' is dropped and the new one goes in one slot earlier, so the count stays fixed. An
@@ -211,7 +211,7 @@ Partial Public Class Expresiones
                 MyBase.Remove(_SelectAllExpresion)
                 i -= 1
             End If
-            Sql.CoreModule.Try(Sub() MyBase.InsertItem(i, p))
+            Sydadex.Sql.CoreModule.Try(Sub() MyBase.InsertItem(i, p))
         End If
         If p.IsSelectAll Then
             _SelectAllExpresion = p
@@ -230,7 +230,7 @@ Partial Public Class Expresiones
         End If
     End Sub
 
-    Private Sub PrepareToInsert(exp As CronoExpression)
+    Private Sub PrepareToInsert(exp As SydadexExpression)
         Dim actualizador = TryCast(exp, IActualizador)
         If actualizador IsNot Nothing Then
             AddHandler actualizador.RequestUpdateEvent, AddressOf ActualizarPredicado
@@ -239,7 +239,7 @@ Partial Public Class Expresiones
         exp.ParentExpression = Me.Predicate
     End Sub
 
-    Private Sub PrepareToRemove(exp As CronoExpression)
+    Private Sub PrepareToRemove(exp As SydadexExpression)
         If exp Is _SelectAllExpresion Then
             _SelectAllExpresion = Nothing
         End If
@@ -249,7 +249,7 @@ Partial Public Class Expresiones
         End If
     End Sub
 
-    Protected Overrides Sub SetItem(index As Integer, item As CronoExpression)
+    Protected Overrides Sub SetItem(index As Integer, item As SydadexExpression)
         ' An index equal to Count has no previous item to detach.
         If index < Me.Count Then
             Dim anterior = Me(index)
@@ -269,10 +269,10 @@ Partial Public Class Expresiones
         MyBase.ClearItems()
     End Sub
 
-    Private Sub OnExpressionValueChanged(sender As CronoExpression)
+    Private Sub OnExpressionValueChanged(sender As SydadexExpression)
         ' Rescans when a value becomes select-all, or when the cached entry stops being
         ' select-all.
-        If sender.Value Is Sql.SelectAll.Value OrElse sender Is _SelectAllExpresion AndAlso sender.Value IsNot Sql.SelectAll.Value Then
+        If sender.Value Is Sydadex.Sql.SelectAll.Value OrElse sender Is _SelectAllExpresion AndAlso sender.Value IsNot Sydadex.Sql.SelectAll.Value Then
             FindSelectAll()
         End If
     End Sub

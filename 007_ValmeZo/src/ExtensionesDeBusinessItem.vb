@@ -114,6 +114,19 @@ Public Module ExtensionesDeBusinessItem
 
     End Function
 
+    ''' BIEN Devuelve verdadero si un bi puede mostra datos al desplegar si lista de valores
+    ''' Siempre es falso para carpetas y filros. Otros casos es verdadero si no se ha desavilitado
+    ''' lista de valores
+    <Extension> Public Function HasListOfValue(objeto As ICommonBusinessItem) As Boolean
+        ' Unlike HasListOfValues, this does not require a dimension. `Or` evaluates both checks,
+        ' and LovEnabled Nothing counts as enabled.
+        If objeto.EsCarpeta Or objeto.EsFiltro Then
+            Return False
+        Else
+            Return objeto.LovEnabled.IsNull OrElse objeto.LovEnabled
+        End If
+    End Function
+
     <Extension> Function TryHierarchicalListOfValues(objeto As ICommonBusinessItem) As List(Of Object)
         ' Any exception, as well as a Nothing item, produces an empty list, so a failed query
         ' looks the same as a dimension with no values.

@@ -39,7 +39,7 @@ Public Module ExtensionesDeDataPanel
                 End If
                 ' Expression items are yielded for every column, filtered or not; nothing here
                 ' removes duplicates, so an item used twice comes back twice.
-                For Each bi In col.CronoExpression.SubBusinessItems
+                For Each bi In col.SydadexExpression.SubBusinessItems
                     Yield bi
                 Next
             Next

@@ -960,7 +960,7 @@ Public Module ExtensionesDeDataSource
     If TypeOf ds IsNot DatasourceSqlServer Then Return Nothing
     Dim filter As String = Nothing
 
-    Return (From row In ds.GetMetadataRows(Sql.ExtensionesDeString.ToIdentifier("crono.LogTable"), filter) Select New LogTableInfo(row, ds)).SingleOrDefault
+    Return (From row In ds.GetMetadataRows(Sydadex.Sql.ExtensionesDeString.ToIdentifier("crono.LogTable"), filter) Select New LogTableInfo(row, ds)).SingleOrDefault
   End Function
 
 #End Region 'LogTable
@@ -972,7 +972,7 @@ Public Module ExtensionesDeDataSource
     Dim filter As String = Nothing
     ' TryCast yields Nothing for other sources, and that ends as a Nothing result. More than one
     ' row throws.
-    Dim row As DataRow = TryCast(ds, DatasourceSqlServer)?.GetMetadataRows(Sql.ExtensionesDeString.ToIdentifier("crono.UsersTable"), filter).SingleOrDefault
+    Dim row As DataRow = TryCast(ds, DatasourceSqlServer)?.GetMetadataRows(Sydadex.Sql.ExtensionesDeString.ToIdentifier("crono.UsersTable"), filter).SingleOrDefault
     If row Is Nothing Then Return Nothing
     Return New UsersTableInfo(row)
   End Function
@@ -980,7 +980,7 @@ Public Module ExtensionesDeDataSource
   <Extension()>
   Public Function GetUserGroupsTableInfo(ds As IDataSource) As UserGroupsTableInfo
     Dim filter As String = Nothing
-    Dim row As DataRow = TryCast(ds, DatasourceSqlServer)?.GetMetadataRows(Sql.ExtensionesDeString.ToIdentifier("crono.UserGroupsTable"), filter).SingleOrDefault
+    Dim row As DataRow = TryCast(ds, DatasourceSqlServer)?.GetMetadataRows(Sydadex.Sql.ExtensionesDeString.ToIdentifier("crono.UserGroupsTable"), filter).SingleOrDefault
     If row Is Nothing Then Return Nothing
     Return New UserGroupsTableInfo(row)
   End Function

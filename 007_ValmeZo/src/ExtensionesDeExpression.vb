@@ -45,7 +45,7 @@ Public Module ExtensionesDeExpression
     End Function
 
     <Runtime.CompilerServices.Extension>
-    Public Function DisplayFormat(exp As CronoExpression, engine As EngineContext) As String
+    Public Function DisplayFormat(exp As SydadexExpression, engine As EngineContext) As String
         ' A business item's format wins; otherwise the format follows the variable binding or the
         ' data type.
         If exp.BusinessItem IsNot Nothing Then Return exp.BusinessItem.DisplayFormat(engine)

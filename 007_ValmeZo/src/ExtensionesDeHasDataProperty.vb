@@ -53,8 +53,8 @@ Public Module ExtensionesDeHasDataProperty
 
     Private Function ReadTable(rows As List(Of IHasDataProperty), index As Int32, tables() As DataTable, context As TranspileContext, ByRef count As Int32, ByRef totalRows As Int32, ByRef lastTime As Date) As Boolean
         Dim discardNonSchemaTables As Boolean = False
-        ' Every child must be a DataTableSydadexView.
-        Dim table = DirectCast(rows(index), DataTableSydadexView).Table(context)
+        ' Every child must be a DataTableCronoView.
+        Dim table = DirectCast(rows(index), DataTableCronoView).Table(context)
         tables(index) = table
         ' These counters are shared by parallel iterations, so they are changed with Interlocked.
         Dim iteration = Threading.Interlocked.Increment(count) : Dim r = Threading.Interlocked.Add(totalRows, table.DataRows.Count)

@@ -4,23 +4,6 @@ Imports Sydadex.Sql
 Public Module ExtensionesDeObject
 
   <Extension>
-  Public Function OrDefault(Of T)(ByVal value As Object, ByVal [Default] As T) As T
-    ' A non-null value is converted to T, so a value that cannot be converted throws instead of
-    ' giving the default.
-    Return If(value Is Nothing, [Default], CType(value, T))
-  End Function
-
-  <Extension>
-  Public Function IsNull(obj As Object) As Boolean
-    Return obj Is Nothing
-  End Function
-
-  <Extension>
-  Public Function Assembly(obj As Object) As System.Reflection.Assembly
-    Return If(obj Is Nothing, Nothing, System.Reflection.Assembly.GetAssembly(obj.GetType))
-  End Function
-
-  <Extension>
   Public Function IsEqual(v1 As Object, v2 As Object) As Boolean
     If v1 Is Nothing And v2 Is Nothing Then Return True
     If v1 Is Nothing Or v2 Is Nothing Then Return False
@@ -73,11 +56,6 @@ Public Module ExtensionesDeObject
 #Region "Colecciones"
 
   <Extension>
-  Public Function Repeat(Of T)(ByVal obj As T, ByVal times As Integer) As IEnumerable(Of T)
-    Return Enumerable.Repeat(obj, times)
-  End Function
-
-  <Extension>
   Public Function [In](Of T)(ByVal item As T, ByVal list As IEnumerable(Of T)) As Boolean
     Return list.Contains(item)
   End Function
@@ -88,22 +66,12 @@ Public Module ExtensionesDeObject
   End Function
 
   <Extension>
-  Public Function GetOnce(Of T)(instance As T, action As Func(Of Object), <CallerMemberName> Optional name As String = Nothing) As Object
-    Return InstanceMemorizer(Of T).GetOnce(instance, action, name)
-  End Function
-
-  <Extension>
   Public Function TryGetOnce(Of T)(instance As T, action As Func(Of Object), <CallerMemberName> Optional name As String = Nothing) As Object
     Return InstanceMemorizer(Of T).TryGetOnce(instance, action, name)
   End Function
 
 #End Region
 
-
-  <Extension>
-  Public Function JsonSerialize(Of T)(ByVal obj As T) As String
-    Return JsonConverter.JsonSerialize(obj)
-  End Function
 
   <Extension>
   Public Function SmartDeserialize(Of T)(serialized As String) As T

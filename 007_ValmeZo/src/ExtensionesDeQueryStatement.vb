@@ -5,12 +5,12 @@ Imports System.Text.Json.Nodes
 Partial Public Module ExtensionesDeQueryStatement
 
     ''' <summary>
-    ''' Wraps the statement in a StatisticsCronoView and runs the resulting RenreVo against the
+    ''' Wraps the statement in a StatisticsSydadexView and runs the resulting RenreVo against the
     ''' same engine.
     ''' </summary>
     <Extension> Public Function Statistics(query As IStatement, engine As EngineContext) As DataTable
         VerifyIsQueryStatement(query)
-        Dim view = New StatisticsCronoView
+        Dim view = New StatisticsSydadexView
         view.Query = CType(query, IQueryStatement)
         Dim context = New TranspileContext With {.EngineContext = engine}
         Return view.RenreVo(context).ExecuteQuery(engine)
@@ -31,10 +31,10 @@ Partial Public Module ExtensionesDeQueryStatement
     <Extension> Public Function SelectStatisticsSql(query As IStatement) As String
         VerifyIsQueryStatement(query)
         Dim sb = New Text.StringBuilder
-        Dim name = GetAttribute(Of NameAttribute)(GetType(StatisticsCronoView)).Name
+        Dim name = GetAttribute(Of NameAttribute)(GetType(StatisticsSydadexView)).Name
         sb.Append($"{name.ToIdentifier.SelectAllSql(Nothing)}(")
         sb.AppendLine
-        sb.AppendLine(Tabulado($"{NameOf(StatisticsCronoView.Query)} = ("))
+        sb.AppendLine(Tabulado($"{NameOf(StatisticsSydadexView.Query)} = ("))
         sb.AppendLine(Tabulado(query.RenreVo.Tabulado))
         sb.AppendLine(Tabulado(")"))
         sb.AppendLine(")")

@@ -135,10 +135,4 @@ Public Module ExtensionesParaTranspilar
         stm.SaveVirtualStatement(req)
     End Sub
 
-    <Runtime.CompilerServices.Extension()>
-    Public Function Logger(context As TranspileContext) As Logger
-        ' This is Nothing when the context has no engine.
-        Return context.EngineContext?.Logger
-    End Function
-
 End Module

@@ -133,12 +133,12 @@ Partial Public MustInherit Class FileLocation
     Public Function TryReadHeaderProperty(Of T)(name As String) As T
         ' Any failure while reading or converting the property also gives the type's default.
         If Not Me.Exists Then Return Nothing
-        Return Sql.CoreModule.[Try](Of T)(Function() Me.ReadHeaderProperty(Of T)(name), Nothing)
+        Return Sydadex.Sql.CoreModule.[Try](Of T)(Function() Me.ReadHeaderProperty(Of T)(name), Nothing)
     End Function
 
     Public Function ReadHeaderProperty(Of T)(name As String) As T
         ' A header that cannot be parsed counts as no header, and the type's default is returned.
-        Dim dic As Sql.ExpressionDictionary = Sql.CoreModule.[Try](Of Sql.ExpressionDictionary)(Function() SydadexHeader(), Nothing)
+        Dim dic As Sql.ExpressionDictionary = Sydadex.Sql.CoreModule.[Try](Of Sql.ExpressionDictionary)(Function() SydadexHeader(), Nothing)
         If dic Is Nothing Then Return Nothing
         Dim l = CType(ParentDirectory.Localizator, Sql.GenericPathString)
         Return dic.GetItem(Of T)(name, l)
@@ -235,7 +235,7 @@ Partial Public MustInherit Class FileLocation
     End Function
 
     Public Function TrySydadexDeserialize(Of T)() As T
-        Return Sql.CoreModule.[Try](Of T)(Function() Me.SydadexDeserialize(Of T)(), Nothing)
+        Return Sydadex.Sql.CoreModule.[Try](Of T)(Function() Me.SydadexDeserialize(Of T)(), Nothing)
     End Function
 
 

@@ -11,7 +11,7 @@ Imports Sydadex.Sql
 ''' </summary>
 <Name("Sydadex$file_stores")>
 Friend Class FileStoresSydadexView
-    Inherits DataTableSydadexView
+    Inherits DataTableCronoView
     Implements MetadataProjectSydadexView, StableSydadexView
 
 

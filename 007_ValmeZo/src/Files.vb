@@ -63,7 +63,7 @@ Public MustInherit Class Files
 
     Public Shared ReadOnly Property Path As IO.FileInfo
         Get
-            Return Sql.Directories.PathFile
+            Return Sydadex.Sql.Directories.PathFile
         End Get
     End Property
 
@@ -104,7 +104,7 @@ Public MustInherit Class Files
 
     Public Shared ReadOnly Property GithubUsers As IO.FileInfo
         Get
-            Return Sql.Directories.MainMachineDirectory.Combine("github_users.txt")
+            Return Sydadex.Sql.Directories.MainMachineDirectory.Combine("github_users.txt")
         End Get
     End Property
 
@@ -119,7 +119,7 @@ Public MustInherit Class Files
         Get
             ' The per-user install location is tried first. Otherwise Code.exe is looked for
             ' beside code.cmd found on the path.
-            Dim response As IO.FileInfo = Sql.Directories.LocalAppDataDirectory.Combine("Programs\Microsoft VS Code\code.exe")
+            Dim response As IO.FileInfo = Sydadex.Sql.Directories.LocalAppDataDirectory.Combine("Programs\Microsoft VS Code\code.exe")
             If Not response.Exists Then
                 Dim cmd = FindExecutable("code.cmd")
                 If cmd.Exists Then
@@ -247,7 +247,7 @@ Public MustInherit Class Files
         If files.Count() <= 1 Then
             Return files.SingleOrDefault
         Else
-            Dim order = Sql.Directories.DefaultDirectories.Select(Function(d) d.FullName.ToLower()).ToList()
+            Dim order = Sydadex.Sql.Directories.DefaultDirectories.Select(Function(d) d.FullName.ToLower()).ToList()
             Return files.OrderBy(Function(f) order.IndexOf(f.Directory.FullName.ToLower())).FirstOrDefault.
                 IfIsNull(files.First)
         End If
@@ -258,7 +258,7 @@ Public MustInherit Class Files
         ' An invalid pattern gives an empty list rather than an error.
         If pattern.IsValidFilenamePattern Then
 
-            For Each pathDir In Sql.Directories.DefaultDirectories
+            For Each pathDir In Sydadex.Sql.Directories.DefaultDirectories
                 response.AddRange(pathDir.FindFilesTopDirectory(pattern))
             Next
         End If
@@ -295,7 +295,7 @@ Public MustInherit Class Files
         Get
             ' Uses the same file name as CliConfiguration under the common application data
             ' folder. Gives Nothing when that folder is unknown.
-            Return Sql.Directories.CommonApplicationData?.CombineDirectory("Sydadex").CombineDirectory("sydadex-bot-cli").Combine(CliConfiguration.Name)
+            Return Sydadex.Sql.Directories.CommonApplicationData?.CombineDirectory("Sydadex").CombineDirectory("sydadex-bot-cli").Combine(CliConfiguration.Name)
 
         End Get
     End Property

@@ -2,7 +2,7 @@ Imports Sydadex.Sql
 
 <Name("Sydadex$Files")>
 Public Class FilesSydadexView
-    Inherits DataTableSydadexView
+    Inherits DataTableCronoView
     Implements EtlSydadexView
 
     Public Const ViewName = "sydadex.files"
@@ -57,7 +57,7 @@ Public Class FilesSydadexView
 
     End Property
 
-    Public Overrides Function Table(context As TranspileContext) As DataTable Implements EtlSydadexView.Table
+    Public Overrides Function Table(context As TranspileContext) As DataTable
 
         Dim directory = Me.Location.ToDirectoryLocation(context.EngineContext)
 

@@ -6,11 +6,11 @@ Public Class FinalFilter
 
     Property Name As String Implements IFinalFilter.Name
 
-    Private _Expression As CronoExpression
+    Private _Expression As SydadexExpression
 
     ''' <summary>
     ''' The expression can be set only once, and a second assignment throws NotExpectedException.
-    ''' Any other IExpression is wrapped in a CronoExpression first.
+    ''' Any other IExpression is wrapped in a SydadexExpression first.
     ''' </summary>
     Private Property IFinalFilter_Expression As IExpression Implements IFinalFilter.Expression
         Get
@@ -20,14 +20,14 @@ Public Class FinalFilter
             If _Expression IsNot Nothing Then
                 Throw New NotExpectedException
             End If
-            If Not TypeOf value Is CronoExpression Then
-                value = New CronoExpression(value)
+            If Not TypeOf value Is SydadexExpression Then
+                value = New SydadexExpression(value)
             End If
-            _Expression = DirectCast(value, CronoExpression)
+            _Expression = DirectCast(value, SydadexExpression)
         End Set
     End Property
 
-    Public ReadOnly Property Expression As CronoExpression
+    Public ReadOnly Property Expression As SydadexExpression
         Get
             Return _Expression
         End Get
@@ -43,8 +43,8 @@ Public Class FinalFilter
     End Sub
 
     Public Sub New(exp As IExpression)
-        If Not TypeOf exp Is CronoExpression Then
-            exp = New CronoExpression(exp)
+        If Not TypeOf exp Is SydadexExpression Then
+            exp = New SydadexExpression(exp)
         End If
         IFinalFilter_Expression = exp
     End Sub

@@ -40,7 +40,7 @@ Public Class FunctionsCronoView
 
 		' Hidden, obsolete and unnamed functions are excluded. Rows sort by category, then by
 		' name.
-		Dim fnTypes = Sql.Language.AllFunctionNameTypes _
+		Dim fnTypes = Sydadex.Sql.Language.AllFunctionNameTypes _
 			.Where(Function(fn) Not fn.Implements(Of Sql.HiddenFeature) And Not fn.HasAttribute(Of ObsoleteAttribute) And fn.GetDescription IsNot Nothing) _
 			.Select(Function(fn) fn) _
 			.OrderBy(Function(fn) Sql.Language.GetFunctionCategory(fn.GetDescription).ToString) _
@@ -54,7 +54,7 @@ Public Class FunctionsCronoView
 			' Synonyms are joined with " | " and lowercased. Functions without the attribute get
 			' null.
 			Dim synonyms = fn.GetAttribute(Of SynonymsAttribute)?.Synonyms.Join(" | ").ToLower
-			Dim category = Sql.Language.GetFunctionCategory(fnName).ToString
+			Dim category = Sydadex.Sql.Language.GetFunctionCategory(fnName).ToString
 			Dim description = docs.Section(category)?.Item(fnName)
 
 			tbl.Rows.Add(fnName, category, synonyms, description)

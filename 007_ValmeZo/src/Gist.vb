@@ -51,9 +51,9 @@ Public Class Gist
 	Public Shared Function UncodeGistCode(code As String) As String
 
 		' URL Segura para uso en URL's
-		If code.Length < 32 Then code = Sql.ExtensionesDeString.Base64ToHex(code)
+		If code.Length < 32 Then code = Sydadex.Sql.ExtensionesDeString.Base64ToHex(code)
 
-		If Sql.ExtensionesDeString.IsHexNumber(code) AndAlso code.Length = 32 Then
+		If Sydadex.Sql.ExtensionesDeString.IsHexNumber(code) AndAlso code.Length = 32 Then
 			Return code
 		Else
 			Throw New Sql.SydadexException(Language.Literals.TheCodeDoesNotHaveTheExpectedFormat)
@@ -65,12 +65,12 @@ Public Class Gist
 	''' Reverses the Base64 step in UncodeGistCode.
 	''' </summary>
 	Public Function IdBase64() As String
-		Return Sql.ExtensionesDeString.HexToBase64(Id)
+		Return Sydadex.Sql.ExtensionesDeString.HexToBase64(Id)
 	End Function
 
 	Public ReadOnly Property IsValid() As Boolean
 		Get
-			Return Not Sql.ExtensionesDeString.IsNullOrEmpty(Id)
+			Return Not Sydadex.Sql.ExtensionesDeString.IsNullOrEmpty(Id)
 		End Get
 	End Property
 

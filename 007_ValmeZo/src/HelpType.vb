@@ -5,4 +5,9 @@ Public Enum HelpType
     [Function]
     SydadexView
     Action
+    ''' <summary>
+    ''' Older names of the first two: crono functions and crono$ views.
+    ''' </summary>
+    CronoFunction = [Function]
+    CronoView = SydadexView
 End Enum

@@ -38,7 +38,7 @@ Public Class HierarchicalCsvSydadexView
 
     Public Property ParentIdColumnName As String
 
-    Public Overrides Function [Table](context As TranspileContext) As DataTable Implements EtlSydadexView.Table
+    Public Overrides Function [Table](context As TranspileContext) As DataTable
         ' Unlike CsvSydadexView, the text is not trimmed line by line before parsing.
         Dim csvText = CSV(context.EngineContext)
         Dim res = GetTableBuilder(csvText).Table

@@ -2,7 +2,7 @@ Imports Sydadex.Sql
 
 <Name("Sydadex$html_table")>
 Public Class HtmlTableSydadexView
-    Inherits DataTableSydadexView
+    Inherits DataTableCronoView
     Implements EtlSydadexView
 
     Public Const ViewName = "sydadex.html_table"
@@ -19,13 +19,13 @@ Public Class HtmlTableSydadexView
     <Index(1)>
     Public Property Index As Integer
 
-    Public Overrides ReadOnly Property EmptyTable As DataTable Implements EtlSydadexView.EmptyTable
+    Public Overrides ReadOnly Property EmptyTable As DataTable
         Get
             Return Nothing
         End Get
     End Property
 
-    Public Overrides Function Table(context As TranspileContext) As DataTable Implements EtlSydadexView.Table
+    Public Overrides Function Table(context As TranspileContext) As DataTable
         Dim xdoc = Me.Location.ToFileLocation(context.EngineContext).ReadAllText.ToXDocument
 
         Return GetDataTable(xdoc, Me.Index)

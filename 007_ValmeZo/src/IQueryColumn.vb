@@ -3,7 +3,7 @@ Imports Sydadex.Sql
 ''' <summary>
 ''' Represents a column of the definition of a panel query. It always has one expression to define its value
 ''' </summary>
-<SDL("QUERY COLUMN", Sql.SerializationModes.Detailed)>
+<SDL("QUERY COLUMN", Sydadex.Sql.SerializationModes.Detailed)>
 <DontSerializeDefaultProperties>
 Public Interface IQueryColumn
     Property IsKey As Boolean
@@ -24,7 +24,7 @@ Public Interface IQueryColumn
     ''' <summary>
     ''' Contains the predicates of the filter that mut be passed directly to the database
     ''' </summary>
-    <DefaultValue(Sql.FilterType.None), DontSerializeDefaultValue>
+    <DefaultValue(Sydadex.Sql.FilterType.None), DontSerializeDefaultValue>
     Property FilterType As Sql.FilterType
 
     <DontSerializeEmpty>

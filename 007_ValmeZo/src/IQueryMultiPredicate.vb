@@ -1,7 +1,7 @@
 Imports Sydadex.Sql
 
-<SDL("QUERY MULTIPREDICATE", Sql.SerializationModes.Detailed)>
-<SerializationPriority(Sql.SerializationPriorities.Highest)>
+<SDL("QUERY MULTIPREDICATE", Sydadex.Sql.SerializationModes.Detailed)>
+<SerializationPriority(Sydadex.Sql.SerializationPriorities.Highest)>
 Public Interface IQueryMultiPredicate
     Inherits IQueryPredicateBase
     Property UnionType As Sql.TiposUnionFiltros 'And/OR

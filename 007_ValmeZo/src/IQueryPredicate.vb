@@ -3,8 +3,8 @@ Imports Sydadex.Sql
 ''' <summary>
 ''' Detailed mode with Highest priority, the same as IQueryMultiPredicate.
 ''' </summary>
-<SDL("QUERY PREDICATE", Sql.SerializationModes.Detailed)>
-<SerializationPriority(Sql.SerializationPriorities.Highest)>
+<SDL("QUERY PREDICATE", Sydadex.Sql.SerializationModes.Detailed)>
+<SerializationPriority(Sydadex.Sql.SerializationPriorities.Highest)>
 Public Interface IQueryPredicate
     Inherits IQueryPredicateBase
 

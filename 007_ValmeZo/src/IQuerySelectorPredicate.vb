@@ -4,7 +4,7 @@ Imports Sydadex.Sql
 ''' Has no SerializationPriority, unlike the other predicates, and Options may hold any predicate
 ''' kind.
 ''' </summary>
-<SDL("QUERY SELECTOR PREDICATE", Sql.SerializationModes.Detailed)>
+<SDL("QUERY SELECTOR PREDICATE", Sydadex.Sql.SerializationModes.Detailed)>
 Public Interface IQuerySelectorPredicate
     Inherits IQueryPredicateBase
 

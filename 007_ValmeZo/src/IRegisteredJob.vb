@@ -3,7 +3,7 @@ Imports Sydadex.Sql
 ''' <summary>
 ''' Serialized in Detailed mode under "REGISTERED FILE", which differs from the interface name.
 ''' </summary>
-<SDL("REGISTERED FILE", Sql.SerializationModes.Detailed)>
+<SDL("REGISTERED FILE", Sydadex.Sql.SerializationModes.Detailed)>
 Public Interface IRegisteredJob
 
     Property Name As String

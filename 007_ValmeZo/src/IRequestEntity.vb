@@ -3,7 +3,7 @@
 ''' </summary>
 <Sql.TableNameAttribute(GetType(LogDatabase), "Requests")>
 Public Interface IRequestEntity
-    <Sql.PrimaryKey(Sql.PkType.IdentityIdentifier, 0)>
+    <Sql.PrimaryKey(Sydadex.Sql.PkType.IdentityIdentifier, 0)>
     Property IdRequest As Long
     Property Host As String
     Property Path As String

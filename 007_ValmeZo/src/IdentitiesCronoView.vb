@@ -6,7 +6,7 @@ Imports Sydadex.Sql
 ''' </summary>
 <Name("crono$identities")>
 Public Class IdentitiesCronoView
-  Inherits DialectCronoView
+  Inherits DialectSydadexView
   Implements MetadataDatabaseCronoView
 
   Public Const ViewName As String = "crono.identities"

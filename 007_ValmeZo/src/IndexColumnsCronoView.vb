@@ -6,7 +6,7 @@ Imports Sydadex.Sql
 ''' </summary>
 <Name("crono$index_columns")>
 Public Class IndexColumnsCronoView
-  Inherits DialectCronoView
+  Inherits DialectSydadexView
   Implements MetadataDatabaseCronoView
   Implements StableCronoView
 

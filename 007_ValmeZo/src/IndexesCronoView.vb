@@ -5,7 +5,7 @@ Imports Sydadex.Sql
 ''' </summary>
 <Name("crono$indexes")>
 Public Class IndexesCronoView
-  Inherits DialectCronoView
+  Inherits DialectSydadexView
   Implements MetadataDatabaseCronoView
   Implements StableCronoView
 

@@ -18,7 +18,7 @@ Public Class JoinModel: Implements IJoinModel
         ParentName = join.TableAlias2
         UsingColumnsTable = join.UsingColumnsTable1
         ' Only a left join makes the foreign key columns nullable.
-        IsNullable =join.JoinType = Sql.JoinType.left
+        IsNullable =join.JoinType = Sydadex.Sql.JoinType.left
     End Sub
 
 End Class

@@ -16,7 +16,7 @@ Imports Sydadex.Sql
 ''' <param name="Columns">Expresiones JSONPath separadas por <c>;</c> que especifican qué columnas extraer de la respuesta JSON. El JSONPath de cada expresión debe ser relativo al valor indicado en <paramref name="Path"/>. Si se omite, se incluyen todas las columnas.</param>
 <Name("Crono$Json")>
 Public Class JsonCronoView
-    Inherits DataTableWithDataPropertyCronoView
+    Inherits DataTableWithDataPropertySydadexView
     Implements EtlCronoView
 
     Public Const ViewName = "crono.json"
@@ -58,7 +58,7 @@ Public Class JsonCronoView
         SourceRow = row
     End Sub
 
-    Public Property Location As String Implements EtlCronoView.Location
+    Public Property Location As String
 
     Public Property IsNDJSON As Boolean = False
 

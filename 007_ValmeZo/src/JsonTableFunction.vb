@@ -31,6 +31,8 @@ Public Class JsonTableFunction
     Public Property Columns As String
 
     Public Property Data As IQueryStatement Implements IHasDataProperty.Data
+    Public Property ParallelExecution As Boolean = False Implements IHasDataProperty.ParallelExecution
+    Public Property MaxDegreeOfParallelism As Integer = 10 Implements IHasDataProperty.MaxDegreeOfParallelism
 
     ''' <summary> Una cadena que se agrega como valor a cada fila de la función de tabla </summary>
     Public Property RowCode As String
@@ -165,7 +167,7 @@ Public Class JsonTableFunction
         Next
     End Function
 
-    Public Function EmptyTable() As DataTable Implements ITableFunction.EmptyTable
+    Public Function EmptyTable() As DataTable
         Dim result As New DataTable
         ' Columns must be set here. Names come from JsonPath.GetColumnName, and RowCode is always
         ' added.

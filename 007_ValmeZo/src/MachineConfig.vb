@@ -6,9 +6,9 @@ Imports ValmeZo.Language
 Public Class MachineConfig
     Implements IYamlConfig
 
-    Public Property UseMachineConfiguration As Boolean Implements IYamlConfig.UseMachineConfiguration
+    Public Property UseMachineConfiguration As Boolean
 
-    Public Property ConfigurationDirectory As IO.DirectoryInfo Implements IYamlConfig.ConfigurationDirectory
+    Public Property ConfigurationDirectory As IO.DirectoryInfo
 
     ReadOnly File As IO.FileInfo
 
@@ -23,7 +23,7 @@ Public Class MachineConfig
         ConfigurationDirectory = dict.GetValue("ConfigurationDirectory", CType(Nothing, IO.DirectoryInfo))
     End Sub
 
-    Public Sub Save() Implements IYamlConfig.Save
+    Public Sub Save()
         ' Only these two keys are written. Config is reloaded after the write so it reads the
         ' saved values.
         Dim dict = New YamlDictionary(File)

@@ -9,6 +9,8 @@ Public Class MaterializeApiAction
     Implements IHasDataProperty
 
     Public Property Data As Sql.IQueryStatement
+    Public Property ParallelExecution As Boolean = False Implements IHasDataProperty.ParallelExecution
+    Public Property MaxDegreeOfParallelism As Integer = 10 Implements IHasDataProperty.MaxDegreeOfParallelism
     Public Property ServiceLocation As String
     Public Property TargetLocation As IDirectoryLocation
     Public Property Path As String

@@ -5,7 +5,7 @@ Imports Sydadex.Sql
 
 'DB///////////////////////////////////////////////////////////////////////////
 <Name("Sydadex$model_columns")>
-Public Class ModelColumnsSydadexView : Inherits ProjectCodeSydadexView : Implements StableSydadexView
+Public Class ModelColumnsSydadexView : Inherits ProjectCodeCronoView : Implements StableSydadexView
 
   Public Sub New()
   End Sub

@@ -4,7 +4,7 @@ Imports Sydadex.Sql
 
 <[Name]("Sydadex$model_keys")> _
 Public Class ModelKeysSydadexView
-    Inherits ProjectCodeSydadexView
+    Inherits ProjectCodeCronoView
     Implements StableSydadexView
 
     Public Const PrimaryKeyType As String = "PRIMARY KEY"

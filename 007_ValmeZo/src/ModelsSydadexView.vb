@@ -5,7 +5,7 @@ Imports Sydadex.Sql
 
 <[Name]("Sydadex$models")> _
 Public Class ModelsSydadexView
-    Inherits ProjectCodeSydadexView
+    Inherits ProjectCodeCronoView
     Implements StableSydadexView
 
     Public Const ViewName As String = "sydadex.models"

@@ -12,7 +12,7 @@
 ''' tratarlo con funciones en cada lenguaje o plataforma, y sin sorpresas, ya que convierte el color en un identificador que entienden tanto
 ''' .NET, como iOS, como JavaScript, etc...
 ''' </summary>
-<Sql.SDL("COLOR", Sql.SerializationModes.NameOnly)>
+<Sql.SDL("COLOR", Sydadex.Sql.SerializationModes.NameOnly)>
 Public Class NamedColor
     ''' <summary>
     ''' Identifica a un color de tal forma que tanto .Net como cualquier otra plataforma web pueda interpretar el valor y convertirlo a color.

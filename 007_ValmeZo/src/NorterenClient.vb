@@ -95,7 +95,7 @@ Public Class NorterenClient
             Dim cli As New NorterenClient
             Dim r = cli.InternalValidateProjectToken(token)
 
-            Return New ExecutionResult(r, Sql.MessageStyle.Success)
+            Return New ExecutionResult(r, Sydadex.Sql.MessageStyle.Success)
         Catch ex As Exception
             Return New ExecutionResult(ex)
         End Try

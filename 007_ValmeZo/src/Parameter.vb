@@ -4,7 +4,7 @@ Imports Sydadex.Sql
 ''' <summary>
 ''' Report parameter. Setting its LOV object can also set its data type.
 ''' </summary>
-<SDL("PARAMETER", Sql.SerializationModes.Catalog)>
+<SDL("PARAMETER", Sydadex.Sql.SerializationModes.Catalog)>
 Public Class Parameter
     Inherits NotifyPropertyChanged
 

@@ -36,7 +36,7 @@ Public Class PathString
 
     Public Function GetMimeType() As Sql.MimeType
         ' "text/javascript" is mapped before the description lookup.
-        If MimeType = "text/javascript" Then Return Sql.MimeType.JS
+        If MimeType = "text/javascript" Then Return Sydadex.Sql.MimeType.JS
         For Each mime In GetEnumValues(Of Sql.MimeType)()
             If mime.DescriptionAttribute = MimeType Then Return mime
         Next

@@ -6,7 +6,7 @@ Imports Sydadex.Sql
 Public Class Predicados
     Inherits PredicateCollection
 
-    Public Sub New(x As CronoExpression)
+    Public Sub New(x As SydadexExpression)
         MyBase.New(x)
     End Sub
 
@@ -182,7 +182,7 @@ Public Class MultiPredicate
 
         ' The column expression is the first pattern argument and the formatted value is the
         ' second.
-        Dim cronoS As String = op.ApplyPatternTo({col.CronoExpression.RenreVoWithGuids, ObjectToSqlFormat(value)})
+        Dim cronoS As String = op.ApplyPatternTo({col.SydadexExpression.RenreVoWithGuids, ObjectToSqlFormat(value)})
         Return Predicate.CreatePredicate(cronoS.ToExpression(Catalog))
     End Function
 

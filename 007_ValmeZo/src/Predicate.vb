@@ -140,7 +140,7 @@ Public Class Predicate
         ' Measures start as "= 0" so they always have a comparable value.
         If obj.Definition.IsMeasure(FindEngineContext()) Then
             [Operator] = OperatorType.Equal
-            Me.Expresiones.AddNewExpression(New CronoExpression(0R))
+            Me.Expresiones.AddNewExpression(New SydadexExpression(0R))
         End If
     End Sub
 
@@ -229,9 +229,9 @@ Public Class Predicate
 
     Public Sub AddDefaultExpression()
         If EsPredicadoDeIndicador() Then
-            Me.Expresiones.AddNewExpression(New CronoExpression(0R))
+            Me.Expresiones.AddNewExpression(New SydadexExpression(0R))
         Else
-            Me.Expresiones.AddNewExpression(New CronoExpression(Sydadex.Sql.SelectAll.Value))
+            Me.Expresiones.AddNewExpression(New SydadexExpression(Sydadex.Sql.SelectAll.Value))
         End If
     End Sub
 
@@ -432,7 +432,7 @@ Public Class Predicate
     ''' </summary>
     Private Iterator Function ValoresEnSql() As IEnumerable(Of String)
         If Me.Expresiones IsNot Nothing Then
-            For Each exp As CronoExpression In Me.Expresiones
+            For Each exp As SydadexExpression In Me.Expresiones
                 Yield exp.RenreVo
             Next
         End If

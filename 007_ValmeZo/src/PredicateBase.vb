@@ -131,7 +131,7 @@ Public MustInherit Class PredicateBase
             Return TypeOf ParentExpression IsNot PredicateBase OrElse TypeOf ParentExpression Is MultiPredicate AndAlso TryCast(ParentExpression.Cast(Of MultiPredicate).ParentExpression, PredicateBase) Is Nothing
         End Get
     End Property
-    Public Event RequestUpdateEvent As EventHandler Implements IActualizador.SolicitudActualizarEvent
+    Public Event RequestUpdateEvent As EventHandler Implements IActualizador.RequestUpdateEvent
     ''' <summary>
     ''' While between BeginUpdate and EndUpdate, requests are only remembered, so a batch of changes
     ''' triggers one refresh.

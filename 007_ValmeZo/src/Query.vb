@@ -23,7 +23,7 @@ Public Class Query
         End Get
     End Property
 
-    Public Property ParameterDependent As IParameterDependent
+    Public Property ParameterDependent As IParameterDependent Implements IExpressionParent.ParameterDependent
     Public Property Name As String
 
     Private _HideRowsWithoutData As Boolean
@@ -104,7 +104,7 @@ Public Class Query
     ''' <summary>
     ''' Este catalogo es una referencia al catalogo que utiliza el panel.
     ''' </summary>
-    Public Property Catalog As ICommonCatalog
+    Public Property Catalog As ICommonCatalog Implements IExpressionParent.Catalog
         Get
             ' The panel's catalog takes precedence over the one stored here.
             If Panel?.Catalogo IsNot Nothing Then
@@ -536,7 +536,7 @@ Public Class Query
     End Function
 
     Public Event RequestUpdateEvent As EventHandler _
-    Implements IActualizador.RequestUpdateEvent, IExpressionParent.RequestUpdateEvent
+    Implements IActualizador.RequestUpdateEvent
 
     Private Sub RaiseRequestUpdate(sender As Object, e As EventArgs) Handles _Predicates.RequestUpdateEvent, _Columns.RequestUpdateEvent
         ' While BeginUpdate is active, every request is dropped. EndUpdate raises a single one.

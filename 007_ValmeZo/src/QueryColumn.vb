@@ -303,7 +303,7 @@ Public Class QueryColumn
         Get
             ' When the query is bundled, columns unselected by grouping are not usable even if
             ' enabled and visible.
-            Return IsEnabled AndAlso Visible AndAlso ((Not Query.IsBundled) OrElse BundleType() <> Sql.BundleType.UnselectedByGrouping)
+            Return IsEnabled AndAlso Visible AndAlso ((Not Query.IsBundled) OrElse BundleType() <> Sydadex.Sql.BundleType.UnselectedByGrouping)
         End Get
     End Property
 
@@ -1074,15 +1074,15 @@ Public Class QueryColumn
             ' Calculated columns using OVER keep full dimension. Other calculated columns and
             ' measures aggregate with Sum, and remaining dimensions keep full dimension.
             If Expression.TranspileExpression.ToString.Contains("OVER") Then
-                Return New BundleColumn With {.BundleType = Sql.BundleType.FullDimension}
+                Return New BundleColumn With {.BundleType = Sydadex.Sql.BundleType.FullDimension}
             Else
-                Return New BundleColumn With {.BundleType = Sql.BundleType.AggregateWithoutExpansion, .AggregationFunction = Common.AggregationFunction.Sum}
+                Return New BundleColumn With {.BundleType = Sydadex.Sql.BundleType.AggregateWithoutExpansion, .AggregationFunction = Common.AggregationFunction.Sum}
             End If
         End If
         If IsMeasure Then
-            Return New BundleColumn With {.BundleType = Sql.BundleType.AggregateWithoutExpansion, .AggregationFunction = Common.AggregationFunction.Sum}
+            Return New BundleColumn With {.BundleType = Sydadex.Sql.BundleType.AggregateWithoutExpansion, .AggregationFunction = Common.AggregationFunction.Sum}
         End If
-        Return New BundleColumn With {.BundleType = Sql.BundleType.FullDimension}
+        Return New BundleColumn With {.BundleType = Sydadex.Sql.BundleType.FullDimension}
     End Function
 
     Public Function BundleType() As Sql.BundleType?
@@ -1095,7 +1095,7 @@ Public Class QueryColumn
     Public Sub SetBundleType(bundleType As Sql.BundleType, aggregation As AggregationFunction)
         ' BundleType.None clears the bundle. An existing bundle is changed in place rather
         ' than replaced.
-        If bundleType = Sql.BundleType.None Then
+        If bundleType = Sydadex.Sql.BundleType.None Then
             Bundle = Nothing
         ElseIf Bundle Is Nothing Then
             Bundle = New BundleColumn With {.BundleType = bundleType, .AggregationFunction = aggregation}
@@ -1105,7 +1105,7 @@ Public Class QueryColumn
         End If
         ' Columns unselected by grouping are hidden, and setting Visible raises
         ' VisibilityChanged.
-        Visible = bundleType <> Sql.BundleType.UnselectedByGrouping
+        Visible = bundleType <> Sydadex.Sql.BundleType.UnselectedByGrouping
         RaiseBundleChanged()
     End Sub
 

@@ -187,7 +187,7 @@ Partial Public Class ReportCatalog
         End Set
     End Property
 
-    Public Sub OnParametersUpdated(updatedParameters As IEnumerable(Of Parameter))
+    Public Sub OnParametersUpdated(updatedParameters As IEnumerable(Of Parameter)) Implements ICommonCatalog.OnParametersUpdated
     End Sub
 
     Public Function DocumentationItems() As IEnumerable(Of IDocumentableTreeItem) Implements IDocumentableTreeItem.DocumentationItems
@@ -215,4 +215,9 @@ Partial Public Class ReportCatalog
     Public Sub WriteDocumentation(text As String) Implements IDocumentable.WriteDocumentation
         WriteDocumentationFor(Me, Me, text)
     End Sub
+    Public Property LocalAuthenticationMode As SydadexAuthenticationMode Implements ICommonCatalog.LocalAuthenticationMode
+    Public Property ShowWarningMessage As Boolean Implements ICommonCatalog.ShowWarningMessage
+    Public Property WarningMessage As ApplicationMessageDefinition Implements ICommonCatalog.WarningMessage
+    Public Property User As AuthenticatedUser Implements ICommonCatalog.User
+    Public Property Views As IEnumerable(Of CatalogViewBase) Implements ICommonCatalog.Views
 End Class

@@ -6,4 +6,8 @@ Public Enum ScalarDataType
     Number
     [Boolean]
     [Date]
+    ''' <summary>
+    ''' Text is the String type.
+    ''' </summary>
+    Text = [String]
 End Enum

@@ -5,7 +5,7 @@ Imports Sydadex.Sql
 ''' </summary>
 <Name("Sydadex$server_properties")>
 Public Class ServerPropertiesSydadexView
-    Inherits DataTableSydadexView
+    Inherits DataTableCronoView
     Implements MetadataDatabaseSydadexView
 
     Public Const ViewName As String = "sydadex.server_properties"

@@ -4,4 +4,9 @@
 Public Enum SheetFilterMode
     [Global]
     NotGlobal
+    ''' <summary>
+    ''' A filter on all sheets is global; one on the selected sheets is not.
+    ''' </summary>
+    AllSheets = [Global]
+    SelectedSheets = NotGlobal
 End Enum

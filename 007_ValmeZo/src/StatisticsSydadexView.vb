@@ -25,7 +25,7 @@ Partial Public Class StatisticsSydadexView
     ''' <summary>
     ''' Query whose result columns are profiled; its ORDER BY is removed before use.
     ''' </summary>
-    Public Property Query As IQueryStatement Implements ISydadexView.Query
+    Public Property Query As IQueryStatement
 
 #End Region
 

@@ -2,11 +2,13 @@ Imports Sydadex.Sql
 
 <Sydadex.Sql.NameAttribute("Sydadex$HttpStatusCode")>
 Public Class StatusCodeSydadexView
-    Inherits Sydadex.Sql.DataTableSydadexView
+    Inherits DataTableCronoView
     Implements IHasDataProperty
 
     Public Property Location As String
     Public Property Data As IQueryStatement Implements IHasDataProperty.Data
+    Public Property ParallelExecution As Boolean = False Implements IHasDataProperty.ParallelExecution
+    Public Property MaxDegreeOfParallelism As Integer = 10 Implements IHasDataProperty.MaxDegreeOfParallelism
 
     Public Sub New()
 

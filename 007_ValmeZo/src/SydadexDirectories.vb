@@ -44,7 +44,7 @@ Public MustInherit Class SydadexDirectories
             Try
                 ' Yields Nothing when CommonApplicationData is Nothing or on any exception, so
                 ' callers must allow for a missing machine folder.
-                Return Sql.Directories.CommonApplicationData?.CombineExistingDirectory(Name)
+                Return Sydadex.Sql.Directories.CommonApplicationData?.CombineExistingDirectory(Name)
             Catch ex As Exception
                 Return Nothing
             End Try
@@ -57,7 +57,7 @@ Public MustInherit Class SydadexDirectories
             ' currently resolves to.
             NotExpectedException.Assert(CurrentDomain.IsTesting, "Problema imprevisto.")
 
-            Return Sql.Directories.CommonApplicationData?.CombineExistingDirectory(ProductionName)
+            Return Sydadex.Sql.Directories.CommonApplicationData?.CombineExistingDirectory(ProductionName)
         End Get
     End Property
 
@@ -103,7 +103,7 @@ Public MustInherit Class SydadexDirectories
             If CurrentProcess.IsWindowsSystemAccount Then
                 Return SystemUserDirectory.CombineExistingDirectory("Temp")
             Else
-                Return Sql.Directories.TempDirectory.CombineExistingDirectory(Name)
+                Return Sydadex.Sql.Directories.TempDirectory.CombineExistingDirectory(Name)
             End If
         End Get
     End Property
@@ -182,7 +182,7 @@ Public MustInherit Class SydadexDirectories
             If EntryAssembly.Product.IsIn(SydadexProducts.TalviRia, SydadexProducts.SydadexServer) Then
                 result = MachineDirectory
             Else
-                result = Sql.Directories.UserApplicationDataDirectory.CombineExistingDirectory(Name)
+                result = Sydadex.Sql.Directories.UserApplicationDataDirectory.CombineExistingDirectory(Name)
             End If
 
             result.CreateIfNotExists()
@@ -194,7 +194,7 @@ Public MustInherit Class SydadexDirectories
     Public Shared ReadOnly Property SydadexAppsDirectory As DirectoryInfo
         Get
             ' Parent of Program Files (x86), e.g. "C:\Sydadex Apps".
-            Return Sql.Directories.ProgramFiles86.Parent.CombineDirectory("Sydadex Apps")
+            Return Sydadex.Sql.Directories.ProgramFiles86.Parent.CombineDirectory("Sydadex Apps")
         End Get
     End Property
 
@@ -209,7 +209,7 @@ Public MustInherit Class SydadexDirectories
             ' Candidates in order of preference: configured backup folder, then local app
             ' data, then temp.
             Return {Function() Config.Common?.BakDirectory,
-                    Function() Sql.Directories.LocalAppDataDirectory?.CombineDirectory("BAKS"),
+                    Function() Sydadex.Sql.Directories.LocalAppDataDirectory?.CombineDirectory("BAKS"),
                     Function() TempDirectory?.CombineDirectory("BAKS")}.Coalesce?.CreateIfNotExists
         End Get
     End Property

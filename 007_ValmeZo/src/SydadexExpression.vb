@@ -13,7 +13,7 @@ Public Class SydadexExpression
   ''' The catalog can be inherited from the parent, so a new parent may change the effective
   ''' catalog.
   ''' </summary>
-  Public Property ParentExpression As IExpressionParent Implements IExpressionParent.ParentExpression
+  Public Property ParentExpression As IExpressionParent
     Set(newParent As IExpressionParent)
       _ParentExpression = newParent
       If RecalculateCatalogOnParentChanged Then

@@ -138,7 +138,7 @@ Public Class SydadexServerDrive
     Public Property Url As Uri
 End Class
 <Sql.SDL("SYDADEX SERVER LOCATION",
-         Sql.SerializationModes.SingleInstanceMode)>
+         Sydadex.Sql.SerializationModes.SingleInstanceMode)>
 <System.Obsolete("Es necesario implementar IFileLocation mientras se actualizan los servidores")>
 Public Class SydadexServerLocation
     Implements IFileLocation

@@ -16,7 +16,7 @@ Partial Class UnionAllView
     ''' <summary>
     ''' Query whose result lines each give one member of the union.
     ''' </summary>
-    Public Property Tables As IQueryStatement Implements EtlSydadexView.Tables
+    Public Property Tables As IQueryStatement
 
 #End Region
 

@@ -16,7 +16,7 @@ Public Class UnpivotCsvCronoView
     End Sub
 
     <Index(0)>
-    Public Property Location As String Implements EtlCronoView.Location
+    Public Property Location As String
 
     Public Overrides ReadOnly Property EmptyTable As DataTable
         Get

@@ -1,7 +1,7 @@
 Public Class UserGroup
     Implements IUserGroup
     Property Name As String Implements IUserGroup.Name
-    Property Path As String Implements IUserGroup.Path
+    Property Path As String Implements IUserGroup.Path, IUserBase.Path
     ''' <summary>
     ''' Starts as an empty list, so members can be added without creating one.
     ''' </summary>

@@ -9,7 +9,7 @@ Friend Class ClausulaFrom
     Private nombre As String
     Private nombreAlias As String
     Private _MostrarAusencias As Boolean
-    Public Property MostrarAusencias As Boolean Implements IClausulaFrom.MostrarAusencias
+    Public Property MostrarAusencias As Boolean
         Get
             Return _MostrarAusencias
         End Get

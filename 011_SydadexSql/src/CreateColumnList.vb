@@ -26,7 +26,7 @@ Friend Class CreateColumnList
     ''' Server, column-level keys are appended as table constraints after the items, again
     ''' without foreign keys.
     ''' </summary>
-    Friend Overrides Function Code(config As Config) As Code.SqlString
+    Friend Overrides Function Code(config As Config) As SqlString
         Dim items = (From i In Me.Items
             Where config.IsRenreVo OrElse Not i.IsAddForeignKeyConstraint
             Select i.CodeEnCreateTable(config)).SkipNulls.ToList

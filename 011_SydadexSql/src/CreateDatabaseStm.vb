@@ -20,7 +20,7 @@ Class CreateDatabaseStm
     Private ReadOnly IfnotExists As Boolean
     Private ReadOnly Collation As Collation
 
-    Friend Overrides Function SqlCode(config As Config) As Code.SqlString
+    Friend Overrides Function SqlCode(config As Config) As SqlString
         Dim stmCodigo As String
         Dim stm = "CREATE DATABASE {0}"
         ' SQL Server has no IF NOT EXISTS clause. There the guard is added as a separate IF
@@ -60,7 +60,7 @@ Class UseDatabaseStm
     End Sub
 
     Private ReadOnly DatabaseName As DbName
-    Friend Overrides Function SqlCode(config As Config) As Code.SqlString
+    Friend Overrides Function SqlCode(config As Config) As SqlString
         Return String.Format("USE {0}", Me.DatabaseName.Code(config))
     End Function
 

@@ -80,7 +80,7 @@ Class DropExtendedPropertyStm
     Private ReadOnly ProcedureName As ProcedureName
     Private ReadOnly IfExists As Boolean
 
-    Friend Overrides Function Code(config As Config) As Code.SqlString
+    Friend Overrides Function Code(config As Config) As SqlString
         If config.IsRenreVo Then
             Dim ifExistsCode = If(Me.IfExists, "IF EXISTS ", String.Empty)
             Return $"DROP EXTENDED PROPERTY {ifExistsCode}{Me.ExtendedPropertyName.Code(config)} ON PROCEDURE {Me.ProcedureName.Code(config)}" '' no usa la base de datos

@@ -19,7 +19,11 @@ Class DatabaseName
         ' construction.
         _MyCatalog = Me.FileLiteral.ReadAllText.SydadexDeserialize(Of ICatalog)()
     End Sub
-    Public Function GetCatalog() As ICatalog Implements IClausulaFrom.GetCatalog
+    Private Function IClausulaFrom_Code(config As Config) As SqlString Implements IClausulaFrom.Code
+        Return Code(config)
+    End Function
+
+    Public Function GetCatalog() As ICatalog
         ' Only a found catalog is cached. Nothing is looked up again on every call.
         If _MyCatalog IsNot Nothing Then
 

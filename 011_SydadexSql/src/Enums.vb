@@ -121,6 +121,12 @@ Public Enum EtlType As Integer
     Delete = 10
     Upsert = 11
     Clone = 12
+    ' Kinds the ETL statement classes of the other parts use.
+    InsertRaw = 13
+    InsertIfNew = 14
+    InsertOverwrite = 15
+    InsertOnly = 16
+    FullInsert = 17
 End Enum
 
 ''' <summary>
@@ -187,6 +193,9 @@ Public Enum IdentifierType As Integer
     LoggerStrategy = 11
     LoadStrategy = 12
     ExtendedProperty = 13
+    ' Members of the 014 copy of this enum, joined here.
+    ParameterOption = 14
+    User = 15
 End Enum
 
 ''' <summary>

@@ -246,7 +246,7 @@ Class ExpressionOfValue(Of T)
 			End If
 		End Set
 	End Property
-	Public Property Expression As IExpression
+	Public Property Expression As IExpression Implements IExpressionOfValue.Expression
 	Private Property ObjectValue As Object Implements IExpressionOfValue.ObjectValue
 		Get
 			Return Me.Value

@@ -81,7 +81,7 @@ Friend Class FunctionDefinition
     End Sub
 
 
-    Friend Overrides Function Code(config As Config) As Code.SqlString
+    Friend Overrides Function Code(config As Config) As SqlString
 
         Dim sb As New StringBuilder
         ' For SQL Server the database part is dropped here, because Codes emits a USE before

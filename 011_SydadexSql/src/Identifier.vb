@@ -3,7 +3,7 @@
 ''' is the part before it. Dots inside brackets do not split the name.
 ''' </summary>
 Class Identifier
-    Inherits ScriptNode
+    Inherits br
     Implements IIdentifier
 
     Friend ReadOnly Parts As IEnumerable(Of String)
@@ -103,6 +103,11 @@ Class Identifier
 
     Friend Overrides Function Code(ByVal config As Config) As SqlString
         Return Me.FullName
+    End Function
+
+    ' An identifier is also a value (IdentifierValue, ColumnName), so it answers as a value with no subexpressions.
+    Friend Overrides Function Subexpresiones() As IEnumerable(Of Expression)
+        Return Enumerable.Empty(Of Expression)
     End Function
 
     ''' <summary>

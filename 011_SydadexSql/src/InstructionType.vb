@@ -206,4 +206,53 @@ Public Enum InstructionType
        <Description("ASYNC")>
        [Async]
 
+	' Members of the 014 copy of this enum, joined here.
+	<Description("DROP USER")>
+	DropUser
+
+	<Description("DROP LOGIN")>
+	DropLogin
+
+	<Description("CREATE LOGIN")>
+	CreateLogin
+
+	<Description("CREATE USER")>
+	CreateUser
+
+	<Description("KILL")>
+	Kill
+
+	<Description("ALTER USER")>
+	AlterUser
+
+	<Description("SELECT DYNAMIC")>
+	SelectDynamic
+
+	<Description("WORKFLOW")>
+	Workflow
+
+	<Description("CSV")>
+	Csv
+
+	<Description("RUN")>
+	Run
+
+	<Description("CMD")>
+	Cmd
+
+	<Description("BULK")>
+	CreateBulk
+
+	<Description("EXECUTE BULK")>
+	ExecuteBulk
+
+	<Description("CHART")>
+	Chart
+
+	<Description("COLLECTION")>
+	Collection
+
+	<Description("INFO")>
+	INFO
+
    End Enum

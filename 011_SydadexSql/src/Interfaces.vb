@@ -30,6 +30,7 @@ End Interface
 Public Interface IAuthorization
     Property UserName As String
     Property Access As AccessType
+    ReadOnly Property DisplayName As String
 End Interface
 
 Public Interface IBaseDirectory
@@ -370,6 +371,10 @@ Public Interface IParseOptions
     Property SqlDialect As SqlDialect
     Property AllowCrossJoins As Boolean
     Property Variables As IEnumerable(Of ISqlVariable)
+    ''' <summary>
+    ''' Keys name a source; each list holds extra predicates applied to it.
+    ''' </summary>
+    Property DeepPredicates As StringDictionary(Of List(Of IExpression))
 End Interface
 
 Friend Interface IProcedureBody
@@ -405,6 +410,8 @@ Public Interface ISharedContext
     Property EtlOptions As IEtlOptions
     Property ParseOptions As IParseOptions
     ReadOnly Property AssemblyShortDescription As String
+    Property PendingBulks As List(Of PendingBulk)
+    Property DataSources As IEnumerable(Of IDataSource)
 End Interface
 
 Public Interface ISource
@@ -423,6 +430,7 @@ End Interface
 Public Interface ISqlVariable
     Property DataType As String
     Property Expression As IExpression
+    Property Name As String
 End Interface
 
 ''' <summary>
@@ -445,6 +453,7 @@ Public Interface ITable
     Property DetailTableAlias As String
     <DontSerializeEmpty>
     Property AdditionalTables As IEnumerable(Of String)
+    Property SecurityJoin As IJoin
     <DontSerializeDefaultValue>
     Property RowsCount As Integer
     Property WhereClause As IExpression

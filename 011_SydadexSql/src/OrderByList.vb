@@ -22,7 +22,7 @@ Friend Class OrderByList
         Return $"ORDER BY {String.Join(",", codigos)}"
     End Function
 
-    Function Campos() As IEnumerable(Of Execution.ITableColumn)
+    Function Campos() As IEnumerable(Of ITableColumn)
         Return Me.Items.SelectMany(Function(e) e.Expression.Campos)
     End Function
 

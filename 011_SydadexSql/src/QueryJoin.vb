@@ -51,7 +51,7 @@ Friend Class QueryJoin
     ''' EsEquivalente. With USING it returns the first USING column on the joined table. Returns
     ''' Nothing when there is no ON clause or no column matches.
     ''' </summary>
-    Friend Function PrimerCampoPropio() As Execution.ITableColumn
+    Friend Function PrimerCampoPropio() As ITableColumn
         If Me.OnClause IsNot Nothing Then
             If OnClause.UsingDefinition IsNot Nothing Then
                 Return Execution.TableColumn.Create(Me.FromTable.ToTable(), OnClause.UsingDefinition.CamposUsing.First)

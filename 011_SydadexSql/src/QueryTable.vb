@@ -288,11 +288,11 @@ Friend Class QueryTableList
         MyBase.New(tabla)
     End Sub
 
-    Public Overloads Function Tablas() As IEnumerable(Of QueryTable) Implements IClausulaFrom.Tablas
+    Public Overloads Function Tablas() As IEnumerable(Of QueryTable)
         Return Me.Items
     End Function
 
-    Public Function Code(config As Config) As SqlString
+    Public Shadows Function Code(config As Config) As SqlString Implements IClausulaFrom.Code
 
         Dim tbc = (From t In Me.Items Select t.Code(config)).ToList
 

@@ -499,7 +499,7 @@ Partial Public Class SelectStm
             Dim fromDimensiones As New ClausulaFrom(cruces.First)
             For Each cruce In cruces
                 If cruce IsNot cruces.First Then
-                    If Not ignorarNulos Then Throw New Errores.CrossJoinException("Columnas incompatibles. Incluya un indicador compatible con estas dimensiones.")
+                    If Not ignorarNulos Then Throw New CrossJoinException("Columnas incompatibles. Incluya un indicador compatible con estas dimensiones.")
                     fromDimensiones.ClausulasJoin.Add(New ClausulaJoin(cruce, config))
                 End If
                 ' Every starting table must be a root in diagramasDePartida, since its joins

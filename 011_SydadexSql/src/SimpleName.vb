@@ -2,7 +2,7 @@
 ''' A single-part name. It is stored without outer brackets and bracketed again on output as the
 ''' dialect requires.
 ''' </summary>
-Friend MustInherit Class SimpleName
+Public MustInherit Class SimpleName
     Inherits ScriptNode
 
     Public Property Name As String

@@ -50,6 +50,7 @@ Friend Class Cell
     End Function
 End Class
 
+#If False Then ' other copy: RowsValue and CellList stand in 006 RowsValue.vb (fuller)
 Class RowsValue
     Inherits br
     Implements CustomSelect
@@ -143,3 +144,4 @@ Friend Class CellList
     End Function
 
 End Class
+#End If

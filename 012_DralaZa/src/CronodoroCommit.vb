@@ -5,7 +5,7 @@ Imports ValmeZo
 Imports Sydadex.Sql
 
 <TableName("Github", "Commits")>
-Public Class CronodoroCommit
+Partial Public Class CronodoroCommit
     Implements ICronodoroUserInteraction
 
     Public Property Repository As CronodoroRepo
@@ -44,6 +44,8 @@ Public Class CronodoroCommit
         Datetime = c.Author.When.ToLocalTime().DateTime
         MailAddress = c.Author.MailAddress
         Sha = c.Sha
+        TreeSha = c.Tree.Sha
+        Parents = String.Join(",", c.Parents.Select(Function(p) p.Sha))
         Url = repo.GetCommitUrl(c.Sha)
         Dim maxSize = GetType(CronodoroCommit).GetPropertyByName("Message").MaxLength
 

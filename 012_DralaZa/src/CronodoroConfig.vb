@@ -2,7 +2,7 @@ Imports System.IO
 Imports ValmeZo
 Imports Sydadex.Sql
 
-Public Class CronodoroConfig
+Partial Public Class CronodoroConfig
     Implements IYamlConfig
     Public Property DatabasesDirectories As IEnumerable(Of DirectoryInfo)
     Sub New()

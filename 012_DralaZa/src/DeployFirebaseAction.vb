@@ -1,4 +1,4 @@
-Imports System.IO
+﻿Imports System.IO
 Imports ValmeZo
 Imports Sydadex.Sql
 
@@ -42,10 +42,10 @@ Public Class DeployFirebaseAction
         End Get
     End Property
 
-    Public Overrides Function ShortDescription() As String
-
-        Return $"Deploy Firebase: {FirebaseDirectory?.FullName}"
-
-    End Function
+    Public Overrides ReadOnly Property ShortDescription As String
+        Get
+            Return $"Deploy Firebase: {FirebaseDirectory?.FullName}"
+        End Get
+    End Property
 
 End Class

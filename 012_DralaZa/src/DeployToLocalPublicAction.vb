@@ -1,4 +1,4 @@
-Imports System
+﻿Imports System
 Imports System.IO
 Imports ValmeZo
 Imports Sydadex.Sql
@@ -58,11 +58,11 @@ Public Class DeployToLocalPublicAction
 
     End Sub
 
-    Public Overrides Function ShortDescription() As String
-
-        Return "Public directory: " & TargetDirectory.FullName
-
-    End Function
+    Public Overrides ReadOnly Property ShortDescription As String
+        Get
+            Return "Public directory: " & TargetDirectory.FullName
+        End Get
+    End Property
 
     ''' <summary>
     ''' Reads the list from the audit service at releases/{releaseName}. A null list counts as

@@ -80,7 +80,7 @@ Public Class GithubIssueLabel
     Public Property Label As GithubLabel Implements IGithubIssueLabel.Label
 End Class
 
-Public Class GitHubRepository
+Partial Public Class GitHubRepository
     Inherits Entity
     Implements IGithubRepository, IGithubRepositoryId
 

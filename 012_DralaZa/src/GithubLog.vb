@@ -90,7 +90,7 @@ Public Class GithubLog
   ''' Returns the gist holding ProjectFilename. If none exists, it creates one with an empty
   ''' project and a placeholder log.
   ''' </summary>
-  Function NorterenGist() As Gist
+  Function NorterenGist() As Octokit.Gist
     Dim filename = ProjectFilename
     Dim gist = GithubClient.GetGistByFileName(filename)
     If gist Is Nothing Then

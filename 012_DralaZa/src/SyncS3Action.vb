@@ -71,7 +71,7 @@ Public Class SyncS3Action
         Dim key = path.ToWebSlashes
         DeleteRequest.Key = key
 
-        Dim DeleteResponse = engine.AmazonS3(Target.Bucket).DeleteObject(DeleteRequest)
+        engine.AmazonS3(Target.Bucket).DeleteObject(DeleteRequest)
 
     End Sub
 

@@ -1,4 +1,4 @@
-Class DataType
+Partial Class DataType
 	Inherits ScriptNode
 	''' <summary>
 	''' Only set by the literal constructor; when present, Code returns just the literal,
@@ -16,7 +16,6 @@ Class DataType
 	''' and precision. It decides which form Code writes.
 	''' </summary>
 	Private ReadOnly NumParams As Integer = 0
-	Private ReadOnly TypeName As TypeName
 	Private ReadOnly Array As TypeArray
 	
 	Friend Function Name() As String
@@ -24,16 +23,16 @@ Class DataType
 		Return TypeName?.Name
 	End Function
 
-	Sub New(literal As TextValue)
+	Friend Sub New(literal As TextValue)
 		Me.TextLiteral = literal
 	End Sub
 
-	Sub New(nombre As TypeName, typeArray As TypeArray)
+	Friend Sub New(nombre As TypeName, typeArray As TypeArray)
 		Me.TypeName = nombre
 		Array = typeArray
 	End Sub
 
-	Sub New(nombre As TypeName, theSize As Integer, typeArray As TypeArray)
+	Friend Sub New(nombre As TypeName, theSize As Integer, typeArray As TypeArray)
 		Me.New(nombre, typeArray)
 		NumParams = 1
 		Me.Size = theSize
@@ -57,7 +56,7 @@ Class DataType
 		End Get
 	End Property
 
-	Sub New(nombre As TypeName, theScale As Integer, miPrecision As Integer, typeArray As TypeArray)
+	Friend Sub New(nombre As TypeName, theScale As Integer, miPrecision As Integer, typeArray As TypeArray)
 
 		Me.New(nombre, typeArray)
 		NumParams = 2

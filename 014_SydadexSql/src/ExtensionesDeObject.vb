@@ -1,6 +1,6 @@
 Imports System.Runtime.CompilerServices
 
-Public Module ExtensionesDeObject
+Public Module ExtensionesDeObject_Sql
 
 #Region "Serializacion"
     <Extension()>
@@ -11,6 +11,20 @@ Public Module ExtensionesDeObject
         Dim serializer As ISerializer = ExtensionesDeType.GetSerializer(valor.GetType, valor)
         If serializer Is Nothing Then Return "NULL"
         Return If(serializer Is Nothing, Nothing, serializer.Serialize())
+    End Function
+
+    <Extension()>
+    Function CronoSerialize(Of T)(valor As T) As String
+        Return CronoSerialize(CObj(valor))
+    End Function
+
+    <Extension()>
+    Function SydadexSerialize(valor As Object) As String
+        Return CronoSerialize(valor)
+    End Function
+
+    Function IsEqual(v1 As Object, v2 As Object) As Boolean
+        Return SydadexConvert.IsEqual(v1, v2)
     End Function
 
     <Extension()>

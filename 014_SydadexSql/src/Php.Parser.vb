@@ -847,7 +847,7 @@ Public Class SqlVariable
         Me.Expression = expr
         Me.Name = name
     End Sub
-    Public Sub New(name As String, datatype As String, Optional expr As Expressions.IExpression = Nothing)
+    Public Sub New(name As String, datatype As String, Optional expr As IExpression = Nothing)
         Me.Expression = expr
         Me.Name = name
         Me.DataType = datatype

@@ -6,10 +6,10 @@ Public Class ReleaseProjectAction
     Implements IReleaseProjectAction, IDeployEvent
 
     Public Property UpdateInfo As UpdateInfo Implements IReleaseProjectAction.UpdateInfo
-    Public Property ReleaseMode As ReleaseMode = ReleaseMode.MkNull Implements IReleaseProjectAction.ReleaseMode
+    Public Property ReleaseMode As ReleaseMode = ReleaseMode.None Implements IReleaseProjectAction.ReleaseMode
     Public Property IsInitialRelease As Boolean Implements IReleaseProjectAction.IsInitialRelease
     Public Property NugetFeed As String Implements IReleaseProjectAction.NugetFeed
-    Public Property NugetTarget As NugetTarget = Data.NugetTarget.Net45 Implements IReleaseProjectAction.NugetTarget
+    Public Property NugetTarget As NugetTarget = DralaZa.NugetTarget.Net45 Implements IReleaseProjectAction.NugetTarget
     Public Property NugetTargetPlatform As NugetTargetPlatform Implements IReleaseProjectAction.NugetTargetPlatform
     Public Property UpgradeCode As String Implements IReleaseProjectAction.UpgradeCode
     Public Property MachineWideMsi As Boolean = False Implements IReleaseProjectAction.MachineWideMsi
@@ -65,12 +65,12 @@ Public Class ReleaseProjectAction
         Get
             If ReleaseName IsNot Nothing Then Return ReleaseName
             ' MkIII requires an explicit ReleaseName; no name is derived for it.
-            If ReleaseMode = Common.ReleaseMode.MkIII Then
+            If ReleaseMode = Common.ReleaseMode.WebNuget Then
                 Throw New NullReferenceException("ReleaseName")
             End If
             Dim tmp = Project.Name
-            If ReleaseMode = Common.ReleaseMode.MkII Then
-                tmp += ReleaseMode.MkII.ToString
+            If ReleaseMode = Common.ReleaseMode.MSI Then
+                tmp += ReleaseMode.MSI.ToString
             End If
             If Architecture32 Then
                 tmp += "32"
@@ -93,13 +93,13 @@ Public Class ReleaseProjectAction
         Get
             ' Branch order matters. An x86 MkI release never gets "(beta)", and the calendar
             ' product gets "(beta)" unless it is MkII.
-            If ReleaseMode = Common.ReleaseMode.MkI And Architecture32 Then
+            If ReleaseMode = Common.ReleaseMode.Squirrel And Architecture32 Then
                 Return $"{Description} (x86)"
-            ElseIf ReleaseMode = Common.ReleaseMode.MkII Then
+            ElseIf ReleaseMode = Common.ReleaseMode.MSI Then
                 Return $"{Description} (MSI)"
             ElseIf SydadexProduct = SydadexProducts.SydadexCalendar Then
                 Return $"{Description} (beta)"
-            ElseIf ReleaseMode = Common.ReleaseMode.MkIII Then
+            ElseIf ReleaseMode = Common.ReleaseMode.WebNuget Then
                 Return $"{Description} (Nuget)"
             Else
                 Return Description
@@ -303,9 +303,9 @@ Public Class ReleaseProjectAction
     Public ReadOnly Property SetupName As String Implements IReleaseProjectAction.SetupName
         Get
             Dim architectureSuffix = If(Architecture = Architectures.x86, "32", "")
-            If ReleaseMode = ReleaseMode.MkI Then
+            If ReleaseMode = ReleaseMode.Squirrel Then
                 Return $"Setup{Project.Name}{architectureSuffix}-{Version.Version3}.exe".NoTranslate
-            ElseIf ReleaseMode = ReleaseMode.MkII Then
+            ElseIf ReleaseMode = ReleaseMode.MSI Then
                 Return $"{AssemblyName}{architectureSuffix}-{Version.Version3}-full.msi".NoTranslate
             Else
                 Return Nothing
@@ -315,11 +315,11 @@ Public Class ReleaseProjectAction
 
     Public ReadOnly Property InvariantSetupUri As Uri
         Get
-            If ReleaseMode = ReleaseMode.MkI Then
+            If ReleaseMode = ReleaseMode.Squirrel Then
                 ' MkI setups are published under this fixed name next to the updates folder; other
                 ' modes except MkII have no setup.
                 Return TargetUri.CombineUrl($"Setup{Name}.exe")
-            ElseIf ReleaseMode = ReleaseMode.MkII Then
+            ElseIf ReleaseMode = ReleaseMode.MSI Then
                 Dim suffix = If(Architecture32, "32", "")
                 Return TargetUri.CombineUrl($"{Project.Name}{suffix}.msi")
             Else
@@ -427,7 +427,7 @@ Public Class ReleaseProjectAction
         If Not proj.PackageIcon.IsNullOrEmpty Then metadata.AddElement("icon", NugetTargetAtt() & proj.PackageIcon)
         ' Only an executable released as MkIII is marked as a dotnet tool, which matches
         ' DotNetCliTool.
-        If proj.IsExecutable And ReleaseMode = ReleaseMode.MkIII Then
+        If proj.IsExecutable And ReleaseMode = ReleaseMode.WebNuget Then
             metadata.AddElement(
                 <packageTypes>
                     <packageType name="DotnetTool"/>
@@ -462,7 +462,7 @@ Public Class ReleaseProjectAction
     End Function
 
     Public Function DotNetCliTool() As XDocument Implements IReleaseProjectAction.DotNetCliTool
-        If ReleaseMode = Common.ReleaseMode.MkIII AndAlso Project.IsExecutable Then
+        If ReleaseMode = Common.ReleaseMode.WebNuget AndAlso Project.IsExecutable Then
             Dim document = <DotNetCliTool Version="1">
                                <Commands>
                                    <Command Name="" EntryPoint="" Runner="dotnet"/>
@@ -495,8 +495,8 @@ Public Class ReleaseProjectAction
     ''' when CreateActions is called.
     ''' </summary>
     Protected Overrides Iterator Function CreateActions() As IEnumerable(Of EngineAction)
-        If ReleaseMode = ReleaseMode.MkNull Then Throw New SydadexException(Language.Literals.TheReleaseModeHasNotBeenSet)
-        If ReleaseMode = ReleaseMode.MkII And UpgradeCode Is Nothing Then Throw New SydadexException(Language.Literals.TheUpgradeCodeHasNotBeenSet)
+        If ReleaseMode = ReleaseMode.None Then Throw New SydadexException(Language.Literals.TheReleaseModeHasNotBeenSet)
+        If ReleaseMode = ReleaseMode.MSI And UpgradeCode Is Nothing Then Throw New SydadexException(Language.Literals.TheUpgradeCodeHasNotBeenSet)
         ' Version is filled in here when unset. Name-dependent and version-dependent members such
         ' as NugetPackage, SetupName and EventName need it to be set first.
         If Version Is Nothing Then Version = NextVersion()
@@ -517,12 +517,12 @@ Public Class ReleaseProjectAction
         Yield comb
         Dim releasify = New SquirrelReleasifyAction(Me)
         ' In this mode releasify is never yielded; only the name of its FullFile is passed on.
-        If ReleaseMode = ReleaseMode.MkIII Then
+        If ReleaseMode = ReleaseMode.WebNuget Then
             Dim full = releasify.FullFile
             Yield New SquirrelNugetAction(Me)
             Yield New NugetPushAction(NugetPackage, NugetFeed)
             Yield New SquirrelUploadReleasesAction(Me, NugetPackage, full.Name)
-        ElseIf ReleaseMode = ReleaseMode.MkINuget Then
+        ElseIf ReleaseMode = ReleaseMode.Nuget Then
             Dim full = releasify.FullFile
             Yield New SquirrelNugetAction(Me)
             ' The NuGet package is copied to where releasify would have put its full package, and
@@ -530,7 +530,7 @@ Public Class ReleaseProjectAction
             Yield New CopyAction(NugetPackage, full)
             Yield New SquirrelUploadS3Action(UpdatesAmazonLocation, full)
             Yield New SquirrelUploadReleasesAction(Me, full)
-        ElseIf ReleaseMode = ReleaseMode.MkI Then
+        ElseIf ReleaseMode = ReleaseMode.Squirrel Then
             Yield New SquirrelNugetAction(Me)
             Yield releasify
             Yield New SquirrelUploadS3Action(UpdatesAmazonLocation, releasify.FullFile)
@@ -549,7 +549,7 @@ Public Class ReleaseProjectAction
                 .SourcePath = setup.DestinationLocation.Path,
                 .TargetPath = InvariantSetupUri.GetFilename
             }
-        ElseIf ReleaseMode = ReleaseMode.MkII Then
+        ElseIf ReleaseMode = ReleaseMode.MSI Then
             Dim wix = New CreateMsiAction(Me)
             ' This upload is built before wix but yielded after the signing step, so it runs on
             ' the signed MSI.

@@ -1,6 +1,5 @@
 Namespace Language
 Partial Public Class Literals
-	Inherits Sydadex.Sql.Language.Literals
 
     ''' <summary>
     ''' Raised when a cube item's name matches no column alias in the full join query.

@@ -690,7 +690,7 @@ Public Class MainViewModel
     End Sub
 
     Friend Sub NewJobFile()
-        Dim job = Wpf.Paneles.PanelNewJob.SelectJobType()
+        Dim job = DorsaVel.Paneles.PanelNewJob.SelectJobType()
         If job Is Nothing Then Return
         CodeView.NewJob(job)
     End Sub
@@ -835,7 +835,7 @@ Public Class MainViewModel
             End If
 
             If Not comandos.IsNullOrEmpty Then
-                Dim items As List(Of BarItem) = Wpf.DXFunctions.CreateBarItems(comandos).ToList
+                Dim items As List(Of BarItem) = DorsaVel.DXFunctions.CreateBarItems(comandos).ToList
                 For Each barItem In items
                     CType(menuInfo.Menu, PopupMenu).Items.Add(barItem)
                 Next

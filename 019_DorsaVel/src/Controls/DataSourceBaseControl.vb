@@ -99,7 +99,7 @@ End Property
 ''' <summary>
 ''' No extra toolbar options unless a subclass supplies them.
 ''' </summary>
-Public Overridable ReadOnly Property Options As Bars.BarLinkContainerItem
+Public Overridable ReadOnly Property Options As DevExpress.Xpf.Bars.BarLinkContainerItem
 	Get
 		Return Nothing
 	End Get

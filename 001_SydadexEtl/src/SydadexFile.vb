@@ -8,7 +8,7 @@ Imports System.Collections.Concurrent
 ''' Tracks one project script file, parses it on demand, caches its statements per StatementInfo
 ''' type, and drops those caches when the watcher reports a change.
 ''' </summary>
-Public Class CronoFile : Implements IFile
+Public Class SydadexFile : Implements IFile
 
     <Parent>
     Public Property Project As Proyecto
@@ -209,10 +209,10 @@ Public Class CronoFile : Implements IFile
     End Function
 
     Private Function CalculateInstructionsOf(type As Type) As IEnumerable(Of StatementInfo)
-        ' Each requested type needs a TipoCreate attribute and a (CronoFile, IStatement)
+        ' Each requested type needs a TipoCreate attribute and a (SydadexFile, IStatement)
         ' constructor; otherwise att or ctr is Nothing and this throws.
         Dim att As TipoCreateAttribute = type.GetAttribute(Of TipoCreateAttribute)()
-        Dim ctr As ConstructorInfo = type.GetConstructor({GetType(CronoFile), GetType(IStatement)})
+        Dim ctr As ConstructorInfo = type.GetConstructor({GetType(SydadexFile), GetType(IStatement)})
         Dim lst As List(Of StatementInfo) = Me.Instrucciones.Where(Function(i) att.Contains(i.Type)).Select(Function(i) CType(ctr.Invoke({Me, i}), StatementInfo)).ToList
         ' Tables also come from procedure loads and bulk instructions, which are read through
         ' the same per-type cache.
@@ -318,7 +318,7 @@ Public Class CronoFile : Implements IFile
         Get
             ' A parse error counts as not a strategy file, and that False stays cached until
             ' the caches are cleared.
-            If IsNull(_IsStrategyFile) Then
+            If _IsStrategyFile Is Nothing Then
                 Try
                     _IsStrategyFile = FileInstructions.Any(Function(instruction) instruction.Type.IsIn(InstructionType.STRATEGY))
                 Catch ex As Exception

@@ -167,7 +167,7 @@ Public Class ApiResource
     Return Pattern(HttpMethod.Get)
   End Function
 
-  Public Function Pattern(method As HttpMethod) As String Implements IApiResource.Pattern
+  Public Function Pattern(method As HttpMethod) As String
     Dim ret As New List(Of String)
 
     For Each part In Me.AllParts(method)

@@ -15,7 +15,7 @@ Public Class ActiveDirectoryUser
         Me.New(New DirectoryEntry(miPath))
     End Sub
 
-    Public Overrides Property Name As String
+    Public Overrides Property Name As String Implements IUser.Name
         Get
             ' The domain comes from ActiveDirectory.ComputerDomainName, not from this entry. For
             ' example, "CORP" and "jdoe" give "CORP\jdoe".
@@ -35,7 +35,7 @@ Public Class ActiveDirectoryUser
             End Try
         End Get
     End Property
-    Public ReadOnly Property Account As String Implements IUser.Account
+    Public ReadOnly Property Account As String
         Get
             Dim val = sAMAccountName
             ' In VB a Nothing string equals String.Empty, so a missing value also falls back.

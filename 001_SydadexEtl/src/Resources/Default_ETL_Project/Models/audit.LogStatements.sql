@@ -1,0 +1,1 @@
+-- The log of each statement of those runs.

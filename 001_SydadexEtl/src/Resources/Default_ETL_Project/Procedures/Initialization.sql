@@ -1,0 +1,2 @@
+-- Runs first: creates the schema of the project's log tables.
+CREATE SCHEMA audit

@@ -1,0 +1,1 @@
+-- Declarations read before any code of the project runs (strategies, loggers, variables).

@@ -1,0 +1,518 @@
+Namespace Language
+''' <summary>
+''' Keys the code reads that no Designer piece declared; their texts stand in Literals.resx.
+''' </summary>
+Partial Public Class Literals
+
+    Public Shared ReadOnly Property AllTablesHaveBeenGeneratedCorrectly() As String
+        Get
+            Return ResourceManager.GetString("AllTablesHaveBeenGeneratedCorrectly", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property AnErrorOccurredWhileParsingColonParameter() As String
+        Get
+            Return ResourceManager.GetString("AnErrorOccurredWhileParsingColonParameter", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property CatalogNotFromUriExceptionMessage() As String
+        Get
+            Return ResourceManager.GetString("CatalogNotFromUriExceptionMessage", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property ConditionIsMetActionsWillBeExecuted() As String
+        Get
+            Return ResourceManager.GetString("ConditionIsMetActionsWillBeExecuted", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property ConditionNotMet() As String
+        Get
+            Return ResourceManager.GetString("ConditionNotMet", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property ConnectionStringNotSetParameterBetweenParentheses() As String
+        Get
+            Return ResourceManager.GetString("ConnectionStringNotSetParameterBetweenParentheses", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property CreateTables() As String
+        Get
+            Return ResourceManager.GetString("CreateTables", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property CredentialsNotAvailable() As String
+        Get
+            Return ResourceManager.GetString("CredentialsNotAvailable", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property CubeGeneration() As String
+        Get
+            Return ResourceManager.GetString("CubeGeneration", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property DatasetLocationNotSpecified() As String
+        Get
+            Return ResourceManager.GetString("DatasetLocationNotSpecified", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property DatasetRead() As String
+        Get
+            Return ResourceManager.GetString("DatasetRead", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property DateColonParameter() As String
+        Get
+            Return ResourceManager.GetString("DateColonParameter", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property DestinationLocationNotSet() As String
+        Get
+            Return ResourceManager.GetString("DestinationLocationNotSet", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property ErrorOccurredDuringCubeCreation() As String
+        Get
+            Return ResourceManager.GetString("ErrorOccurredDuringCubeCreation", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property ErrorParsingThisSentenceColonParameter() As String
+        Get
+            Return ResourceManager.GetString("ErrorParsingThisSentenceColonParameter", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property ExecutingRowParameter() As String
+        Get
+            Return ResourceManager.GetString("ExecutingRowParameter", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property ExecutingTheQuery() As String
+        Get
+            Return ResourceManager.GetString("ExecutingTheQuery", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property IncorrectVersionFormatColonParameter() As String
+        Get
+            Return ResourceManager.GetString("IncorrectVersionFormatColonParameter", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property InvalidDownloadUrl() As String
+        Get
+            Return ResourceManager.GetString("InvalidDownloadUrl", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property InvalidOrUnrecognizedUriFormat() As String
+        Get
+            Return ResourceManager.GetString("InvalidOrUnrecognizedUriFormat", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property InvalidSecretKey() As String
+        Get
+            Return ResourceManager.GetString("InvalidSecretKey", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property ItWasNotPossibleToValidateTheTokenItsProbablyNotValid() As String
+        Get
+            Return ResourceManager.GetString("ItWasNotPossibleToValidateTheTokenItsProbablyNotValid", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property JsonFile() As String
+        Get
+            Return ResourceManager.GetString("JsonFile", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property MachineNameColonParameter() As String
+        Get
+            Return ResourceManager.GetString("MachineNameColonParameter", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property NameOfSourceDatabaseNotSpecified() As String
+        Get
+            Return ResourceManager.GetString("NameOfSourceDatabaseNotSpecified", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property NoBackupFoundInIndicatedLocationParameterBetweenParentheses() As String
+        Get
+            Return ResourceManager.GetString("NoBackupFoundInIndicatedLocationParameterBetweenParentheses", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property NullActionsToExecuteExceptionMessage() As String
+        Get
+            Return ResourceManager.GetString("NullActionsToExecuteExceptionMessage", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property NullConditionExceptionMessage() As String
+        Get
+            Return ResourceManager.GetString("NullConditionExceptionMessage", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property NullForEachActionsExceptionMessage() As String
+        Get
+            Return ResourceManager.GetString("NullForEachActionsExceptionMessage", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property NullForEachItemsExceptionMessage() As String
+        Get
+            Return ResourceManager.GetString("NullForEachItemsExceptionMessage", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property ObtainDataParameterBetweenParentheses() As String
+        Get
+            Return ResourceManager.GetString("ObtainDataParameterBetweenParentheses", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property ParameterCorrectlyExecuted() As String
+        Get
+            Return ResourceManager.GetString("ParameterCorrectlyExecuted", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property ParameterRowsRead() As String
+        Get
+            Return ResourceManager.GetString("ParameterRowsRead", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property PersonalTokenNotDefined() As String
+        Get
+            Return ResourceManager.GetString("PersonalTokenNotDefined", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property ReadDataParameterBetweenParentheses() As String
+        Get
+            Return ResourceManager.GetString("ReadDataParameterBetweenParentheses", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property ReadTableExtendedProperties() As String
+        Get
+            Return ResourceManager.GetString("ReadTableExtendedProperties", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property ReadingErrorParameterBetweenQuotes() As String
+        Get
+            Return ResourceManager.GetString("ReadingErrorParameterBetweenQuotes", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property RowsHaveBeenObtainedParameter() As String
+        Get
+            Return ResourceManager.GetString("RowsHaveBeenObtainedParameter", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property SaveJsonFile() As String
+        Get
+            Return ResourceManager.GetString("SaveJsonFile", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property SecretKeyNotSpecified() As String
+        Get
+            Return ResourceManager.GetString("SecretKeyNotSpecified", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property ServerIsNotInformed() As String
+        Get
+            Return ResourceManager.GetString("ServerIsNotInformed", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property ServiceNotFoundOnThisHost() As String
+        Get
+            Return ResourceManager.GetString("ServiceNotFoundOnThisHost", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property SetTableEstendedProperties() As String
+        Get
+            Return ResourceManager.GetString("SetTableEstendedProperties", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property Sheet() As String
+        Get
+            Return ResourceManager.GetString("Sheet", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property SingleDate() As String
+        Get
+            Return ResourceManager.GetString("SingleDate", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property SourceCatalogOfCubeNotSet() As String
+        Get
+            Return ResourceManager.GetString("SourceCatalogOfCubeNotSet", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property SourceTableColonParameter() As String
+        Get
+            Return ResourceManager.GetString("SourceTableColonParameter", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property SqlAction() As String
+        Get
+            Return ResourceManager.GetString("SqlAction", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property SqlFiles() As String
+        Get
+            Return ResourceManager.GetString("SqlFiles", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property SqlQuery() As String
+        Get
+            Return ResourceManager.GetString("SqlQuery", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property SqlSentence() As String
+        Get
+            Return ResourceManager.GetString("SqlSentence", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property StartAndEnd() As String
+        Get
+            Return ResourceManager.GetString("StartAndEnd", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property StartReadingDataFromParameter() As String
+        Get
+            Return ResourceManager.GetString("StartReadingDataFromParameter", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property StartsBulkFromParameterBetweenQuotesToParameterBetweenQuotes() As String
+        Get
+            Return ResourceManager.GetString("StartsBulkFromParameterBetweenQuotesToParameterBetweenQuotes", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property StartsParallelExecutionOfNumberSignBulks() As String
+        Get
+            Return ResourceManager.GetString("StartsParallelExecutionOfNumberSignBulks", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property StatementGeneratedOnTheServer() As String
+        Get
+            Return ResourceManager.GetString("StatementGeneratedOnTheServer", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property StorageNotFoundParameterBetweenQuotes() As String
+        Get
+            Return ResourceManager.GetString("StorageNotFoundParameterBetweenQuotes", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property Subquery() As String
+        Get
+            Return ResourceManager.GetString("Subquery", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property SubqueryBetweenParentheses() As String
+        Get
+            Return ResourceManager.GetString("SubqueryBetweenParentheses", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property Substraction() As String
+        Get
+            Return ResourceManager.GetString("Substraction", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property Summary() As String
+        Get
+            Return ResourceManager.GetString("Summary", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property SupportsNullsColonParameter() As String
+        Get
+            Return ResourceManager.GetString("SupportsNullsColonParameter", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property TableDoesNotHaveColumnParameterBetweenQuotes() As String
+        Get
+            Return ResourceManager.GetString("TableDoesNotHaveColumnParameterBetweenQuotes", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property TableNotFound() As String
+        Get
+            Return ResourceManager.GetString("TableNotFound", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property TableStructureIsUnknown() As String
+        Get
+            Return ResourceManager.GetString("TableStructureIsUnknown", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property TablesToLoadNotSpecified() As String
+        Get
+            Return ResourceManager.GetString("TablesToLoadNotSpecified", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property TargetSchemaColon() As String
+        Get
+            Return ResourceManager.GetString("TargetSchemaColon", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property TargetSchemaNotSpecified() As String
+        Get
+            Return ResourceManager.GetString("TargetSchemaNotSpecified", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property TestsResults() As String
+        Get
+            Return ResourceManager.GetString("TestsResults", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property TestsSmtpAccountWrongCredentialsMessage() As String
+        Get
+            Return ResourceManager.GetString("TestsSmtpAccountWrongCredentialsMessage", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property TextFile() As String
+        Get
+            Return ResourceManager.GetString("TextFile", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property TextOutsideASectionColonParameter() As String
+        Get
+            Return ResourceManager.GetString("TextOutsideASectionColonParameter", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property TheBackUpHasBeenCreatedColonParameter() As String
+        Get
+            Return ResourceManager.GetString("TheBackUpHasBeenCreatedColonParameter", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property TheBackupHasBeenCompressedColonParameter() As String
+        Get
+            Return ResourceManager.GetString("TheBackupHasBeenCompressedColonParameter", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property TheBusinessItemParameterBetweenQuotesIsNotDocumented() As String
+        Get
+            Return ResourceManager.GetString("TheBusinessItemParameterBetweenQuotesIsNotDocumented", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property TheCatalogParameterBetweenParenthesesIsBadDefined() As String
+        Get
+            Return ResourceManager.GetString("TheCatalogParameterBetweenParenthesesIsBadDefined", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property TheCatalogToUseHasNotBeenSpecified() As String
+        Get
+            Return ResourceManager.GetString("TheCatalogToUseHasNotBeenSpecified", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property TheCmdActionsCanOnlyBeExecutedFromTheCronoConsole() As String
+        Get
+            Return ResourceManager.GetString("TheCmdActionsCanOnlyBeExecutedFromTheCronoConsole", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property TheCodeDoesNotHaveTheExpectedFormat() As String
+        Get
+            Return ResourceManager.GetString("TheCodeDoesNotHaveTheExpectedFormat", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property TheCubeHasBeenGeneratedCorrectly() As String
+        Get
+            Return ResourceManager.GetString("TheCubeHasBeenGeneratedCorrectly", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property TheDestinationFileOutputMustBeDefined() As String
+        Get
+            Return ResourceManager.GetString("TheDestinationFileOutputMustBeDefined", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property TheTableIsNotConfiguredToBeLoadedViaBulk() As String
+        Get
+            Return ResourceManager.GetString("TheTableIsNotConfiguredToBeLoadedViaBulk", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property TheValueEnteredIsNotAValidNorterenAddress() As String
+        Get
+            Return ResourceManager.GetString("TheValueEnteredIsNotAValidNorterenAddress", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property UnknownActionExists() As String
+        Get
+            Return ResourceManager.GetString("UnknownActionExists", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property UserColonParameter() As String
+        Get
+            Return ResourceManager.GetString("UserColonParameter", resourceCulture)
+        End Get
+    End Property
+
+End Class
+End Namespace

@@ -1,0 +1,8 @@
+Imports Sydadex.Sql
+
+''' <summary>
+''' Members read off the classes that implement it.
+''' </summary>
+Public Interface IExportQueryBase
+    Property Name As String
+End Interface

@@ -1,0 +1,7 @@
+Imports Sydadex.Sql
+
+''' <summary>
+''' Members read off the classes that implement it.
+''' </summary>
+Public Interface IJsonDataSource
+End Interface

@@ -1,0 +1,8 @@
+Imports Sydadex.Sql
+
+''' <summary>
+''' Members read off the classes that implement it.
+''' </summary>
+Public Interface IOutputItem
+    Property Id As String
+End Interface
