@@ -10,11 +10,11 @@ Public Class Application
    Public Sub New()
       MyBase.New()
       ' The process ends when the last open window closes, not only when the main window does.
-      ShutdownMode = Windows.ShutdownMode.OnLastWindowClose
+      ShutdownMode = System.Windows.ShutdownMode.OnLastWindowClose
 
    End Sub
 
-   Public Overloads Overrides Function NewMainWindow() As Windows.Window
+   Public Overloads Overrides Function NewMainWindow() As System.Windows.Window
       Return VentanaBase.Create(PanelOperationsManager.Create(True, PanelOperationsManagerViews.Default))
    End Function
 

@@ -26,7 +26,7 @@ Public Class BackupAmazonRdsAction
         Dim info As New SqlServerBackupInfo(ds)
         ' Databases are backed up one after another, and each finished action is kept for the
         ' run log.
-        For Each dbName In DatabaseNames(ds)
+        For Each dbName As String In DatabaseNames(ds)
             Dim action As New BackupAmazonRdsDatabaseAction With {.DatabaseName = dbName, .BakLocation = $"s3://{Bucket}/{GetBackupPath(dbName)}"}
             action.Execute(engine)
             info.Backups.Add(action)

@@ -48,7 +48,7 @@ End Class
 ''' </summary>
 <Name("Crono$ExcelRange")>
 Public Class ExcelRangeCronoView
-    Inherits DataTableWithDataPropertyCronoView
+    Inherits DataTableWithDataPropertySydadexView
     Implements EtlCronoView
 
     Public Shadows Const ViewName As String = "crono.excelrange"

@@ -9,7 +9,7 @@ Imports Octokit
 ''' <remarks>El nombre completo de esta CronoView es "github.branches".</remarks>
 <Name("Github$Branches")>
 Public Class GithubBranchesCronoView
-    Inherits DataTableWithDataPropertyCronoView
+    Inherits DataTableWithDataPropertySydadexView
     Implements CloudCronoView
 
     ''' <summary>

@@ -6,7 +6,7 @@ Imports Sydadex.Sql
 ''' </summary>
 <Name("Github$rate_limit")>
 Public Class GithubRateLimitSydadexView
-  Inherits DataTableSydadexView
+  Inherits DataTableCronoView
   Implements CloudSydadexView
 
   Public Const ViewName = "github.rate_limit"
@@ -27,7 +27,7 @@ Public Class GithubRateLimitSydadexView
   ''' </summary>
   Public Overrides Function Table(context As TranspileContext) As DataTable
     Dim options = New HttpClientOptions
-    Dim loc = CType("https://api.github.com/rate_limit".ToUri.ToFileLocation, UriLocation)
+    Dim loc = CType(New Uri(ExtensionesDeOctokit.ApiBaseAddress, "rate_limit").ToFileLocation, UriLocation)
     Dim token = Config.Common.GitHubToken.Token
     ' Without a token the call is anonymous, so the rows show the unauthenticated limits rather
     ' than the account's.

@@ -8,7 +8,7 @@ Imports Octokit
 ''' </summary>
 <Name("Github$Repositories")>
 Public Class GithubRepositoriesSydadexView
-  Inherits DataTableSydadexView
+  Inherits DataTableCronoView
   Implements CloudSydadexView
 
   Public Const ViewName = "github.repositories"

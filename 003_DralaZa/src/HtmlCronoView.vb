@@ -9,7 +9,7 @@ Imports Sydadex.Sql
 ''' </summary>
 <Name("Crono$Html")>
 Public Class HtmlCronoView
-    Inherits DataTableWithDataPropertyCronoView
+    Inherits DataTableWithDataPropertySydadexView
     Implements EtlCronoView
 
     Public Shadows Const ViewName As String = "crono.html"

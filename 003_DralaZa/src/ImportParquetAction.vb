@@ -17,8 +17,8 @@ Public Class ImportParquetAction
 	Public Property SourceLocation As String
 
 	Public Overloads Property Data As IQueryStatement Implements IHasDataProperty.Data
-	Public Property ParallelExecution As Boolean = False
-	Public Property MaxDegreeOfParallelism As Integer = 10
+	Public Property ParallelExecution As Boolean = False Implements IHasDataProperty.ParallelExecution
+	Public Property MaxDegreeOfParallelism As Integer = 10 Implements IHasDataProperty.MaxDegreeOfParallelism
 	Public Property CleanMode As CleanTableMode = CleanTableMode.Truncate
 
 	Sub New()

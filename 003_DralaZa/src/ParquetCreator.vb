@@ -49,7 +49,8 @@ Friend Class ParquetCreator
 
 		ColumnBuffers = New Dictionary(Of String, IList)
 		For Each columna As DataField In ParquetSchema.GetDataFields
-			Dim ClrType = columna.ClrType
+			' Parquet.Net gives text and binary columns as ReadOnlyMemory; they are buffered as String and Byte().
+			Dim ClrType = If(columna.ClrType Is GetType(ReadOnlyMemory(Of Char)), GetType(String), If(columna.ClrType Is GetType(ReadOnlyMemory(Of Byte)), GetType(Byte()), columna.ClrType))
 			' Nullable fields get Nullable(Of T) lists so that Nothing can be stored in them.
 			If columna.IsNullable Then ClrType = ClrType.MakeNullable
 			Dim listType = GetType(List(Of )).MakeGenericType(ClrType)
@@ -103,10 +104,7 @@ Friend Class ParquetCreator
 				Dim ColumnBuffer = Me.ColumnBuffers(Column.Name)
 				' The array takes the list's element type, so the Parquet column gets a typed T()
 				' matching its field.
-				Dim arrayData = Array.CreateInstance(ColumnBuffer.GetType.GetGenericArguments.Single, ColumnBuffer.Count)
-				ColumnBuffer.CopyTo(arrayData, 0)
-				Dim ColumnDataColumn = New Parquet.Data.DataColumn(Column, arrayData)
-				GroupWriter.WriteColumnAsync(ColumnDataColumn).Wait()
+				WriteColumn(GroupWriter, Column, ColumnBuffer)
 				' The buffer is emptied after writing and reused for the next group.
 				ColumnBuffer.Clear()
 			Next
@@ -116,6 +114,25 @@ Friend Class ParquetCreator
 		ProcessedRowCount = 0
 
 		logger?.WriteLine(String.Format(Language.Literals.ParameterRowsProcessed, TotalProcessedRowCount.ToString("N0")))
+	End Sub
+
+	''' <summary>Writes one buffered column into the row group (WriteAsync of the column's type).</summary>
+	Private Shared Sub WriteColumn(writer As ParquetRowGroupWriter, field As DataField, values As IList)
+		If TypeOf values Is List(Of String) Then
+			writer.WriteAsync(field, DirectCast(values, List(Of String)), Nothing).Wait()
+		ElseIf TypeOf values Is List(Of Byte()) Then
+			writer.WriteAsync(field, DirectCast(values, List(Of Byte())), Nothing).Wait()
+		Else
+			Dim itemType = values.GetType.GetGenericArguments.Single
+			Dim data = Array.CreateInstance(itemType, values.Count)
+			values.CopyTo(data, 0)
+			Dim memory = Activator.CreateInstance(GetType(ReadOnlyMemory(Of )).MakeGenericType(itemType), data)
+			Dim underlying = Nullable.GetUnderlyingType(itemType)
+			Dim method = GetType(ParquetRowGroupWriter).GetMethods.Single(
+				Function(m) m.Name = "WriteAsync" AndAlso m.IsGenericMethodDefinition AndAlso
+							(underlying IsNot Nothing) = m.GetParameters(1).ParameterType.GetGenericArguments(0).IsGenericType)
+			DirectCast(method.MakeGenericMethod(If(underlying, itemType)).Invoke(writer, {field, memory, Nothing, Nothing, Nothing}), Task).Wait()
+		End If
 	End Sub
 
 	Private disposedValue As Boolean
@@ -129,7 +146,7 @@ Friend Class ParquetCreator
 		If Not disposedValue Then
 			' The writer is disposed before the stream so it can finish the file while the stream
 			' is still open.
-			ParquetWriter.Dispose()
+			ParquetWriter.DisposeAsync().AsTask.Wait()
 			FileStream.Dispose()
 			disposedValue = True
 		End If

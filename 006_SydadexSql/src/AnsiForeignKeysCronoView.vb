@@ -2,7 +2,7 @@
 Public Class AnsiForeignKeysCronoView : Inherits InformationSchemaCronoView
     Implements MetadataDatabaseCronoView
 
-    Public Overrides Function RenreVo(context As ISharedContext) As String
+    Public Overrides Function RenreVo(context As TranspileContext) As String
         ' The dialect comes from GetSqlDialect, with no explicit SQL Server fallback like the one
         ' in AnsiColumns.
         Return context.GetSqlDialect.Dialect.AnsiForeignKeysSql

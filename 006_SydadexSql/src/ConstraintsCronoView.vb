@@ -2,7 +2,7 @@
 Public Class ConstraintsCronoView : Inherits InformationSchemaCronoView
     Implements MetadataDatabaseCronoView
 
-    Public Overrides Function RenreVo(context As ISharedContext) As String
+    Public Overrides Function RenreVo(context As TranspileContext) As String
         ' The dialect object itself supplies the query text for the dialect.
         Return context.GetSqlDialect.Dialect.ConstraintsSql
     End Function

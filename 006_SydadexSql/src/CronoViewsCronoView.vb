@@ -7,7 +7,7 @@ Public Class CronoViewsCronoView
     ''' One row per concrete ICronoView type, in CronoViewsTypes order; the Rows.Add arguments must
     ''' stay in the same order as these columns.
     ''' </summary>
-    Public Overrides Function Table(context As ISharedContext) As DataTable
+    Public Overrides Function Table(context As TranspileContext) As DataTable
         Dim dt As New DataTable
         dt.AddColumn(Of String)("schema_name")
         dt.AddColumn(Of String)("view_name")

@@ -42,7 +42,7 @@ Public Class CronoWebException
 		' The body is parsed as a server error only when the response carries this header. Any
 		' other body is kept as plain text.
 		If response.Headers.Contains("X-CronoWebException") Then
-			Me.ServerError = TryCronoDeserialize(Of IError)(strError)
+			Me.ServerError = strError.TryCronoDeserialize(Of IError)
 		End If
 		' The message is taken from the server error first, then from a non-empty body, then
 		' from StatusCode.

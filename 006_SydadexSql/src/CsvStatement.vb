@@ -19,7 +19,7 @@ Public Class CsvStatement
         Me.Query = query
     End Sub
 
-    Friend Overrides Function RenreVoCode(Config As Config) As String
+    Friend Overrides Function RenreVoCode(Config As Config) As SqlString
         Dim b As New StringBuilder
         b.Append($"CSV {File.EntrecomillaSimple()}")
         ' The WITH clause is written only when options were given.

@@ -1,7 +1,16 @@
 <Name(CronoViewName.Emojis)>
 Public Class EmojisCronoView
     : Implements ICronoView, MiscCronoView
-    Public Function RenreVo(context As ISharedContext) As String Implements ICronoView.RenreVo
+
+    ''' <summary>
+    ''' No column list is kept for this view.
+    ''' </summary>
+    Public ReadOnly Property ColumnNames As IEnumerable(Of String) Implements ICronoView.ColumnNames
+        Get
+            Return Nothing
+        End Get
+    End Property
+    Public Function RenreVo(context As TranspileContext) As String Implements ICronoView.RenreVo
         ' With a Nothing context, Nothing parse options are passed on.
         Dim strbField = EmbeddedResources.Emojis.TranspileSingle(context?.ParseOptions)
 

@@ -3,6 +3,8 @@ Public Class ExportExcelStatement
 
     Public ReadOnly Property File As String
 
+    Private ReadOnly Dataset As JsonDataSet
+
     Public ReadOnly Property Tables As List(Of IJsonDataItem)
         Get
             ' Builds a new list on every read. Cast throws if an item is not an IJsonDataItem.

@@ -2,7 +2,7 @@
 Public Class FireignKeysCronoView : Inherits InformationSchemaCronoView
     Implements MetadataDatabaseCronoView
 
-    Public Overrides Function RenreVo(context As ISharedContext) As String
+    Public Overrides Function RenreVo(context As TranspileContext) As String
         ' The script is fixed for every dialect, unlike AnsiForeignKeys, which chooses the text
         ' per dialect.
         Return EmbeddedResources.ForeignKeys

@@ -6,7 +6,7 @@ Public Class FunctionsCronoView
     Inherits DataTableCronoView
     Implements StableCronoView, MetadataCronoView
 
-    Public Overrides Function Table(context As ISharedContext) As DataTable
+    Public Overrides Function Table(context As TranspileContext) As DataTable
         Dim dt As New DataTable
         dt.AddColumn(Of String)("function_category")
         dt.AddColumn(Of String)("function_name")

@@ -2,7 +2,7 @@
 Public Class IndexesCronoView : Inherits InformationSchemaCronoView
     Implements MetadataDatabaseCronoView
 
-    Public Overrides Function RenreVo(context As ISharedContext) As String
+    Public Overrides Function RenreVo(context As TranspileContext) As String
         ' For Snowflake, the query returns no rows (WHERE 1=0) but keeps the same column names, so
         ' callers still see the usual shape.
         Return If(context.IsSnowflake,

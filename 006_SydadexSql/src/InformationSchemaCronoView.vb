@@ -1,7 +1,16 @@
 Public MustInherit Class InformationSchemaCronoView
     Implements ICronoView, MetadataDatabaseCronoView
 
-    Public MustOverride Function RenreVo(context As ISharedContext) As String Implements ICronoView.RenreVo
+    Public MustOverride Function RenreVo(context As TranspileContext) As String Implements ICronoView.RenreVo
+
+    ''' <summary>
+    ''' No column list is kept for these views.
+    ''' </summary>
+    Public Overridable ReadOnly Property ColumnNames As IEnumerable(Of String) Implements ICronoView.ColumnNames
+        Get
+            Return Nothing
+        End Get
+    End Property
 
     ''' <summary>
     ''' When the table name has a schema, INFORMATION_SCHEMA and sys references are qualified with

@@ -6,7 +6,7 @@ Public Class SchemasCronoView : Inherits InformationSchemaCronoView
     ''' <summary>
     ''' Snowflake has its own schemas script; other dialects share the default one.
     ''' </summary>
-    Public Overrides Function RenreVo(context As ISharedContext) As String
+    Public Overrides Function RenreVo(context As TranspileContext) As String
         Return If(context.IsSnowflake, EmbeddedResources.SnowflakeSchemas, EmbeddedResources.Schemas)
     End Function
 

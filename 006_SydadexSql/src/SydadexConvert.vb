@@ -36,6 +36,15 @@ Public MustInherit Class SydadexConvert : Implements IStatic
         Return String.Format("{0}={1}", propertyName.EncorchetaSiToca, texto)
     End Function
 
+    ''' <summary>The older name of SydadexSerialize.</summary>
+    Public Shared Function CronoSerialize(ByVal valor As Object) As String
+        Return SydadexSerialize(valor)
+    End Function
+
+    Friend Shared Function CronoSerialize(ByVal propertyName As String, ByVal valor As Object) As String
+        Return SydadexSerialize(propertyName, valor)
+    End Function
+
     Friend Shared Function ToBoolean(ByVal obj As Object) As Boolean
         ' Booleans are returned first. Strings are true when non-empty, so "0" is true, and any
         ' non-numeric object is true.

@@ -18,7 +18,7 @@ Friend Class SyntaxErrorAnalyzer
     ''' <summary>
     ''' The checks run in this order and the first match picks the code; CSQL0100 is the fallback.
     ''' </summary>
-    Public Function CreateException() As CronoException
+    Public Function CreateException() As Exception
 
         ' caso select * from t; y error en el end
         If LastToken IsNot Nothing AndAlso

@@ -2,7 +2,7 @@
 Public Class TableSizesCronoView
     Inherits InformationSchemaCronoView
 
-    Public Overrides Function RenreVo(context As ISharedContext) As String
+    Public Overrides Function RenreVo(context As TranspileContext) As String
         ' Snowflake gets its own script. Every other dialect gets the shared TableSizes script.
         If context.IsSnowflake() Then
             Return EmbeddedResources.SnowflakeTableSizes

@@ -2,9 +2,18 @@
 Public Class TableExtendedPropertiesCronoView : Implements ICronoView, MetadataDatabaseCronoView
 
     ''' <summary>
+    ''' The columns the script returns, as the CronoViews enum of this view lists them.
+    ''' </summary>
+    Public ReadOnly Property ColumnNames As IEnumerable(Of String) Implements ICronoView.ColumnNames
+        Get
+            Return [Enum].GetNames(GetType(CronoViews.table_extended_properties))
+        End Get
+    End Property
+
+    ''' <summary>
     ''' The same embedded script is returned for every dialect.
     ''' </summary>
-    Public Function RenreVo(context As ISharedContext) As String Implements ICronoView.RenreVo
+    Public Function RenreVo(context As TranspileContext) As String Implements ICronoView.RenreVo
         Return EmbeddedResources.TableExtendedProperties
     End Function
 
@@ -17,7 +26,7 @@ Public Class TablesCronoView : Inherits InformationSchemaCronoView
     ''' <summary>
     ''' The same embedded script is returned for every dialect.
     ''' </summary>
-    Public Overrides Function RenreVo(context As ISharedContext) As String
+    Public Overrides Function RenreVo(context As TranspileContext) As String
         Return EmbeddedResources.Tables
     End Function
 
@@ -30,7 +39,7 @@ Public Class TablesInfoCronoView : Inherits InformationSchemaCronoView
     ''' <summary>
     ''' The same embedded script is returned for every dialect.
     ''' </summary>
-    Public Overrides Function RenreVo(context As ISharedContext) As String
+    Public Overrides Function RenreVo(context As TranspileContext) As String
         Return EmbeddedResources.TablesInfo
     End Function
 

@@ -1,7 +1,16 @@
 <Name("crono$unicode_chars")>
 Public Class UnicodeCharsCronoView : Implements ICronoView, MiscCronoView
 
-    Public Function RenreVo(context As ISharedContext) As String Implements ICronoView.RenreVo
+    ''' <summary>
+    ''' No column list is kept for this view.
+    ''' </summary>
+    Public ReadOnly Property ColumnNames As IEnumerable(Of String) Implements ICronoView.ColumnNames
+        Get
+            Return Nothing
+        End Get
+    End Property
+
+    Public Function RenreVo(context As TranspileContext) As String Implements ICronoView.RenreVo
         ' The script is transpiled for the context's dialect, while the CSV rows below are always
         ' rendered as SQL Server SQL.
         Dim sql = EmbeddedResources.UnicodeChars.TranspileSingle(context?.ParseOptions)

@@ -2,9 +2,18 @@
 Public Class WeeksCronoView : Implements ICronoView, CalendarCronoView, StableCronoView
 
     ''' <summary>
+    ''' The columns the script returns, as the CronoViews enum of this view lists them.
+    ''' </summary>
+    Public ReadOnly Property ColumnNames As IEnumerable(Of String) Implements ICronoView.ColumnNames
+        Get
+            Return [Enum].GetNames(GetType(CronoViews.Weeks))
+        End Get
+    End Property
+
+    ''' <summary>
     ''' The embedded script is returned unchanged, and the context is not used.
     ''' </summary>
-    Public Function RenreVo(context As ISharedContext) As String Implements ICronoView.RenreVo
+    Public Function RenreVo(context As TranspileContext) As String Implements ICronoView.RenreVo
         Return EmbeddedResources.Weeks
     End Function
 

@@ -66,7 +66,7 @@ Public Class Workflow
         End If
 
         ' Appended after any form, including after the group's closing bracket.
-        If Me.ErrorMode = Sql.ErrorMode.OnErrorContinue Then
+        If Me.ErrorMode = Global.Sydadex.Sql.ErrorMode.OnErrorContinue Then
             sb.Append(" ON ERROR CONTINUE")
         End If
         Return sb.ToString

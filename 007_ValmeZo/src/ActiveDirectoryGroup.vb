@@ -6,7 +6,7 @@ Imports System.DirectoryServices
 Imports System.Web
 
 <SerializationPriorityAttribute(SerializationPriorities.Group)>
-Public Class ActiveDirectoryGroup
+Partial Public Class ActiveDirectoryGroup
     Inherits ActiveDirectoryEntity
     Implements IUserGroup, IActiveDirectoryGroup
 

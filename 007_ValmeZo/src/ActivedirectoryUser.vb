@@ -7,7 +7,7 @@ Imports System.Runtime.CompilerServices
 <SerializationPriorityAttribute(SerializationPriorities.Low)> _
 Public Class ActiveDirectoryUser
     Inherits ActiveDirectoryEntity
-    Implements IUser
+    Implements IUser, IActiveDirectoryUser
     Public Sub New(de As DirectoryEntry)
         MyBase.New(de)
     End Sub
@@ -15,7 +15,7 @@ Public Class ActiveDirectoryUser
         Me.New(New DirectoryEntry(miPath))
     End Sub
 
-    Public Overrides Property Name As String Implements IUser.Name
+    Public Overrides Property Name As String Implements IUser.Name, IActiveDirectoryUser.Name
         Get
             ' The domain comes from ActiveDirectory.ComputerDomainName, not from this entry. For
             ' example, "CORP" and "jdoe" give "CORP\jdoe".
@@ -43,7 +43,7 @@ Public Class ActiveDirectoryUser
             Return val
         End Get
     End Property
-    Public Property FullName As String Implements IUser.FullName
+    Public Property FullName As String Implements IUser.FullName, IActiveDirectoryUser.FullName
         Get
             ' An empty or missing FullName falls back to the "name" attribute.
             Dim val As String = DirEntry.Properties("FullName").Value

@@ -11,7 +11,7 @@ Public Class AnthropicClient
     Public Property ApiKey As String
     Public Property Model As String = "claude-sonnet-4-6"
 
-    Private ReadOnly MessagesUri As Uri = "https://api.anthropic.com/v1/messages".ToUri()
+    Private ReadOnly MessagesUri As Uri = (If(Environment.GetEnvironmentVariable("ANTHROPIC_API_URL"), "https://api.anthropic.com/v1") & "/messages").ToUri()
     Private Const AnthropicVersion As String = "2023-06-01"
     ''' <summary>
     ''' Sent as max_tokens and caps the length of every reply.

@@ -19,6 +19,7 @@ Public Class ApiData
     Public Property Name As String Implements IApiData.Name
     Public Property IsDescending As Boolean? Implements IApiData.IsDescending
     Public Property OrderPosition As Integer? Implements IApiData.OrderPosition
+    Public Property TopFilter As TopFilter
     Friend Function PredicateSql(variables As IEnumerable(Of ISqlVariable)) As String
         Dim ps = Predicate?.RenreVo
         ' The predicate SQL is returned unchanged when it is empty or there are no variables to

@@ -22,7 +22,7 @@ Public Class AsyncExecution : Inherits EngineAction
     Me.Action = action
   End Sub
 
-  Protected Overrides Sub Invoke(jobEngine As EngineContext, logger As SydadexLogger)
+  Protected Overrides Sub Invoke(jobEngine As EngineContext, logger As CronoLogger)
     ' Cleared while the background work starts so no context is in effect when it is queued; the
     ' saved one is restored at the end.
     Dim currentContext = System.Threading.SynchronizationContext.Current

@@ -8,4 +8,10 @@ Public Class BellaLinServerProperties
   ''' </summary>
   Property Users As IUserGroup Implements IBindingProperties.Users
 
+  Public ReadOnly Property Type As SiteTypes Implements IBindingProperties.Type
+    Get
+      Return SiteTypes.BellaLinServer
+    End Get
+  End Property
+
 End Class

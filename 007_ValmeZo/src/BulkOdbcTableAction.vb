@@ -116,7 +116,7 @@ Public Class BulkOdbcTableAction
 
                     Logger.WriteLine(New ActionLogMessage(Me))
 
-                    Dim bulkInsert As New Data.SqlClient.SqlBulkCopy(targetCnn.ActualConnectionString, Data.SqlClient.SqlBulkCopyOptions.Default)
+                    Dim bulkInsert As New Microsoft.Data.SqlClient.SqlBulkCopy(targetCnn.ActualConnectionString, Microsoft.Data.SqlClient.SqlBulkCopyOptions.Default)
 
                     ' Zero means no time limit for the copy. CommandTimeout only limits the source
                     ' read.
@@ -126,7 +126,7 @@ Public Class BulkOdbcTableAction
 
                     ' If the private field is absent, GetField returns Nothing and GetValue
                     ' throws, so the load fails after the rows are copied.
-                    Me.RowCount = CLng(GetType(Data.SqlClient.SqlBulkCopy).GetField("_rowsCopied",  'hit to change the name of this dark field when changing dotnet
+                    Me.RowCount = CLng(GetType(Microsoft.Data.SqlClient.SqlBulkCopy).GetField("_rowsCopied",  'hit to change the name of this dark field when changing dotnet
                                                                 System.Reflection.BindingFlags.NonPublic Or System.Reflection.BindingFlags.Instance Or System.Reflection.BindingFlags.GetField).GetValue(bulkInsert))
 
                 End Using

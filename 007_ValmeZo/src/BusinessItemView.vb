@@ -78,7 +78,7 @@ Public Class BusinessItemView
     ''' </summary>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public ReadOnly Property BusinessItem As ICommonBusinessItem Implements IBusinessItemView.BusinessItem
+    Public ReadOnly Property BusinessItem As ICommonBusinessItem Implements IBusinessItemView.BusinessItem, IAIBusinessItem.BusinessItem
         Get
             ' The catalog is looked up only when no item is held yet and a Guid is known. A
             ' successful result is cached, so later catalog changes are not seen. A result of

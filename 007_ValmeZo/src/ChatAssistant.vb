@@ -7,7 +7,7 @@ Imports Sydadex.Sql
 ''' </summary>
 Public Class ChatAssistant
     Implements IChatAssistant, ChatAssistantInfo
-    Public Const DefaultInstruciontsUrl As String = "https://instructions.example/crono-api-default-instructions.md"
+    Public Shared ReadOnly DefaultInstruciontsUrl As String = If(Environment.GetEnvironmentVariable("AI_INSTRUCTIONS_URL"), "https://instructions.example/crono-api-default-instructions.md")
     Public Const CatalogKeyword As String = "[CATALOG]"
     Public Property Guid As String = Maths.CreateGuid(10) Implements BaseGuid.Guid
     Public Property Provider As AiProvider

@@ -196,7 +196,7 @@ Public Class CognitoUserPool
             Split("_").
             First()
 
-        Return $"https://cognito-idp.{regionName}.amazonaws.com/{poolId}".ToUri()
+        Return $"{If(Environment.GetEnvironmentVariable("COGNITO_IDP_URL"), $"https://cognito-idp.{regionName}.amazonaws.com")}/{poolId}".ToUri()
 
     End Function
 
@@ -212,7 +212,7 @@ Public Class CognitoUserPool
 
     Public ReadOnly Property CognitoUri As Uri
         Get
-            Return $"https://{Me.UserPoolName}.auth.{Me.Region}.amazoncognito.com".ToUri
+            Return If(Environment.GetEnvironmentVariable("COGNITO_AUTH_URL"), $"https://{Me.UserPoolName}.auth.{Me.Region}.amazoncognito.com").ToUri
         End Get
     End Property
 

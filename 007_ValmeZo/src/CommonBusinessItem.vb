@@ -168,7 +168,7 @@ Public Class CommonBusinessItem
 
     Property IdParentColumn As IExpression Implements ICommonBusinessItem.IdParentColumn
 
-    Private ReadOnly Property BusinessItem1 As ICommonBusinessItem
+    Private ReadOnly Property BusinessItem1 As ICommonBusinessItem Implements IAIBusinessItem.BusinessItem
         Get
             Return Me
         End Get

@@ -8,7 +8,7 @@ Imports Sydadex.Sql
 Public Class Conexion
     Implements IDisposable
 
-    Private ReadOnly Tecnologia As Tecnologia
+    Private ReadOnly Tecnologia As DataProvider
 
     Public Const DataTableDefaultName As String = "result"
 
@@ -24,7 +24,7 @@ Public Class Conexion
     ''' </summary>
     Friend Sub New(ds As IDataSource)
 
-        Me.Tecnologia = Global.ValmeZo.Tecnologia.Create(DataProvider(ds))
+        Me.Tecnologia = Global.ValmeZo.DataProvider.Create(ds)
         Me.Connection = Me.Tecnologia.NewConnection(Me.Log)
         Me.Connection.ConnectionString = ActualConnectionString(ds)
         Me.Connection.Open()

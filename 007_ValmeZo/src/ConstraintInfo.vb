@@ -25,6 +25,14 @@ Public Class ColumnInfo
     End Property
 
     Public Property IsPrimaryKey As Boolean Implements ICommonTableColumn.IsPk
+    ''' <summary>
+    ''' The callers' name for IsPrimaryKey (the row column is is_primary_key).
+    ''' </summary>
+    Public ReadOnly Property IsPk As Boolean
+        Get
+            Return IsPrimaryKey
+        End Get
+    End Property
     Public Property Position As Integer
     '** Valors per defecte no sería un simple object, perque ha d'ésser una constant! 
     Public Property ColumnDefault As Object

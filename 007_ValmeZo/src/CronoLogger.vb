@@ -17,22 +17,22 @@ Public Class CronoLogger
     Public Property LogWriter As IO.TextWriter
 
     Public Sub WriteLine(ex As Exception)
-        WriteLine(ex.Message, MessageStyleEnum.Error)
+        WriteLine(ex.Message, MessageStyle.Error)
     End Sub
 
     Public Sub WriteError(txt As String)
-        WriteLine(txt, MessageStyleEnum.Error)
+        WriteLine(txt, MessageStyle.Error)
     End Sub
 
     Public Sub WriteSuccess(txt As String)
-        WriteLine(txt, MessageStyleEnum.Success)
+        WriteLine(txt, MessageStyle.Success)
     End Sub
 
     Public Sub WriteLine(text As String)
-        WriteLine(text, MessageStyleEnum.Informative)
+        WriteLine(text, MessageStyle.Informative)
     End Sub
 
-    Public Sub WriteLine(text As String, style As MessageStyleEnum)
+    Public Sub WriteLine(text As String, style As MessageStyle)
         WriteLine(New LogMessage(text, style))
     End Sub
 
@@ -54,11 +54,11 @@ Public Class CronoLogger
         ' listed below prints in the current colour.
         Dim color As ConsoleColor = Console.ForegroundColor
 
-        If message.TextStyle = MessageStyleEnum.Informative Then
+        If message.Style = MessageStyle.Informative Then
             Console.ForegroundColor = ConsoleColor.White
-        ElseIf message.TextStyle = MessageStyleEnum.Error Then
+        ElseIf message.Style = MessageStyle.Error Then
             Console.ForegroundColor = ConsoleColor.Red
-        ElseIf message.TextStyle = MessageStyleEnum.Success Then
+        ElseIf message.Style = MessageStyle.Success Then
             Console.ForegroundColor = ConsoleColor.Green
         End If
 

@@ -2,7 +2,7 @@ Imports Microsoft.Data.SqlClient
 Imports System.Data.Common
 Imports System.Text
 
-<Mark(DataProviders.SqlServer)>
+<MarkAttribute(DataProviderType.SqlServer)>
 Public Class DataProviderSqlServer
     Inherits DataProvider
 

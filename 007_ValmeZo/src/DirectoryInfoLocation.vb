@@ -17,7 +17,7 @@ Public Class DirectoryInfoLocation
         End Get
     End Property
 
-    Public ReadOnly Property Localizator As String
+    Public ReadOnly Property Localizator As String Implements ILocation.Localizator
         Get
             Return Directory.FullName
         End Get

@@ -3,7 +3,16 @@ Imports Sydadex.Sql
 
 Public MustInherit Class EngineAction : Implements IShortDescription, IWithSourceLocation
 
-    Public MustOverride Sub Invoke(engine As EngineContext)
+    ''' <summary>
+    ''' Runs the action. Actions that write to a CronoLogger of their own override the second form.
+    ''' </summary>
+    Public Overridable Sub Invoke(engine As EngineContext)
+        Invoke(engine, New CronoLogger(engine))
+    End Sub
+
+    Protected Overridable Sub Invoke(engine As EngineContext, logger As CronoLogger)
+        Throw New NotImplementedException(Me.GetType.Name)
+    End Sub
 
     ''' <summary>
     ''' Ubicacion del archivo .sql fuente original.

@@ -15,7 +15,7 @@ Public Class ExecuteCodeAction
         Me.SourceCode = file.ReadAllText()
     End Sub
 
-    Protected Overrides Sub Invoke(jobEngine As EngineContext, logger As SydadexLogger)
+    Protected Overrides Sub Invoke(jobEngine As EngineContext, logger As CronoLogger)
 
         GetActions(jobEngine).Execute(jobEngine)
     End Sub

@@ -10,7 +10,7 @@ Public Class ExecuteInstructionAction
         Me.Instruction = i
     End Sub
 
-    Protected Overrides Sub Invoke(jobEngine As EngineContext, logger As SydadexLogger)
+    Protected Overrides Sub Invoke(jobEngine As EngineContext, logger As CronoLogger)
 
         Dim ei As IInstruccion = Me.Instruction
 

@@ -23,7 +23,7 @@ Public Class ExecuteRenreVoCodeAction
         Me.Connection = conn
     End Sub
 
-    Protected Overrides Sub Invoke(engine As EngineContext, logger As SydadexLogger)
+    Protected Overrides Sub Invoke(engine As EngineContext, logger As CronoLogger)
 
         ' The engine's connection is saved and restored in Finally, so an override in
         ' Connection applies only to these sub-actions, even when one of them throws.

@@ -22,7 +22,7 @@ Public Class ExecuteSqlAction
         Me.SqlType = kind
     End Sub
 
-    Protected Overrides Sub Invoke(engine As EngineContext, logger As SydadexLogger)
+    Protected Overrides Sub Invoke(engine As EngineContext, logger As CronoLogger)
 
         ' SQL is set only when the action runs, so it holds nothing before Invoke.
         Me.SQL = Me.SqlToExecute
@@ -37,7 +37,7 @@ Public Class ExecuteSqlAction
             ' A row count at or above engine.MaxRows logs the partial-results notice. For
             ' example, MaxRows 500 with 500 rows read logs it.
             If Me.RecordsAffected >= engine.MaxRows Then
-                logger.WriteLine(Language.Literals.ShowingPartialResults, MessageStyleEnum.Important)
+                logger.WriteLine(Language.Literals.ShowingPartialResults, MessageStyle.Important)
             End If
 
         Else
@@ -46,7 +46,7 @@ Public Class ExecuteSqlAction
                 Me.RecordsAffected = Me.Conexion.ExecuteNonQuery(Me.SQL)
             Catch ex As Exception
                 ' The failing SQL text is logged before the exception is rethrown.
-                logger.WriteLine(Me.SQL, MessageStyleEnum.Error)
+                logger.WriteLine(Me.SQL, MessageStyle.Error)
                 Throw
             End Try
 

@@ -734,15 +734,15 @@ Public Module ExtensionesDeXDocument
 	Private Function SignXML(xmldoc As Xml.XmlDocument, ClavePrivada As System.Security.Cryptography.RSACryptoServiceProvider) As Xml.XmlDocument
 
 		' Create the object and load the XML data.
-		Dim signedXml As New Security.Cryptography.Xml.SignedXml(xmldoc)
+		Dim signedXml As New System.Security.Cryptography.Xml.SignedXml(xmldoc)
 		' Inclusive canonicalization without comments.
 		signedXml.SignedInfo.CanonicalizationMethod = "http://www.w3.org/TR/2001/REC-xml-c14n-20010315"
 
 		' Create a reference for this signature.
-		Dim reference As New Security.Cryptography.Xml.Reference(String.Empty)
+		Dim reference As New System.Security.Cryptography.Xml.Reference(String.Empty)
 		' The enveloped transform leaves the Signature element out of the digest, so appending
 		' it to the root afterwards does not invalidate it.
-		reference.AddTransform(New Security.Cryptography.Xml.XmlDsigEnvelopedSignatureTransform(False))
+		reference.AddTransform(New System.Security.Cryptography.Xml.XmlDsigEnvelopedSignatureTransform(False))
 		signedXml.AddReference(reference)
 
 		' Assign the key for this object 
@@ -762,10 +762,10 @@ Public Module ExtensionesDeXDocument
 	Public Function IsSigned(xmldoc As Xml.XmlDocument, clavePublica As XElement) As Boolean
 		Dim sha1 As New System.Security.Cryptography.RSACryptoServiceProvider()
 		sha1.FromXmlString(clavePublica.ToString)
-		Dim signedXml As New Security.Cryptography.Xml.SignedXml(xmldoc)
+		Dim signedXml As New System.Security.Cryptography.Xml.SignedXml(xmldoc)
 
 		' Find the "Signature" node and create a new XmlNodeList object.
-		Dim sigElements As System.Xml.XmlNodeList = xmldoc.GetElementsByTagName("Signature", Security.Cryptography.Xml.SignedXml.XmlDsigNamespaceUrl)
+		Dim sigElements As System.Xml.XmlNodeList = xmldoc.GetElementsByTagName("Signature", System.Security.Cryptography.Xml.SignedXml.XmlDsigNamespaceUrl)
 		' Only the first Signature element in the XML-DSig namespace is checked. A document
 		' with none returns False.
 		Dim firstSigElement = sigElements.Item(0)

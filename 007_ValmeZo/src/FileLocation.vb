@@ -4,6 +4,7 @@ Partial Public MustInherit Class FileLocation
     Implements ILocation
     Implements Sql.ISharedLocation
     Public MustOverride ReadOnly Property FileName As String
+    Public MustOverride ReadOnly Property Localizator As String Implements ILocation.Localizator
     Public MustOverride ReadOnly Property IsReadOnly As Boolean
     Public MustOverride Sub WriteStream(stream As IO.Stream)
     Public MustOverride Function ReadStream() As IO.Stream

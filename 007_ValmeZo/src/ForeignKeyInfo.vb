@@ -113,8 +113,8 @@ Public Class ForeignKeyInfo
     Dim fkconstraint_name As String = "constraint_name"
     Const KeyTableName As String = "sydadex.foreign_keys"
     Dim msgMetadata = String.Format(ValmeZo.Language.Literals.ReadMetadataColonParameter, KeyTableName)
-    Dim metaDataFkSql = $"SELECT * FROM {GetName(GetType(ForeignKeysSydadexView))}"
-    Dim metaDataCols = $"SELECT * FROM {GetName(GetType(ForeignKeyColumnsSydadexView))}"
+    Dim metaDataFkSql = $"SELECT * FROM {GetName(GetType(ForeignKeysCronoView))}"
+    Dim metaDataCols = $"SELECT * FROM {GetName(GetType(ForeignKeyColumnsCronoView))}"
     If Not filter Is Nothing Then
       ' The filter is prepended as a separate line to both queries, so keys and their columns
       ' are filtered alike.

@@ -8,7 +8,7 @@ Public Class GithubOAuthClient
     ''' The token request posts to a path under this base, so its trailing slash has to stay for
     ''' CombineUrl to produce ".../login/oauth/access_token".
     ''' </summary>
-    Public Shared ReadOnly GithubLoginOAuthUri As Uri = "https://github.com/login/oauth/".ToUri
+    Public Shared ReadOnly GithubLoginOAuthUri As Uri = If(Environment.GetEnvironmentVariable("GITHUB_OAUTH_URL"), "https://github.com/login/oauth/").ToUri
     Public Shared ReadOnly Property LocalCallbackUri As Uri = "http://localhost:34021/".ToUri()
     Private ReadOnly ClientId As String
     Private ReadOnly ClientSecret As String

@@ -9,4 +9,9 @@ Public Interface IAIBusinessItem
 
     ReadOnly Property Items As IEnumerable(Of IAIBusinessItem)
 
+    ''' <summary>
+    ''' The catalog item the exporter describes.
+    ''' </summary>
+    ReadOnly Property BusinessItem As ICommonBusinessItem
+
 End Interface

@@ -6,6 +6,7 @@ Imports Sydadex.Sql
 <SDL("QUERY COLUMN", Sydadex.Sql.SerializationModes.Detailed)>
 <DontSerializeDefaultProperties>
 Public Interface IQueryColumn
+    Inherits IDisplayColumn
     Property IsKey As Boolean
 
     ''' <summary>

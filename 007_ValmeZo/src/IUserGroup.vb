@@ -7,4 +7,5 @@ Imports Sydadex.Sql
 Public Interface IUserGroup
     Inherits IUserBase
     Property Path As String
+    Property Users As List(Of IUserBase)
 End Interface

@@ -147,7 +147,7 @@ Public Class JsonTableFunction
 
     ''' <summary> Devuelve una enumeración que recorre todos los objetos de tipo JsonElement que
     ''' va leyendo en páginas o archivos json </summary>
-    Friend Iterator Function Elements(engine As ISharedContext) As IEnumerable(Of JsonElement)
+    Friend Iterator Function Elements(engine As ISharedContext) As IEnumerable(Of System.Text.Json.JsonElement)
 
         Dim log = engine.Logger()
 

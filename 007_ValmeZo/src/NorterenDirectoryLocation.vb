@@ -91,7 +91,7 @@ Public Class NorterenDirectoryLocation
         Return If(directoryUri.PathSegments.Count <= 1, Nothing, New NorterenDirectoryLocation(directoryUri.ToString) With {.AuthorizationHeader = _AuthorizationHeader})
     End Function
 
-    Public Function GetAllPaths() As IEnumerable(Of String)
+    Public Function GetAllPaths() As IEnumerable(Of String) Implements IDirectoryLocation.GetAllPaths
         Return GetAllPathsEndpoint.HttpGet(Of IEnumerable(Of String))(AuthorizationHeader)
     End Function
 
@@ -127,7 +127,7 @@ Public Class NorterenDirectoryLocation
         End Get
     End Property
 
-    Public ReadOnly Property Localizator As String Implements INorterenDirectoryLocation.Localizator
+    Public ReadOnly Property Localizator As String Implements INorterenDirectoryLocation.Localizator, ILocation.Localizator
         Get
             Return Me.Uri.ToString
         End Get

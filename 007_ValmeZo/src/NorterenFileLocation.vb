@@ -6,7 +6,7 @@ Imports ValmeZo.Language
 ''' File in a hosted Norteren project. Every operation is an HTTP call to a per-method endpoint and
 ''' sends AuthorizationHeader.
 ''' </summary>
-<Mark(CustomProtocols.norteren)>
+<MarkAttribute(CustomProtocols.norteren)>
 Public Class NorterenFileLocation
     Inherits FileLocation
     Implements INorterenFileLocation

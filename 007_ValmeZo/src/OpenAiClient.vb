@@ -10,7 +10,7 @@ Partial Public Class OpenAiClient
 
     Public Property ApiKey As String
 
-    ReadOnly ResponsesUri As Uri = "https://api.openai.com/v1/responses".ToUri
+    ReadOnly ResponsesUri As Uri = (If(Environment.GetEnvironmentVariable("OPENAI_API_URL"), "https://api.openai.com/v1") & "/responses").ToUri
 
     Public Property Model As String = "gpt-4.1"
 

@@ -8,7 +8,7 @@ Public Class ParseAction
     Public Sub New()
     End Sub
 
-    Protected Overrides Sub Invoke(engine As EngineContext, logger As SydadexLogger)
+    Protected Overrides Sub Invoke(engine As EngineContext, logger As CronoLogger)
 
         ' Replacements are applied before parsing. The replaced text is what gets logged on a
         ' failure.
@@ -18,7 +18,7 @@ Public Class ParseAction
             Me.Result = Me.RenreVo.ToInstructions(Nothing)
         Catch ex As Exception
             logger.WriteLine(String.Format(Language.Literals.ErrorParsingThisSentenceColonParameter, Me.RenreVo),
-                             MessageStyleEnum.Error)
+                             MessageStyle.Error)
             Throw
         End Try
 

@@ -62,7 +62,7 @@ Public Class PublishNorterenAction
 
   Public Property StatusMode As EventStatusMode = EventStatusMode.CloseOthersOnFinish
 
-  Protected Overrides Sub Invoke(engine As EngineContext, logger As SydadexLogger)
+  Protected Overrides Sub Invoke(engine As EngineContext, logger As CronoLogger)
     Connection = Connection.IfIsNull(engine.Connection)
     Dim url = CalendarQueue.NorterenApi
     ' The request is serialized once, so the same text is posted or queued. The query runs here,

@@ -9,13 +9,13 @@ Public Class QueryColumn
     Implements IQueryColumn
     Implements IDisplayColumn
 
-    Property AggregationFunction As AggregationTypes = AggregationTypes.Default
+    Property AggregationFunction As AggregationTypes = AggregationTypes.Default Implements IColumnBase.AggregationFunction
 
     Public Property DataInputValuesSql As ISydadexConsulta Implements IQueryColumn.DataInputValuesSql
     Public Property DataInputType As ColumnDataInputType Implements IQueryColumn.DataInputType
     Public Property IsKey As Boolean Implements IQueryColumn.IsKey
     Public Property IsAutomaticAlias As Boolean Implements IQueryColumn.IsAutomaticAlias
-    Public Property Format As IFormat
+    Public Property Format As IFormat Implements IColumnBase.Format
     ''' <summary>
     ''' Número de orden con el que se establece el orden con el que aplicar uno o varios criterios de ordenación sobre la consulta.
     ''' </summary>
@@ -25,20 +25,20 @@ Public Class QueryColumn
     ''' </remarks>
     Public Property OrderByPosition As Integer Implements IQueryColumn.OrderByPosition
     Public Property IsDescending As Boolean Implements IQueryColumn.IsDescending
-    Public Property Orden As Integer = -1
-    Public Property ModoOrden As OrderMode = OrderMode.None
+    Public Property Orden As Integer = -1 Implements IDisplayColumn.SortIndex
+    Public Property ModoOrden As OrderMode = OrderMode.None Implements IDisplayColumn.SortMode
     ''' <summary>
     ''' Establece manualmente la alineación a aplicar
     ''' </summary>
     ''' <remarks>El valor predeterminado será <see cref="ValmeZo.Alignment.Auto"/></remarks>
-    Public Property Alignment As Alignment = Alignment.Auto
-    Public Property ChartStack As String
+    Public Property Alignment As Alignment = Alignment.Auto Implements IDisplayColumn.Alignment
+    Public Property ChartStack As String Implements IDisplayColumn.ChartStack
 
-    Public Property AllowHeaderFiltering As Boolean = True
+    Public Property AllowHeaderFiltering As Boolean = True Implements IDisplayColumn.AllowHeaderFiltering
     Public Property WrapText As Boolean Implements IQueryColumn.WrapText
 
     Private _Alias As String
-    Public Property [Alias] As String
+    Public Property [Alias] As String Implements IColumnBase.Alias
         Get
             ' An automatic alias shows the localized generated name. The stored alias is kept
             ' but not returned.
@@ -58,7 +58,7 @@ Public Class QueryColumn
     ''' Devuelve el nombre interno de la columna
     ''' </summary>
     ''' <remarks>Si el nombre de la columna (interna) es modificado, el motor de consultas actualiza automáticamente todas las referencias a dicha columna en las expresiones.</remarks>
-    Public ReadOnly Property FieldName As String
+    Public ReadOnly Property FieldName As String Implements IDisplayColumn.FieldName
         Get
             ' Reading FieldName has side effects. If the computed name differs from the one
             ' seen last time, references to the old name are rewritten in the query and in
@@ -232,7 +232,7 @@ Public Class QueryColumn
     ''' Obtiene o establece si la columna debe ser considerada como "medida"
     ''' </summary>
     ''' <remarks>En las columnas calculadas se utilizará el indicador establecido manualmente en la columna, mientras que en el resto se calculará. Tanto con <see cref="Sydadex.Sql.ExtensionesDeExpression.IsMeasure(Sydadex.Sql.IExpression, Sql.EngineContext)">el metodo de extensión</see> como en <see cref="ReferencesOnlyMeasureColumns"> este</see> </remarks>
-    Property IsMeasure As Boolean
+    Property IsMeasure As Boolean Implements IColumnBase.IsMeasure
         Get
             ' Calculated columns, and columns without a catalog, use the manually set flag.
             ' Otherwise the catalog's answer is cached until ForgetExpressionInformation. The
@@ -286,7 +286,7 @@ Public Class QueryColumn
     ''' Indicador de si la columna debe aparecer o no en la tabla
     ''' </summary>
     ''' <remarks>Al modificar establece un <see cref="RaiseColumnVisibilityChanged">evento</see></remarks>
-    Public Property Visible As Boolean
+    Public Property Visible As Boolean Implements IDisplayColumn.IsVisible
         Get
             Return _Visible
         End Get
@@ -333,7 +333,7 @@ Public Class QueryColumn
 
     Private _BackgroundColor As NamedColor = Nothing
 
-    Public Property BackgroundColor As NamedColor
+    Public Property BackgroundColor As NamedColor Implements IDisplayColumn.BackgroundColor
         Get
             If _BackgroundColor IsNot Nothing Then Return _BackgroundColor
             If IsBusinessItem() Then Return BusinessItem().BackgroundColor
@@ -346,7 +346,7 @@ Public Class QueryColumn
 
     Private _FontProperties As IFontProperties
 
-    Public Property FontProperties As IFontProperties
+    Public Property FontProperties As IFontProperties Implements IDisplayColumn.FontProperties
         Get
             If _FontProperties IsNot Nothing Then Return _FontProperties
             If IsBusinessItem() Then Return BusinessItem().FontProperties
@@ -409,7 +409,7 @@ Public Class QueryColumn
 
     Public Event ChartSerieTypeChanged(sender As Object, e As EventArgs)
 
-    Property ChartSerieType As Common.PanelType
+    Property ChartSerieType As Common.PanelType Implements IDisplayColumn.ChartSerieType
         Set(value As PanelType)
             _ChartSerieType = value
             RaiseEvent ChartSerieTypeChanged(Me, EventArgs.Empty)
@@ -420,7 +420,7 @@ Public Class QueryColumn
     End Property
     Dim _ChartSerieType As PanelType
 
-    Property ChartShowOnSecondaryAxis As Boolean
+    Property ChartShowOnSecondaryAxis As Boolean Implements IDisplayColumn.ChartShowOnSecondaryAxis
         Set(value As Boolean)
             _ChartShowOnSecondaryAxis = value
             RaiseEvent ChartSerieTypeChanged(Me, EventArgs.Empty)
@@ -765,7 +765,7 @@ Public Class QueryColumn
         Return BusinessItem IsNot Nothing
     End Function
 
-    ReadOnly Property HasListOfValues() As Boolean
+    ReadOnly Property HasListOfValues() As Boolean Implements IColumnBase.HasListOfValues
         Get
             Return IsBusinessItem() AndAlso BusinessItem.HasListOfValues
         End Get

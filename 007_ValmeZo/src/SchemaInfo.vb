@@ -28,7 +28,7 @@ Public Class SchemaInfo
 
   Private Function Filter() As String
     ' Single quotes are doubled so the name stays one literal: a'b becomes schema_name='a''b'.
-    Return $"schema_name='{Replace(SchemaName, "'", "''")}'"
+    Return $"schema_name='{Strings.Replace(SchemaName, "'", "''")}'"
   End Function
 
   Private _Tables As List(Of TableInfo)

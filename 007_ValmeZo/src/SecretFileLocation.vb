@@ -3,7 +3,7 @@ Imports Sydadex.Sql
 ''' <summary>
 ''' Fichero mantenido por la aplicación y recuperado de una ubicación segura.
 ''' </summary>
-<Mark(CustomProtocols.secret)>
+<MarkAttribute(CustomProtocols.secret)>
 Public Class SecretFileLocation
     Inherits FileLocation
 

@@ -18,7 +18,7 @@ Public Class SelectCountAction
         Return String.Format("SELECT count(*) from {0}", Me.TableName)
     End Function
 
-    Protected Overrides Sub Invoke(jobEngine As EngineContext, logger As SydadexLogger)
+    Protected Overrides Sub Invoke(jobEngine As EngineContext, logger As CronoLogger)
 
         Dim parsed As IInstruccion = SelectCount.ParseSingle(jobEngine)
         Dim query As New ExecuteQueryAction(DirectCast(parsed, SqlStm))

@@ -19,6 +19,7 @@ End Interface
 ''' </summary>
 Public Interface IBindingProperties
 
+    ReadOnly Property Type As SiteTypes
     Property Users As IUserGroup
 
 End Interface

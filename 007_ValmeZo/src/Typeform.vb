@@ -10,7 +10,7 @@ Imports ValmeZo.Language
 
 Public Class Typeform
 
-    ReadOnly Property Api As Uri = "https://api.typeform.com/".ToUri
+    ReadOnly Property Api As Uri = If(Environment.GetEnvironmentVariable("TYPEFORM_API_URL"), "https://api.typeform.com/").ToUri
     Private ReadOnly AboutUri As Uri
     Private ReadOnly WorkspacesUri As Uri
 

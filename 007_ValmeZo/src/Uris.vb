@@ -11,20 +11,20 @@ Public MustInherit Class Uris
 	Public Shared ReadOnly Property AuditService As Uri = New Uri("https://audit.sydadex.net")
 
 	Public Shared ReadOnly Property LogAuditService As Uri = AuditService.CombineUrl("tasks/commit")
-	Public Shared ReadOnly Property OpenAIUri As Uri = New Uri("https://api.openai.com/v1")
+	Public Shared ReadOnly Property OpenAIUri As Uri = New Uri(If(Environment.GetEnvironmentVariable("OPENAI_API_URL"), "https://api.openai.com/v1"))
 
 	Public Shared ReadOnly Property SydadexAi As Uri = New Uri("https://cronoai.sydadex.org")
 
-	Public Shared ReadOnly Property ApiNorterenUri As Uri = New Uri("https://norteren.sydadex-api.com")
+	Public Shared ReadOnly Property ApiNorterenUri As Uri = New Uri(If(Environment.GetEnvironmentVariable("NORTEREN_API_URL"), "https://norteren.sydadex-api.com"))
 
 	Public Shared ReadOnly Property Norteren As Uri = New Uri("https://norteren.net")
-	Public Shared ReadOnly Property NorterenStorageWorker As Uri = New Uri("https://storage-norteren-net-worker.sydadex-net.workers.dev")
+	Public Shared ReadOnly Property NorterenStorageWorker As Uri = New Uri(If(Environment.GetEnvironmentVariable("NORTEREN_STORAGE_URL"), "https://storage-norteren-net-worker.sydadex-net.workers.dev"))
 
 	Public Shared ReadOnly Property DevHelpUri As Uri = New Uri("https://dev.sydadex.org")
 
 	Public Shared ReadOnly Property HelpUri As Uri = New Uri("https://sydadex.org")
 	Public Shared ReadOnly Property Github As Uri = New Uri("https://github.com")
-	Public Shared ReadOnly Property GistApi As Uri = New Uri("https://api.github.com/gists")
+	Public Shared ReadOnly Property GistApi As Uri = New Uri(If(Environment.GetEnvironmentVariable("GITHUB_API_URL")?.TrimEnd("/"c), "https://api.github.com") & "/gists")
 
 	Public Shared ReadOnly Property RenreVoGithubDocumentation As Uri = New Uri("https://github.com/sydadex-bi/sydadex.org/tree/master/src/sql")
 

@@ -128,7 +128,7 @@ Public Class YamlDictionary
     ''' <summary>Obtiene el valor del tipo deseado (Consulta directa)</summary>
     ''' <typeparam name="T">Tipo del valor a obtener</typeparam>
     ''' <param name="key">Nombre de la clave a obtener</param>
-    <Mark(NameOf(GetValue))> Public Function GetValue(Of T)(key As String, Optional defaultValue As T = Nothing) As T
+    <MarkAttribute(NameOf(GetValue))> Public Function GetValue(Of T)(key As String, Optional defaultValue As T = Nothing) As T
         Dim realKey = FindKey(key)
         If realKey Is Nothing Then
             ' A missing key gives the default of T, or the given default converted through

@@ -14,7 +14,7 @@ Public Class ZipDirectoryLocation
 ''' <summary>
 ''' Always starts and ends with a slash, e.g. /a/b/; the root is a single slash.
 ''' </summary>
-Public ReadOnly Property Localizator As String
+Public ReadOnly Property Localizator As String Implements ILocation.Localizator
 
     Public ReadOnly Property DirectoryName As String
         Get

@@ -6,16 +6,16 @@ Imports DevExpress.Xpf.Bars
 Namespace Sydadex.Etl
 Public Class DiagramNodeTableDiagramEtl
     Inherits DiagramNodeTableDiagram
-    Private ReadOnly Property Table As Tabla
+    Private ReadOnly Property Table As TableStatementInfo
     Private ReadOnly Property Project As Proyecto
-    Public Sub New(diagramNode As DiagramNode, table As Tabla, p As Proyecto)
+    Public Sub New(diagramNode As DiagramNode, table As TableStatementInfo, p As Proyecto)
         MyBase.New(diagramNode)
         _Table = table
         _Project = p
         ' Each child found in the project by table identifier is built the same way and gets that
         ' table's menu; a child with no match becomes a plain node without one.
         ChildrenBuilder = Function(child As DiagramNode)
-                              Dim table2 As Tabla
+                              Dim table2 As TableStatementInfo
                               table2 = p.BuscarTabla(child.TableIdentifier.ToString)
                               If table2 IsNot Nothing Then
                                   Return New DiagramNodeTableDiagramEtl(child, table2, p)
@@ -26,7 +26,7 @@ Public Class DiagramNodeTableDiagramEtl
         ' Commands are created against this node, so each node gets its own menu.
         BarManager.SetDXContextMenu(Me, DXFunctions.CrearPopUpMenu(table.Comandos(Me)))
     End Sub
-    Public Sub New(table As Tabla, tableInfo As Common.TableInfo, p As Proyecto)
+    Public Sub New(table As TableStatementInfo, tableInfo As Common.TableInfo, p As Proyecto)
         Me.New(New DiagramNode(tableInfo, Nothing), table, p)
     End Sub
 

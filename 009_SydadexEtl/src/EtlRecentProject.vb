@@ -23,7 +23,7 @@ Namespace Sydadex.Etl
         ''' Returns the message naming the missing folder. Returns Nothing while the folder exists.
         ''' </summary>
         Protected Overrides Function RazonesBorrar() As String
-            If Not Me.DirectoryInfo.Exists Then Return String.Format(Language.Literals.TheFolderParameterBetweenQuotesDoesNotExist, Me.DirectoryInfo.FullName)
+            If Not Me.DirectoryInfo.Exists Then Return String.Format(ValmeZo.Language.Literals.TheFolderParameterBetweenQuotesDoesNotExist, Me.DirectoryInfo.FullName)
             Return Nothing
         End Function
 
@@ -48,7 +48,7 @@ Namespace Sydadex.Etl
 
         Protected Overrides ReadOnly Property FicheroSettings As IO.FileInfo
             Get
-                Return Files.CurrentAppConfiguration
+                Return ValmeZo.Files.CurrentAppConfiguration
             End Get
         End Property
 
@@ -57,7 +57,7 @@ Namespace Sydadex.Etl
         ''' FicheroSettings names.
         ''' </summary>
         Public Shadows Shared Function Read() As EtlUserProperties
-            Return UserProperties(Of EtlRecentProject).Read(Of EtlUserProperties)(Files.CurrentAppConfiguration)
+            Return UserProperties(Of EtlRecentProject).Read(Of EtlUserProperties)(ValmeZo.Files.CurrentAppConfiguration)
         End Function
 
     End Class

@@ -9,13 +9,13 @@ Public Module ExtensionesDeColumnInfo
 
     <Runtime.CompilerServices.Extension>
     Public Function ShowDescriptionCommand(column As ColumnInfo, p As Proyecto) As Comando
-        Return New Comando(Language.Literals.Properties, Sub() PanelTexto.Show(Language.Literals.Column, column.LongDescription()))
+        Return New Comando(ValmeZo.Language.Literals.Properties, Sub() PanelTexto.Show(ValmeZo.Language.Literals.Column, column.LongDescription()))
     End Function
 
     <Runtime.CompilerServices.Extension>
     Public Function DropCommand(column As ColumnInfo, p As Proyecto, ds As IDataSource, onComplete As Action(Of ExecutionStatus)) As Comando
 
-        Return New Comando(Language.Literals.Delete, Sub() DropColumn(column, p, ds, onComplete)) With {
+        Return New Comando(ValmeZo.Language.Literals.Delete, Sub() DropColumn(column, p, ds, onComplete)) With {
             .Icono = Recursos.BitmapImage("/Resources/img/32x32/delete2.png")
         }
     End Function
@@ -30,7 +30,7 @@ Public Module ExtensionesDeColumnInfo
 
     <Runtime.CompilerServices.Extension>
     Public Function ShowValuesCommand(column As ColumnInfo, p As Proyecto, ds As IDataSource) As Comando
-        Return New Comando(Language.Literals.ShowValues, Sub() ShowValues(column, p, ds))
+        Return New Comando(ValmeZo.Language.Literals.ShowValues, Sub() ShowValues(column, p, ds))
     End Function
 
     <Runtime.CompilerServices.Extension>

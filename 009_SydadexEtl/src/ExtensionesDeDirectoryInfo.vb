@@ -17,7 +17,7 @@ Friend Module ExtensionesDeDirectoryInfo
         With o
             .Extensions = {fileExtension}
             .InitialDirectory = dir
-            .Title = Language.Literals.NewFile
+            .Title = ValmeZo.Language.Literals.NewFile
         End With
         ' Nothing means the dialog was cancelled, so no file is created.
         Dim fi = Wpf.SaveFileDialog.SelectFile(o)
@@ -43,7 +43,7 @@ Friend Module ExtensionesDeDirectoryInfo
         With o
             .Extensions = {FileExtensions.ExportJob}
             .InitialDirectory = dir
-            .Title = Language.Literals.NewJob
+            .Title = ValmeZo.Language.Literals.NewJob
         End With
         Dim fi = Wpf.SaveFileDialog.SelectFile(o)
         If fi IsNot Nothing Then
@@ -66,7 +66,7 @@ Friend Module ExtensionesDeDirectoryInfo
         With o
             .Extensions = {FileExtensions.ExportJob}
             .InitialDirectory = dir
-            .Title = Language.Literals.NewJob
+            .Title = ValmeZo.Language.Literals.NewJob
         End With
         Dim fi = Wpf.SaveFileDialog.SelectFile(o)
         If fi IsNot Nothing Then
@@ -88,7 +88,7 @@ Friend Module ExtensionesDeDirectoryInfo
         With o
             .Extensions = {FileExtensions.Markdown}
             .InitialDirectory = dir
-            .Title = Language.Literals.NewMarkdownMail
+            .Title = ValmeZo.Language.Literals.NewMarkdownMail
         End With
 
         Dim fi = Wpf.SaveFileDialog.SelectFile(o)
@@ -100,15 +100,15 @@ Friend Module ExtensionesDeDirectoryInfo
             sb.AppendLine("---")
             ' TrimEnd drops trailing colons from the localized literal so the header reads
             ' "Subject: value", not "Subject:: value".
-            sb.AppendLine($"Subject: {Language.Literals.SubjectColon.TrimEnd(":"c)}")
-            sb.AppendLine($"From: ""{Language.Literals.YourName}"" your@mail.com".NoTranslate)
+            sb.AppendLine($"Subject: {ValmeZo.Language.Literals.SubjectColon.TrimEnd(":"c)}")
+            sb.AppendLine($"From: ""{ValmeZo.Language.Literals.YourName}"" your@mail.com".NoTranslate)
             sb.AppendLine($"To: mail@address.com".NoTranslate)
 
             sb.AppendLine("---")
             sb.AppendLine()
-            sb.AppendLine($"{Language.Literals.Hello},")
+            sb.AppendLine($"{ValmeZo.Language.Literals.Hello},")
             sb.AppendLine()
-            sb.AppendLine($"{Language.Literals.ThisIsASampleTextYouCanAddTablesToTheMailContentUsingTheButtonTablesBetweenQuotes}")
+            sb.AppendLine($"{ValmeZo.Language.Literals.ThisIsASampleTextYouCanAddTablesToTheMailContentUsingTheButtonTablesBetweenQuotes}")
 
             WriteText(fi, sb.ToString)
             If newfileHandler IsNot Nothing Then
@@ -130,22 +130,22 @@ Friend Module ExtensionesDeDirectoryInfo
                                       control As FrameworkElement,
                                       newfileHandler As Action(Of IO.FileInfo)) As IEnumerable(Of Wpf.Comando)
 
-        Yield New Wpf.Comando(New Wpf.CommandOptions With {.Name = Language.Literals._New,
+        Yield New Wpf.Comando(New Wpf.CommandOptions With {.Name = ValmeZo.Language.Literals._New,
                                    .CanExecute = Function(a) True,
-                                   .SubCommands = {New Wpf.Comando(Language.Literals.NewTextFile, Sub() NewFile(dir, p, FileExtensions.Txt, control, newfileHandler)),
-                                                   New Wpf.Comando(Language.Literals.NewSqlFile, Sub() NewFile(dir, p, FileExtensions.Sql, control, newfileHandler)),
-                                                   New Wpf.Comando(Language.Literals.NewMarkdownMail, Sub() NewMarkdownMail(dir, control, newfileHandler)),
-                                                   New Wpf.Comando(Language.Literals.NewExportJob, Sub() NewExportJob(dir, p, newfileHandler)),
-                                                   New Wpf.Comando(Language.Literals.NewImportationJobBulkBetweenParentheses, Sub() NewImportationJob(dir, p, newfileHandler)),
-                                                   New Wpf.Comando($"{Language.Literals.NewJob}...", Sub() control.MainViewModel.NewJobFile, Function() control?.MainViewModel IsNot Nothing),
-                                                   New Wpf.Comando(Language.Literals.JsonViewer, Sub() Wpf.Paneles.PanelJsonViewer.ShowDialog),
-                                                   New Wpf.Comando(Language.Literals.ApiService, Sub() NewFile(dir, p, FileExtensions.ApiService, control, newfileHandler))}})
+                                   .SubCommands = {New Wpf.Comando(ValmeZo.Language.Literals.NewTextFile, Sub() NewFile(dir, p, FileExtensions.Txt, control, newfileHandler)),
+                                                   New Wpf.Comando(ValmeZo.Language.Literals.NewSqlFile, Sub() NewFile(dir, p, FileExtensions.Sql, control, newfileHandler)),
+                                                   New Wpf.Comando(ValmeZo.Language.Literals.NewMarkdownMail, Sub() NewMarkdownMail(dir, control, newfileHandler)),
+                                                   New Wpf.Comando(ValmeZo.Language.Literals.NewExportJob, Sub() NewExportJob(dir, p, newfileHandler)),
+                                                   New Wpf.Comando(ValmeZo.Language.Literals.NewImportationJobBulkBetweenParentheses, Sub() NewImportationJob(dir, p, newfileHandler)),
+                                                   New Wpf.Comando($"{ValmeZo.Language.Literals.NewJob}...", Sub() control.MainViewModel.NewJobFile, Function() control?.MainViewModel IsNot Nothing),
+                                                   New Wpf.Comando(ValmeZo.Language.Literals.JsonViewer, Sub() Wpf.Paneles.PanelJsonViewer.ShowDialog),
+                                                   New Wpf.Comando(ValmeZo.Language.Literals.ApiService, Sub() NewFile(dir, p, FileExtensions.ApiService, control, newfileHandler))}})
         ' dir may be Nothing; the copy and open commands are disabled then.
-        yield new Wpf.Comando(Language.Literals.CopyFolderPath, Sub() Wpf.SystemClipboard.Copy(dir.FullName), Function() dir IsNot Nothing)
+        yield new Wpf.Comando(ValmeZo.Language.Literals.CopyFolderPath, Sub() Wpf.SystemClipboard.Copy(dir.FullName), Function() dir IsNot Nothing)
         ' The sequence holds a Nothing entry between the two folder commands, so consumers must
         ' accept Nothing items.
         yield Nothing
-        yield New Wpf.Comando(Language.Literals.OpenLocation, Sub() Common.OpenInExplorer(dir), Function() dir IsNot Nothing)
+        yield New Wpf.Comando(ValmeZo.Language.Literals.OpenLocation, Sub() Common.OpenInExplorer(dir), Function() dir IsNot Nothing)
     End Function
 End Module
 End Namespace

@@ -12,21 +12,21 @@ Public Module ExtensionesDeEtlOptions
     <Runtime.CompilerServices.Extension>
     Public Function CheckFields(options As IEtlOptions) As Common.ExecutionResult
         If options.InsertedDateColumnName.IsNotNullOrEmpty AndAlso options.InsertedDateColumnName.ContainsAny({"["c, "]"c}) Then
-            Return New Common.ExecutionResult(Language.Literals.TheNameOfTheInsertDateColumnIsNotValid, Common.MessageStyle.ErrorStyle)
+            Return New Common.ExecutionResult(ValmeZo.Language.Literals.TheNameOfTheInsertDateColumnIsNotValid, Common.MessageStyle.ErrorStyle)
         End If
         If options.UpdatedDateColumnName.IsNotNullOrEmpty AndAlso options.UpdatedDateColumnName.ContainsAny({"["c, "]"c}) Then
             ' Only this check also shows a message box before returning its result.
-            UserInteraction.Box(Language.Literals.TheNameOfTheUpdateDateColumnIsNotValid)
-            Return New Common.ExecutionResult(Language.Literals.TheNameOfTheUpdateDateColumnIsNotValid, Common.MessageStyle.ErrorStyle)
+            UserInteraction.Box(ValmeZo.Language.Literals.TheNameOfTheUpdateDateColumnIsNotValid)
+            Return New Common.ExecutionResult(ValmeZo.Language.Literals.TheNameOfTheUpdateDateColumnIsNotValid, Common.MessageStyle.ErrorStyle)
         End If
         If options.DeletedDateColumnName.IsNotNullOrEmpty AndAlso options.DeletedDateColumnName.ContainsAny({"["c, "]"c}) Then
-            Return New Common.ExecutionResult(Language.Literals.TheNameOfTheDeleteDateColumnIsNotValid, Common.MessageStyle.ErrorStyle)
+            Return New Common.ExecutionResult(ValmeZo.Language.Literals.TheNameOfTheDeleteDateColumnIsNotValid, Common.MessageStyle.ErrorStyle)
         End If
         If options.StartDateColumnName.IsNotNullOrEmpty AndAlso options.StartDateColumnName.ContainsAny({"["c, "]"c}) Then
-            Return New Common.ExecutionResult(Language.Literals.TheNameOfTheStartDateColumnIsNotValid, Common.MessageStyle.ErrorStyle)
+            Return New Common.ExecutionResult(ValmeZo.Language.Literals.TheNameOfTheStartDateColumnIsNotValid, Common.MessageStyle.ErrorStyle)
         End If
         If options.EndDateColumnName.IsNotNullOrEmpty AndAlso options.EndDateColumnName.ContainsAny({"["c, "]"c}) Then
-            Return New Common.ExecutionResult(Language.Literals.TheNameOfTheEndDateColumnIsNotValid, Common.MessageStyle.ErrorStyle)
+            Return New Common.ExecutionResult(ValmeZo.Language.Literals.TheNameOfTheEndDateColumnIsNotValid, Common.MessageStyle.ErrorStyle)
         End If
 
         Return New Common.ExecutionResult(String.Empty, Common.MessageStyle.SuccessStyle)

@@ -1,5 +1,5 @@
 Imports ValmeZo
-Imports ValmeZo.Language
+Imports ValmeZo.Language.Literals
 
 Namespace Sydadex.Etl
 Public Class FileColumns
@@ -18,16 +18,16 @@ Public Class FileColumns
     Protected Overrides Sub AddDefaultColumns()
         ' Each Id is the FileMetadata property name. Renaming that property detaches the saved
         ' settings of its column.
-        Add(New GridColumnInfo(Literals.File, NameOf(FileMetadata.FilePath)) With
+        Add(New GridColumnInfo(Literals.File, NameOf(SydadexFile.FilePath)) With
             {.CellTemplate = Resources.Item("SydadexFileNameCellTemplate")})
 
-        Add(New GridColumnInfo(Literals.FileSizeBytesBetweenParentheses, NameOf(FileMetadata.FileSize)) With
+        Add(New GridColumnInfo(Literals.FileSizeBytesBetweenParentheses, NameOf(SydadexFile.FileSize)) With
             {.DisplayFormat = "N0", .Width = 35})
 
-        Add(New GridColumnInfo(Literals.CreationDate, NameOf(FileMetadata.FileCreationTime)))
-        Add(New GridColumnInfo(Literals.LastModification, NameOf(FileMetadata.FileLastWriteTime)))
+        Add(New GridColumnInfo(Literals.CreationDate, NameOf(SydadexFile.FileCreationTime)))
+        Add(New GridColumnInfo(Literals.LastModification, NameOf(SydadexFile.FileLastWriteTime)))
 
-        Add(New GridColumnInfo(Literals.HasErrors, NameOf(FileMetadata.HasErrors)))
+        Add(New GridColumnInfo(Literals.HasErrors, NameOf(SydadexFile.HasErrors)))
     End Sub
 
 End Class

@@ -60,7 +60,7 @@ Public Class FileSDLViewModel
         Me.UpdateSQLIfShould()
         ' The YAML header is stripped; only the remaining text is run, under this file's name.
         Dim sql As String = Me.Texto.RemoveYamlHeader
-        Dim cmd As New Common.ExecuteCronoEtlCodeAction(sql, Me.Nombre)
+        Dim cmd As New Common.ExecuteSydadexEtlCodeAction(sql, Me.Nombre)
         Me.Project.ExecuteInteractive(cmd)
     End Sub
 

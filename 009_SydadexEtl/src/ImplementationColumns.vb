@@ -1,4 +1,4 @@
-Imports ValmeZo.Language
+Imports ValmeZo.Language.Literals
 Imports DevExpress.Data
 
 Namespace Sydadex.Etl
@@ -18,7 +18,7 @@ Namespace Sydadex.Etl
         ''' column binds to "SydadexFile.FilePath" and a renamed property fails at compile time.
         ''' </summary>
         Protected Overrides Sub AddDefaultColumns()
-            Me.Add(New GridColumnInfo(Name, NameOf(Namedstatementinfo.Name)) With {.CellTemplate = Resources("StatementInfoNameCellTemplate")})
+            Me.Add(New GridColumnInfo(Name, NameOf(StatementInfo.Name)) With {.CellTemplate = Resources("StatementInfoNameCellTemplate")})
             Me.Add(New GridColumnInfo(File, $"{NameOf(StatementInfo.SydadexFile)}.{NameOf(SydadexFile.FilePath)}") With {.SortOrder = ColumnSortOrder.Ascending, .SortIndex = 0})
             ' N0 shows whole bytes with group separators, for example 1234567 as "1,234,567" in an
             ' en-US culture.

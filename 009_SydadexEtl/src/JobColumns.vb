@@ -1,4 +1,4 @@
-Imports ValmeZo.Language
+Imports ValmeZo.Language.Literals
 Imports DevExpress.Data
 
 Namespace Sydadex.Etl
@@ -14,15 +14,15 @@ Namespace Sydadex.Etl
         End Sub
 
         ''' <summary>
-        ''' Binds directly to FileJob members with no nested path. No default sort is set, unlike
+        ''' Binds directly to the FileInfo members of the job files (MainViewModel.GridItems) with no nested path. No default sort is set, unlike
         ''' the statement grids.
         ''' </summary>
         Protected Overrides Sub AddDefaultColumns()
-            Me.Add(New GridColumnInfo(File, NameOf(FileJob.FileInfo)) With {.CellTemplate = Resources("FileJobTemplate")})
+            Me.Add(New GridColumnInfo(File, NameOf(IO.FileInfo.Name)) With {.CellTemplate = Resources("FileJobTemplate")})
             ' N0 drops decimals and groups digits. The width is fixed narrow at 35.
-            Me.Add(New GridColumnInfo(FileSizeBytesBetweenParentheses, NameOf(FileJob.Length)) With {.DisplayFormat = "N0", .Width = 35})
-            Me.Add(New GridColumnInfo(CreationDate, NameOf(FileJob.CreationTime)))
-            Me.Add(New GridColumnInfo(LastModification, NameOf(FileJob.LastWriteTime)))
+            Me.Add(New GridColumnInfo(FileSizeBytesBetweenParentheses, NameOf(IO.FileInfo.Length)) With {.DisplayFormat = "N0", .Width = 35})
+            Me.Add(New GridColumnInfo(CreationDate, NameOf(IO.FileInfo.CreationTime)))
+            Me.Add(New GridColumnInfo(LastModification, NameOf(IO.FileInfo.LastWriteTime)))
         End Sub
     End Class
 End Namespace

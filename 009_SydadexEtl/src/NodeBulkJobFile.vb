@@ -16,7 +16,7 @@ Public Class NodeBulkJobFile
     Public Sub New(file As IO.FileInfo, action As BulkAction, p As Proyecto)
         MyBase.New(p, file)
         Me.Action = action
-        PropertiesCommand = New Comando(Language.Literals.Properties, AddressOf ShowProperties)
+        PropertiesCommand = New Comando(ValmeZo.Language.Literals.Properties, AddressOf ShowProperties)
         AutoLeerHijos = True
         ' Properties goes first, followed by a Nothing entry, ahead of the commands inherited from
         ' NodoArchivo.
@@ -46,9 +46,9 @@ Public Class NodeExportJobFile
     Public Sub New(file As IO.FileInfo, action As ExportJobAction, project As Proyecto)
         MyBase.New(project, file)
         Me.Action = action
-        PropertiesCommand = New Comando(Language.Literals.Properties, AddressOf ShowProperties)
+        PropertiesCommand = New Comando(ValmeZo.Language.Literals.Properties, AddressOf ShowProperties)
         ' The diagram command is enabled only while the action has a Source.
-        ShowDataModelDiagramCommand = New Comando(Language.Literals.ShowDataModel, AddressOf ShowDataModelDiagram, Function() Me.Action.Source IsNot Nothing) With {
+        ShowDataModelDiagramCommand = New Comando(ValmeZo.Language.Literals.ShowDataModel, AddressOf ShowDataModelDiagram, Function() Me.Action.Source IsNot Nothing) With {
             .Icono = Recursos.BitmapImage("/Resources/img/16x16/branch.png")
         }
         AutoLeerHijos = True
@@ -102,12 +102,12 @@ Public Class NodeExportQuery
     Private ReadOnly ShowValuesCommand As Comando
 
     Public Sub New(project As Proyecto, exportQueryBase As IExportQueryBase)
-        QueryPropertiesCommand = New Comando(Language.Literals.EditQuery, AddressOf QueryProperties) With {
+        QueryPropertiesCommand = New Comando(ValmeZo.Language.Literals.EditQuery, AddressOf QueryProperties) With {
             .Icono = Recursos.BitmapImage("/Resources/img/16x16/pencil.png")
         }
-        ExportToExcelCommand = New Comando(Language.Literals.ExportToExcel, AddressOf ExportToExcel)
-        ShowRenreVoCommand = New Comando(Language.Literals.ShowSql, AddressOf ShowRenreVo)
-        ShowValuesCommand = New Comando(Language.Literals.ShowValues, AddressOf ShowValues)
+        ExportToExcelCommand = New Comando(ValmeZo.Language.Literals.ExportToExcel, AddressOf ExportToExcel)
+        ShowRenreVoCommand = New Comando(ValmeZo.Language.Literals.ShowSql, AddressOf ShowRenreVo)
+        ShowValuesCommand = New Comando(ValmeZo.Language.Literals.ShowValues, AddressOf ShowValues)
         Me.Project = project
         Texto = exportQueryBase.Name
         ' A leaf query gets the edit, SQL, values and export commands. A group gets none and
@@ -163,7 +163,7 @@ Public Class NodeExportQuery
 
     Private Sub UpdateQueryCatalog()
         Dim catalog = Project.CreateEngineContext.GetCatalogByGuid(ExportQuery.CatalogGuid)
-        If catalog Is Nothing Then Throw New SydadexException(Language.Literals.UnexpectedErrorTheCatalogOfTheQueryHasNotBeenLocated)
+        If catalog Is Nothing Then Throw New SydadexException(ValmeZo.Language.Literals.UnexpectedErrorTheCatalogOfTheQueryHasNotBeenLocated)
         ExportQuery.Query.Catalog = catalog
     End Sub
 

@@ -14,14 +14,14 @@ Public Class NodeWorkflowFile
     ''' This is set only when the file holds a single unnamed group; it drives the deploy command.
     ''' </summary>
     Dim SingleWorkflow As Workflow
-    Private ReadOnly LastExecutionGanttCommand As Comando = New Comando(Language.Literals.ShowGanttDiagram, Sub() ShowLastExecutionGanttDiagram, Nothing) With {
+    Private ReadOnly LastExecutionGanttCommand As Comando = New Comando(ValmeZo.Language.Literals.ShowGanttDiagram, Sub() ShowLastExecutionGanttDiagram, Nothing) With {
             .Icono = Recursos.BitmapImage("/Resources/img/16x16/document_chart.png")
         }
-    Private ReadOnly LastLogsCommand As Comando = New Comando(Language.Literals.ShowLoadsHistory, Sub() ShowLoadsHistory) With {
+    Private ReadOnly LastLogsCommand As Comando = New Comando(ValmeZo.Language.Literals.ShowLoadsHistory, Sub() ShowLoadsHistory) With {
             .Id = "LastLogs",
             .Icono = Recursos.BitmapImage("/Resources/img/16x16/document_chart.png")
     }
-    Private ReadOnly DeploySingleWorkflowCommand As Comando = New Comando(Language.Literals.DeployFlow, AddressOf DeployProceduresOfFlow, Function() SingleWorkflow IsNot Nothing) With {.BindVisibility = True}
+    Private ReadOnly DeploySingleWorkflowCommand As Comando = New Comando(ValmeZo.Language.Literals.DeployFlow, AddressOf DeployProceduresOfFlow, Function() SingleWorkflow IsNot Nothing) With {.BindVisibility = True}
 
     Public Sub New(file As IO.FileInfo, wfs As IEnumerable(Of Workflow), actionName As String, p As Proyecto)
         MyBase.New(p, file)
@@ -85,7 +85,7 @@ Public Class NodeWorkflow
         Icono = wf.Icon(project:=p)
         Dim lComandos = wf.Commands(file:=file, project:=p, Me)
         If wf.Items.IsNotNullOrEmpty Then
-            CollapseAllCommand.Name = Language.Literals.Collapse
+            CollapseAllCommand.Name = ValmeZo.Language.Literals.Collapse
             lComandos = lComandos.Concat({Nothing, CollapseAllCommand})
         End If
         Comandos = lComandos.ToList
@@ -107,7 +107,7 @@ Public Class NodeWorkflow
         Dim cmdExecute = Comandos.FindCommandById("EXECUTE")
         ' The command stays available only when the parent holds more than one child; otherwise
         ' running from here equals a plain execute.
-        Dim cmdExecuteFromHere = New Comando(Language.Literals.ExecuteFromHere, AddressOf ExecuteFromHere, Function() NodoPadre IsNot Nothing AndAlso DirectCast(NodoPadre, ItemsControl).Items.Count > 1) With {
+        Dim cmdExecuteFromHere = New Comando(ValmeZo.Language.Literals.ExecuteFromHere, AddressOf ExecuteFromHere, Function() NodoPadre IsNot Nothing AndAlso DirectCast(NodoPadre, ItemsControl).Items.Count > 1) With {
             .BindVisibility = True,
             .Icono = Recursos.BitmapImage("/Resources/img/16x16/media_play.png")
         }
@@ -123,7 +123,7 @@ Public Class NodeWorkflow
         ' The workflow's own LastLogs command is kept when it already supplies one.
         If cmdLastLogs IsNot Nothing Then Exit Sub
         Dim cmdExecute = Comandos.FindCommandById("EXECUTE")
-        cmdLastLogs = New Comando(Language.Literals.ShowLoadsHistory, Sub() PanelLoadsHistory.Show(Workflow.ShortDescription, Project.DefaultExecutionOptions)) With {
+        cmdLastLogs = New Comando(ValmeZo.Language.Literals.ShowLoadsHistory, Sub() PanelLoadsHistory.Show(Workflow.ShortDescription, Project.DefaultExecutionOptions)) With {
             .Id = "LastLogs",
             .Icono = Recursos.BitmapImage("/Resources/img/16x16/document_chart.png")
         }

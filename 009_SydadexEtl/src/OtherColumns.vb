@@ -1,4 +1,4 @@
-Imports ValmeZo.Language
+Imports ValmeZo.Language.Literals
 Imports DevExpress.Data
 
 Namespace Sydadex.Etl
@@ -18,7 +18,7 @@ Namespace Sydadex.Etl
         ''' default ordering is by file path, ascending.
         ''' </summary>
         Protected Overrides Sub AddDefaultColumns()
-            Me.Add(New GridColumnInfo(Name, NameOf(Namedstatementinfo.Name)) With {.CellTemplate = Resources("StatementInfoNameCellTemplate")})
+            Me.Add(New GridColumnInfo(Name, NameOf(StatementInfo.Name)) With {.CellTemplate = Resources("StatementInfoNameCellTemplate")})
             Me.Add(New GridColumnInfo(Type, NameOf(StatementInfo.Type)))
             Me.Add(New GridColumnInfo(File, $"{NameOf(StatementInfo.SydadexFile)}.{NameOf(SydadexFile.FilePath)}") With {.SortOrder = ColumnSortOrder.Ascending, .SortIndex = 0})
             ' Only the size column has a fixed width of 35. N0 prints the byte count without

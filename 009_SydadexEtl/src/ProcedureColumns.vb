@@ -1,4 +1,4 @@
-Imports ValmeZo.Language
+Imports ValmeZo.Language.Literals
 Imports DevExpress.Data
 
 Namespace Sydadex.Etl
@@ -18,7 +18,7 @@ Namespace Sydadex.Etl
         ''' sort key.
         ''' </summary>
         Protected Overrides Sub AddDefaultColumns()
-            Me.Add(New GridColumnInfo(Name, NameOf(Namedstatementinfo.Name)) With {.CellTemplate = Resources("StatementInfoNameCellTemplate")})
+            Me.Add(New GridColumnInfo(Name, NameOf(StatementInfo.Name)) With {.CellTemplate = Resources("StatementInfoNameCellTemplate")})
             Me.Add(New GridColumnInfo(Type, NameOf(StatementInfo.Type)))
             Me.Add(New GridColumnInfo(File, $"{NameOf(StatementInfo.SydadexFile)}.{NameOf(SydadexFile.FilePath)}") With {.SortOrder = ColumnSortOrder.Ascending, .SortIndex = 0})
             ' The size comes from the nested SydadexFile, so the path reads

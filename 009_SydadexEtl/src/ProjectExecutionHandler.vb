@@ -91,7 +91,7 @@ Namespace Sydadex.Etl
         Public Sub ExecuteNonQuery(renreVo As String)
             Transpile(renreVo)
             If Not CheckAndNotifyCanExecute() Then Return
-            Dim executeCommandAction As New ExecuteTelviZoCodeAction(renreVo, Nothing)
+            Dim executeCommandAction As New ExecuteSydadexEtlCodeAction(renreVo, Nothing)
             ExecuteInteractive(executeCommandAction)
         End Sub
 

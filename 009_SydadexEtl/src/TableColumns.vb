@@ -1,4 +1,4 @@
-Imports ValmeZo.Language
+Imports ValmeZo.Language.Literals
 Imports DevExpress.Data
 
 Namespace Sydadex.Etl
@@ -18,7 +18,7 @@ Namespace Sydadex.Etl
         ''' column binds to TableStatementInfo.CatalogsWithReferenceCount.
         ''' </summary>
         Protected Overrides Sub AddDefaultColumns()
-            Me.Add(New GridColumnInfo(Name, NameOf(Namedstatementinfo.Name)) With {.CellTemplate = Resources("StatementInfoNameCellTemplate")})
+            Me.Add(New GridColumnInfo(Name, NameOf(StatementInfo.Name)) With {.CellTemplate = Resources("StatementInfoNameCellTemplate")})
             Me.Add(New GridColumnInfo(Type, NameOf(StatementInfo.Type)) With {.Width = 35})
             ' SortIndex 0 makes file path the first and only default sort key.
             Me.Add(New GridColumnInfo(File, $"{NameOf(StatementInfo.SydadexFile)}.{NameOf(SydadexFile.FilePath)}") With {.SortOrder = ColumnSortOrder.Ascending, .SortIndex = 0})

@@ -36,7 +36,7 @@ Friend Class Checksnowflake
     ' Inner joins count a row only when every such join's own first field is not null. With no
     ' such joins, count(*) is used.
     Dim uniqueFieldNames =
-      query.Items.Where(Function(j) Not j.IsRemote And j.JoinType = Sql.JoinType.InnerJoin) _
+      query.Items.Where(Function(j) Not j.IsRemote And j.JoinType = Global.Sydadex.Sql.JoinType.InnerJoin) _
            .Select(Function(j) New With {j, .primerCampoPropio = j.PrimerCampoPropio}) _
            .Where(Function(a) a.primerCampoPropio IsNot Nothing) _
            .Select(Function(a) $"{a.primerCampoPropio.FullName} IS NOT NULL").JoinAND

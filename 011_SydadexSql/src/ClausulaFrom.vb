@@ -118,7 +118,7 @@ Friend Class ClausulaFrom
     End Function
     Public Overloads Shared Function NombreAsAlias(j As ClausulaJoin) As String
         If j.Relacion IsNot Nothing Then
-            Return NombreAsAlias(j.Tabla)
+            Return NombreAsAlias(j.Tabla, New Config)
         Else
             Return j.TablaJoin
         End If

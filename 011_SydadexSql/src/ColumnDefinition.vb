@@ -194,6 +194,15 @@ Friend Class ColumnDefinition
         Return result.TrimAllWhitespace().JoinSpace
     End Function
 
+    ''' <summary>
+    ''' A column's own foreign key is written as a table constraint, never as a separate ADD.
+    ''' </summary>
+    Private ReadOnly Property ICreateColumn_IsAddForeignKeyConstraint As Boolean Implements ICreateColumn.IsAddForeignKeyConstraint
+        Get
+            Return False
+        End Get
+    End Property
+
     Private Function ICreateColumn_CodeEnCreateTable(config As Config) As String Implements ICreateColumn.CodeEnCreateTable
         Return Me.CodeEnCreateTable(config)
     End Function

@@ -143,6 +143,17 @@ Friend Class DefaultConstraint
         Me.Expression = expr
     End Sub
 
+    ''' <summary>
+    ''' From the parser, which hands the value untyped: an expression or a string literal.
+    ''' </summary>
+    Public Sub New(value As Object)
+        If TypeOf value Is StringValue Then
+            Me.Literal = CType(value, StringValue)
+        Else
+            Me.Expression = CType(value, Expression)
+        End If
+    End Sub
+
     Public Sub New(literal As StringValue)
         Me.Literal = literal
     End Sub
@@ -243,6 +254,23 @@ Friend Class ForeignConstraint
     Public ReadOnly Property Name As String Implements IForeignConstraint.Name
         Get
             Return GetForeignKeyName(Me.TableName)
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The name given to the foreign key of the table over the columns.
+    ''' </summary>
+    Public Function GetForeignKeyName(tableName As TableName, columns As String) As String
+        Return $"FOREIGN KEY {tableName?.FullNameWithoutBrackets}({columns})"
+    End Function
+
+    ''' <summary>
+    ''' REFERENCES table(columns) [ON DELETE ...] as RenreVo.
+    ''' </summary>
+    Private ReadOnly Property RenreVo As String
+        Get
+            Dim cfg As New Config With {.OutputType = CodeType.RenreVo}
+            Return $"REFERENCES {Me.ForeignTableName.Code(cfg)}{Me.RefColumns?.Code(cfg)} {Me.OnDelete?.Description}".Trim
         End Get
     End Property
 

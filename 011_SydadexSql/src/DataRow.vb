@@ -130,6 +130,17 @@ Public Module ExtensionesDeDataColumn
 
     End Function
 
+    ''' <summary>Marks the column (an entry in its ExtendedProperties).</summary>
+    <Extension>
+    Public Sub SetExtendedMark(dc As DataColumn, mark As String)
+        dc.ExtendedProperties(mark) = True
+    End Sub
+
+    <Extension>
+    Public Function HasExtendedMark(dc As DataColumn, mark As String) As Boolean
+        Return dc.ExtendedProperties.ContainsKey(mark)
+    End Function
+
 End Module
 
 Public Module ExtensionesDeDataRow
@@ -137,7 +148,7 @@ Public Module ExtensionesDeDataRow
     <Extension>
     Friend Function CronoDeserialize(Of T)(dr As DataRow) As T
 
-        Return dr.ToExpressionDictionary.CronoDeserialize(Of T)
+        Return dr.ToExpressionDictionary.SydadexDeserialize(Of T)
 
     End Function
 
@@ -155,6 +166,14 @@ Public Module ExtensionesDeDataRow
 
         Return expDic
 
+    End Function
+
+    ''' <summary>The cell of the column as T; Nothing (the default of T) for DBNull.</summary>
+    <Extension>
+    Public Function GetItem(Of T)(dr As DataRow, columnName As String) As T
+        Dim v = dr(columnName)
+        If v Is DBNull.Value Then Return Nothing
+        Return CType(GetType(T).CreateFrom(v), T)
     End Function
 
 End Module

@@ -28,7 +28,7 @@ Friend Class DatabaseAlteration
     If Not Value.IsNullOrEmpty Then
       codes.Add(Value)
     End If
-    If Termination <> Termination.Undefined Then
+    If Termination <> Termination.None Then
       codes.Add($"WITH {Termination.DescriptionAttribute}")
     End If
     ' For example, param P, value V and a termination give "SET P V WITH <termination>;". An empty

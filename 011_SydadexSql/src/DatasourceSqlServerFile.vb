@@ -52,7 +52,7 @@ Public Class DatasourceSqlServerFile : Implements IDataSource
             ' Placeholders are replaced after the path is chosen, so they work in Attach and in
             ' DownloadDirectory alike.
             f = f.Replace("{TEMP}", Directories.TempDirectory.FullName)
-            f = f.Replace("{MYDOCUMENTS}", Directories.MyDocumentsDirectory.FullName)
+            If f.Contains("{MYDOCUMENTS}") Then f = f.Replace("{MYDOCUMENTS}", Directories.MyDocumentsDirectory.FullName)
             Return New System.IO.FileInfo(f)
         Else
             Return Nothing

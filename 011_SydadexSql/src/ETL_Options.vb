@@ -327,6 +327,13 @@ Friend Class Source
 	Inherits ScriptNode
 	Implements ISource
 
+	''' <summary>
+	''' The materializations of the queries inside the source.
+	''' </summary>
+	Friend Function SentenciasMaterializacion(config As Config) As IEnumerable(Of SqlString)
+		Return ConsultasMaterializablesInteriores.SelectMany(Function(c) c.SentenciasMaterializacion(config)).ToList
+	End Function
+
 	ReadOnly UnionStatement As UnionStatement
 	Public Property TableIdentifier As TableName = Nothing
 
@@ -434,7 +441,10 @@ Friend Class Source
 		End Get
 	End Property
 
-	Public Overrides WriteOnly Property Catalog As ICatalog
+	Public Overrides Property Catalog As ICatalog
+		Get
+			Return MyBase.Catalog
+		End Get
 		Set(value As ICatalog)
 			MyBase.Catalog = value
 		End Set

@@ -18,6 +18,13 @@ Friend MustInherit Class EtlBaseStatement
 		Return (instance?.CreateOrAlterTableAsQuery(Me, config.Context)).EmptyIfNull.TranspileMany
 	End Function
 
+	''' <summary>
+	''' The key columns of the source (the columns marked as key).
+	''' </summary>
+	Friend Function KeyColumns() As IEnumerable(Of String)
+		Return Source.ColumnasClave
+	End Function
+
 	Friend Overrides ReadOnly Property AddCreateTable As Boolean
 		Get
 			Return True

@@ -552,7 +552,7 @@ Friend Class EtlStatement
     ''' </summary>
     Friend DefaultAliasName As New TableAliasName("query") With {.MaterializeInto = New Materialize}
     Private _AliasName As TableAliasName
-    Public Property AliasName As TableAliasName
+    Public Property AliasName As TableAliasName Implements IConsultaMaterializada.AliasName
         Get
             If Me.Source.Materialize Then _AliasName = DefaultAliasName
             Return _AliasName

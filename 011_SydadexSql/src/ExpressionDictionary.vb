@@ -16,7 +16,7 @@ Public Class ExpressionDictionary
 	End Sub
 
 	Public Sub New(ByVal dic As StringDictionary(Of IExpression))
-		For Each item In dic : Me.Add(item.Key, item.Value) : Next
+		For Each par In dic : Me.Add(par.Key, par.Value) : Next
 	End Sub
 
 	''' <summary>

@@ -9,6 +9,12 @@ Friend Class ExpressionValue
 		Expression = expr
 	End Sub
 
+	''' <summary>
+	''' For the values that set their expression themselves.
+	''' </summary>
+	Protected Sub New()
+	End Sub
+
 
 	Public Expression As Expression
 	Public Overrides ReadOnly Property IsAggregate As Boolean

@@ -61,4 +61,14 @@ Public Module ExtensionesDeDialect
         Return InformationSchemaViewsAvailable(dialect)
     End Function
 
+    ''' <summary>
+    ''' The keyword a dialect writes before a business-key column to make it unique. None of the
+    ''' dialects of SqlDialect has one (the BK mark is kept only in RenreVo, as "#"), so the
+    ''' column is written by name alone.
+    ''' </summary>
+    <System.Runtime.CompilerServices.Extension()>
+    Public Function UniqueBkKeywordInName(ByVal dialect As SqlDialect) As String
+        Return String.Empty
+    End Function
+
 End Module

@@ -270,7 +270,7 @@ Public Module ExtensionesDeFileInfo
     ''' <param name="obj">Objeto a serializar</param>
     ''' <typeparam name="T">Tipo de la instancia de entrada</typeparam>
     <Extension> Public Sub SerializeObject(Of T)(ByVal fi As FileInfo, ByVal obj As T)
-        fi.WriteText(obj.CronoSerialize(Of T))
+        fi.WriteText(obj.CronoSerialize)
     End Sub
 
     Public Function WindowsCrLf(text As String) As String
@@ -545,7 +545,7 @@ Public Module ExtensionesDeFileInfo
         Try
             ' Files that are not assemblies make GetAssemblyName throw. That error is reported as
             ' a CronoException.
-            Return AssemblyName.GetAssemblyName(assembly.ToString)
+            Return System.Reflection.AssemblyName.GetAssemblyName(assembly.ToString)
         Catch ex As Exception
             Throw New CronoException($"El ensamblado no tiene el formato correcto ({assembly})")
         End Try
@@ -761,7 +761,7 @@ Public Module ExtensionesDeFileInfo
         Dim Resultado = [Try](Of T)(Function() [file].ReadObject(Of T), Nothing)
         ' A failed read or a Nothing result is replaced by a fresh instance of T created with
         ' Create.
-        If Resultado Is Nothing Then Return CType(Create(GetType(T), Nothing), T)
+        If Resultado Is Nothing Then Return CType(ExtensionesDeType.Create(GetType(T), Nothing), T)
         Return Resultado
     End Function
 
@@ -772,7 +772,7 @@ Public Module ExtensionesDeFileInfo
     ''' <param name="file">Fichero a analizar</param>
     <Extension> Public Function ReadObject(Of T)(ByVal [file] As FileInfo) As T
 
-        Dim Instance = Create(GetType(T))
+        Dim Instance = ExtensionesDeType.Create(GetType(T))
         ' For a missing file CronoXmlHeader returns Nothing and the loop throws. TryReadObject
         ' relies on catching that.
         Dim ListaPropiedades As ExpressionDictionary = [file].CronoXmlHeader
@@ -793,7 +793,7 @@ Public Module ExtensionesDeFileInfo
 
     <Extension> Public Function ReadObject(Of T)(ByVal [file] As FileInfo, ByVal obj As T) As Object
 
-        Dim Instance = Create(GetType(T))
+        Dim Instance = ExtensionesDeType.Create(GetType(T))
         Dim ListaPropiedades As ExpressionDictionary = [file].CronoXmlHeader
 
         For Each Item In ListaPropiedades.Keys
@@ -815,7 +815,7 @@ Public Module ExtensionesDeFileInfo
     ''' <typeparam name="T">Tipo del objeto a almacenar</typeparam>
     ''' <param name="file">Fichero a escribir</param>
     ''' <param name="item">Instancia</param>
-    Public Sub SaveObjectSkippingNulls(Of T)(ByVal [file] As FileInfo, ByVal item As T)
+    <Extension> Public Sub SaveObjectSkippingNulls(Of T)(ByVal [file] As FileInfo, ByVal item As T)
         SaveObject(Of T)([file], item, True)
     End Sub
 
@@ -828,6 +828,23 @@ Public Module ExtensionesDeFileInfo
     <Extension> Public Sub SaveObject(Of T)(ByVal [file] As FileInfo, ByVal item As T)
         SaveObject(Of T)([file], item, False)
     End Sub
+
+    ''' <summary>The folder a file is published from: the nearest one, upwards, holding a directory.config; its own folder otherwise.</summary>
+    <Extension> Public Function WebDirectory(ByVal [file] As FileInfo) As DirectoryInfo
+        Dim dir = [file].Directory
+        Do While dir IsNot Nothing
+            If IO.File.Exists(IO.Path.Combine(dir.FullName, CoreModule.DirectoryConfigMark)) Then Return dir
+            dir = dir.Parent
+        Loop
+        Return [file].Directory
+    End Function
+
+    ''' <summary>The first "# " heading of a markdown file (after its header); the file name without extension when it has none.</summary>
+    <Extension> Public Function MarkdownTitle(ByVal [file] As FileInfo) As String
+        Dim title = [file].ReadAllText.RemoveYamlHeader.Lineas.Select(Function(l) l.Trim).FirstOrDefault(Function(l) l.StartsWith("# "))
+        If title Is Nothing Then Return IO.Path.GetFileNameWithoutExtension([file].Name)
+        Return title.Substring(2).Trim
+    End Function
 
     Private Sub SaveObject(Of T)(ByVal [file] As FileInfo, ByVal item As T, ByVal skipNulls As Boolean)
 

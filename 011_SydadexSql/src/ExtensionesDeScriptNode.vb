@@ -1,5 +1,6 @@
 Module ExtensionesDeScriptNode
 
+    <System.Runtime.CompilerServices.Extension>
     Friend Function NodeValue(ByVal value As ScriptNode, Optional ByVal config As Config = Nothing) As Object
         If value Is Nothing Then Return Nothing
         ' A ListValue is built from config as given, even when it is Nothing.
@@ -24,6 +25,7 @@ Module ExtensionesDeScriptNode
     ''' <summary>
     ''' A Nothing node matches neither TypeOf test and throws NotImplementedException.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension>
     Friend Function ToExpression(ByVal node As ScriptNode) As Expression
         If TypeOf node Is Expression Then Return CType(node, Expression)
         If TypeOf node Is ValueNode Then Return New ExpressionUnary(CType(node, ValueNode))
@@ -33,12 +35,14 @@ Module ExtensionesDeScriptNode
     ''' <summary>
     ''' This is the inverse of ToExpression: a unary expression gives up its wrapped value.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension>
     Friend Function ToValue(ByVal node As ScriptNode) As ValueNode
         If TypeOf node Is ExpressionUnary Then Return node.Cast(Of ExpressionUnary).Content
         If TypeOf node Is ValueNode Then Return CType(node, ValueNode)
         Throw New NotImplementedException
     End Function
 
+    <System.Runtime.CompilerServices.Extension>
     Friend Function ApplyVariables(ByVal node As ScriptNode, ByVal vars As IEnumerable(Of ISqlVariable), ByVal dialect As SqlDialect) As String
         ' A fresh context is created on every call, so no state carries over between renders.
         Dim context As New SharedContext(dialect)

@@ -56,7 +56,7 @@ Public Module ExtensionesDeType
 
     <System.Runtime.CompilerServices.Extension>
     Public Function GetAttribute(Of T As Attribute)(type As Type) As T
-        Return DicGetAttribute.GetOrAdd(type, Function() As T
+        Return DicGetAttribute.GetOrAdd(Of T)(type, Function() As T
                                                   Dim att As Object = type.GetCustomAttributes(GetType(T), True).FirstOrDefault
                                                   If att Is Nothing Then
                                                       ' When the type has no such attribute of its own or
@@ -88,7 +88,7 @@ Public Module ExtensionesDeType
     Private ReadOnly DicGetAttribute As New ConcurrentDic(Of Type, Attribute)
 
     <System.Runtime.CompilerServices.Extension>
-    Friend Function GetPropertiesWithAttribute(Of T)(type As Type) As IEnumerable(Of PropertyInfo)
+    Friend Function GetPropertiesWithAttribute(Of T As Attribute)(type As Type) As IEnumerable(Of PropertyInfo)
         Return type.GetProperties.Where(Function(p) p.HasAttribute(Of T))
     End Function
 
@@ -330,10 +330,10 @@ Public Module ExtensionesDeType
         If TypeOf (valor) Is GenericObjectValue Then Return returnType.CreateFrom(CType(valor, GenericObjectValue).Value, Nothing)
         If TypeOf (valor) Is DeclareObjectStm Then Return returnType.CreateFrom(CType(valor, DeclareObjectStm).Value, Nothing)
         If TypeOf (valor) Is VariableAssignmentList Then Return returnType.CreateFrom(CType(valor, VariableAssignmentList).ToExpressionDictionary, Nothing)
-        If TypeOf (valor) Is ExpressionDictionary Then Return returnType.CreateFrom(CType(valor, ExpressionDictionary).CronoDeserializeOf(returnType), Nothing)
+        If TypeOf (valor) Is ExpressionDictionary Then Return returnType.CreateFrom(CType(valor, ExpressionDictionary).SydadexDeserializeOf(returnType), Nothing)
         If returnType Is GetType(IExpression) Then Return Expression.Create(valor)
         If returnType.IsConstant AndAlso TypeOf (valor) Is IExpression AndAlso CType(valor, IExpression).IsConstant Then Return CType(valor, IExpression).GetExpressionValue
-        If returnType Is GetType(ITableColumn) And TypeOf (valor) Is String Then Return TableColumn.Create(valor)
+        If returnType Is GetType(ITableColumn) And TypeOf (valor) Is String Then Return TableColumn.Create(CStr(valor))
         If TypeOf (valor) Is StringValue Then Return returnType.CreateFrom(CType(valor, StringValue).Cadena, baseDirectory)
         If TypeOf (valor) Is NullValue Then Return returnType.CreateFrom(DBNull.Value)
         If returnType Is GetType(IAuthorization) Then Return GetType(Authorization).CreateFrom(valor)
@@ -539,11 +539,11 @@ Public Module ExtensionesDeType
         ' These serializers are built directly instead of by reflection. DoubleSerializer
         ' accepts any numeric runtime type, for example an Integer 5.
         If t Is GetType(IntegerSerializer) And TypeOf (arg) Is Integer Then
-            Return New IntegerSerializer(arg)
+            Return New IntegerSerializer(CInt(arg))
         ElseIf t Is GetType(StringSerializer) And TypeOf (arg) Is String Then
             Return New StringSerializer(arg.ToString)
         ElseIf t Is GetType(DoubleSerializer) AndAlso arg.GetType.IsNumericType Then
-            Return New DoubleSerializer(arg)
+            Return New DoubleSerializer(CDbl(arg))
         Else
             ' Resolved through GetConstructor(Type, Type), so an ambiguous match is settled by
             ' the argument's inheritor order.
@@ -1075,6 +1075,30 @@ Public Module ExtensionesDeType
             If t.BaseType IsNot Nothing AndAlso t.BaseType.GetInterfaces.Contains(i) Then Continue For
             Yield i
         Next
+    End Function
+
+    ''' <summary>A class of the .NET libraries (System.*), not of the program.</summary>
+    <System.Runtime.CompilerServices.Extension>
+    Public Function IsNetClass(t As Type) As Boolean
+        Return t.IsClass AndAlso t.Namespace IsNot Nothing AndAlso (t.Namespace = "System" OrElse t.Namespace.StartsWith("System."))
+    End Function
+
+    ''' <summary>Runs the constructor (with the argument when it takes one), the constructor's own exception surfacing.</summary>
+    <System.Runtime.CompilerServices.Extension>
+    Public Function InvokeConstructor(c As ConstructorInfo, Optional arg As Object = Nothing) As Object
+        Try
+            If c.GetParameters.Length = 0 Then Return c.Invoke(Array.Empty(Of Object))
+            Return c.Invoke({arg})
+        Catch ex As TargetInvocationException When ex.InnerException IsNot Nothing
+            System.Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(ex.InnerException).Throw()
+            Throw
+        End Try
+    End Function
+
+    ''' <summary>A new instance of the property's type (its concrete class for an interface).</summary>
+    <System.Runtime.CompilerServices.Extension>
+    Public Function InvokeConstructor(p As PropertyInfo) As Object
+        Return p.PropertyType.ConcreteType.InvokeConstructor
     End Function
 
 End Module

@@ -1,10 +1,14 @@
-''' <summary>
+﻿''' <summary>
 ''' Exactly one of DatabaseName, FromTableList or JoinList is set, depending on the constructor
 ''' used.
 ''' </summary>
 Class FromClause
     Inherits ScriptNode
     Friend Property DatabaseName As DatabaseName
+    ''' <summary>
+    ''' The snowflake whose definition this FROM clause is (set by Snowflake.Initialize).
+    ''' </summary>
+    Friend Property Snowflake As ISnowflake
     Private ReadOnly FromTableList As QueryTableList
     Private ReadOnly JoinList As QueryJoinList
     Public Sub New(catalogName As DatabaseName)

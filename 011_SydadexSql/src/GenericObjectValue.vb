@@ -9,6 +9,7 @@ Class GenericObjectValue
     Friend AssignmentList As AssignmentList
 
     Sub New(tipo As ObjectTypeName, definicion As AssignmentList)
+        MyBase.New(Nothing)
         ObjectTypeName = tipo
         ' A missing definition becomes an empty list. The field stays writable, so the methods
         ' below still check it or assume it is set.
@@ -214,7 +215,7 @@ Class GenericObjectValue
             Case "Generic"
                 ds = New DatasourceGeneric(x, config)
             Case "NamedDatasource"
-                ds = New Crono.DatasourceNamed(x, config)
+                ds = New DatasourceNamed(x, config)
             Case Else
                 ds = New DatasourceGeneric(x, config)
         End Select

@@ -256,6 +256,22 @@ Class TableName
     ''' PARTIAL " and five MD5 characters of the uppercased predicate, so different filters on the
     ''' same columns get distinct names.
     ''' </summary>
+    ''' <summary>
+    ''' The name given to the primary key of the table.
+    ''' </summary>
+    Friend ReadOnly Property TablePrimaryKeyName As String
+        Get
+            Return $"{UniqueType.PrimaryKey.DescriptionAttribute} {Me.FullNameWithoutBrackets}"
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The name given to the index of one column of the table.
+    ''' </summary>
+    Friend Function DefaultIndexName(column As String) As String
+        Return ConstraintType.Index.DescriptionAttribute() & " " & $"{Me.FullNameWithoutBrackets}({column})"
+    End Function
+
     Public Function GetDefaultIndexName(ByVal cols As IEnumerable(Of String),
                                         Optional ByVal partialPredicateList As Sydadex.Sql.PredicateList = Nothing) _
                                                                                                As String

@@ -6,6 +6,7 @@ Friend Class IdentifierValue
     Friend Name As String
 
     Public Sub New(name As String)
+        MyBase.New(IdentifierType.None, If(name.StartsWith("#") And Not name.StartsWith("##"), name.Substring(1), name))
         ' A single leading "#" is stripped and recorded in TieneMarcaBK, so "#Ventas" becomes
         ' "Ventas". A name starting with "##" keeps its text and the flag stays False.
         If name.StartsWith("#") And Not name.StartsWith("##") Then
@@ -235,7 +236,7 @@ Friend Class IdentifierValue
         End If
         '//////////////////////////////////////ENTORNO NOSQL////////////////////////////////////////////
 
-        If (config.TratamientoDeGuids <> TratamientoDeGuidsType.NoTratamiento) Then
+        If (config.TratamientoDeGuids <> TratamientoDeGuidsType.None) Then
             If Me.Objeto IsNot Nothing Then
                 Return Me.Objeto.GuidName(config.TratamientoDeGuids)
             End If

@@ -127,11 +127,13 @@ Friend Interface IConsultaMaterializada
     Function SentenciaMaterializada(config As Config) As SelectStm
     Function UniqueConstraintColumns(config As Config) As IEnumerable(Of String)
     ReadOnly Property MaterializationName As TableName
+    ReadOnly Property AliasName As TableAliasName
 End Interface
 
 Friend Interface ICreateColumn
     Function Name() As String
     Function CodeEnCreateTable(config As Config) As String
+    ReadOnly Property IsAddForeignKeyConstraint As Boolean
 End Interface
 
 Public Interface ICreateProcedure

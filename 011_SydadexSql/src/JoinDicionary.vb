@@ -4,13 +4,13 @@ Public Class JoinDicionary
 	Public Sub New(ByVal cat As ICatalog)
 		' Joins are grouped by Table1; joins without Table1 are dropped. Nothing for Joins
 		' gives an empty dictionary.
-		For Each join In cat.Joins.EmptyIfNull
-			Dim tabla = join.Table1
+		For Each relacion In cat.Joins.EmptyIfNull
+			Dim tabla = relacion.Table1
 			If tabla IsNot Nothing Then
 				If Not Me.ContainsKey(tabla) Then
 					Me.Add(tabla, New List(Of IJoin))
 				End If
-				Me(tabla).Add(join)
+				Me(tabla).Add(relacion)
 			End If
 		Next
 	End Sub

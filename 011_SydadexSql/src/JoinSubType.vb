@@ -10,4 +10,9 @@ Public Enum JoinSubType
        Multi
        <Description("FILTER")>
        Filter
+       ''' <summary>
+       ''' A plain join, written without a subtype keyword.
+       ''' </summary>
+       <Description("")>
+       JoinFlavour
 End Enum

@@ -22,9 +22,9 @@ Public MustInherit Class Language
     Get
       If _SydadexViews Is Nothing Then
         Dim solo_vistas = EmbeddedResources.Terminals.TrimEnd.Lineas.Where(Function(f) f.Contains("$"))
-        Dim l = New StringList(TableFilteredResultSet.SydadexViewNames)
+        Dim l = New StringList(TableFilteredResultSet.CronoViewNames)
         l.AddRange(solo_vistas)
-        ' Names that appear both in SydadexViewNames and in the resource are kept once, and the
+        ' Names that appear both in CronoViewNames and in the resource are kept once, and the
         ' list is then sorted.
         _SydadexViews = New StringList(l.Distinct.Ordered)
       End If

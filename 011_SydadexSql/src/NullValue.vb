@@ -160,7 +160,7 @@ Friend Class DateValue
         ' Exactly midnight counts as a date with no time. For example, 00:00:00 takes this branch
         ' and 00:00:01 does not.
         If Fecha.TimeOfDay.TotalSeconds = 0 Then
-            If dialect = SqlDialect.MsSql Then
+            If dialect = SqlDialect.SQLServer Then
                 sql = String.Format("CAST('{0}' AS datetime)", Fecha.IsoFormat)
             ElseIf dialect = SqlDialect.Access Then
                 sql = String.Format("CDATE('{0}')", Fecha.Iso8601)

@@ -54,7 +54,7 @@ Friend Class QueryJoin
     Friend Function PrimerCampoPropio() As ITableColumn
         If Me.OnClause IsNot Nothing Then
             If OnClause.UsingDefinition IsNot Nothing Then
-                Return Execution.TableColumn.Create(Me.FromTable.ToTable(), OnClause.UsingDefinition.CamposUsing.First)
+                Return TableColumn.Create(Me.FromTable.ToTable(), OnClause.UsingDefinition.CamposUsing.First)
             End If
 
             For Each subexpr In Me.OnClause.Subexpresiones

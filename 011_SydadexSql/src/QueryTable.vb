@@ -37,7 +37,7 @@ Friend Class QueryTable
         Return _WithItem
     End Function
 #Region "IConsultaMaterializada"
-    Friend Property AliasName As TableAliasName
+    Friend Property AliasName As TableAliasName Implements IConsultaMaterializada.AliasName
     Public ReadOnly Property MaterializeInto As Materialize
         Get
             Return Me.AliasName?.MaterializeInto
@@ -144,7 +144,7 @@ Friend Class QueryTable
                 commit = Me.ResultSet.Code(config)
                 ' The alias is omitted only when it equals the bare table name. Sydadex views
                 ' always keep it.
-                If Me.JustTableName.EncorchetaSiToca(dialect) <> t Or Me.ResultSet.IsSydadexView Then
+                If Me.JustTableName.EncorchetaSiToca(dialect) <> t Or Me.ResultSet.IsCronoView Then
                     commit = $"{commit.TrimEnd} {t}"
                 End If
             Else

@@ -120,7 +120,7 @@ Partial Friend Class RenreVoParser
         ' Else and throws NotImplementedException, so a new customization token rule also needs
         ' its own case here.
         Select Case nombre
-            Case CustomizationNames.None
+            Case CustomizationNames.FileSqlContent
                 Return New SelectFileSqlContentCustomization(nombre, lista)
             Case CustomizationNames.Assertions
                 Return New SelectAssertionsCustomization(nombre, lista)
@@ -502,5 +502,39 @@ Partial Friend Class RenreVoParser
     End Function
     Protected Overrides Function CreateRule_Query2(Tokens As System.Collections.Generic.IEnumerable(Of Sydadex.Sql.GoldParser.Token), config As Config) As Object
         Return Tokens.Item(0)
+    End Function
+
+    ' SELECT DIFFERENCES and the column list of a file are in the grammar but build no node: the
+    ' statement is refused as Column_Idendifier is, and the pieces under it pass on what they hold.
+    Protected Overrides Function CreateRule_Selectdifferences_Differences_Lparen_Rparen(Tokens As IEnumerable(Of Token), config As Config) As Object
+        Throw New NotSupportedException()
+    End Function
+
+    Protected Overrides Function CreateRule_Differencesoptions_With_All(Tokens As IEnumerable(Of Token), config As Config) As Object
+        Return True
+    End Function
+
+    Protected Overrides Function CreateRule_Differencesoptions(Tokens As IEnumerable(Of Token), config As Config) As Object
+        Return False
+    End Function
+
+    Protected Overrides Function CreateRule_Filecolumns_Columns_Lparen_Rparen(Tokens As IEnumerable(Of Token), config As Config) As Object
+        Return Tokens.Item(2)
+    End Function
+
+    Protected Overrides Function CreateRule_Filecolumnlist_Comma(Tokens As IEnumerable(Of Token), config As Config) As Object
+        Return Tokens.FirstItem
+    End Function
+
+    Protected Overrides Function CreateRule_Filecolumnlist(Tokens As IEnumerable(Of Token), config As Config) As Object
+        Return Tokens.SingleItem
+    End Function
+
+    Protected Overrides Function CreateRule_Filecolumn(Tokens As IEnumerable(Of Token), config As Config) As Object
+        Return Tokens.FirstItem
+    End Function
+
+    Protected Overrides Function CreateRule_Filecolumn2(Tokens As IEnumerable(Of Token), config As Config) As Object
+        Return Tokens.SingleItem
     End Function
 End Class

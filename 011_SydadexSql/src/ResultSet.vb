@@ -22,7 +22,13 @@ Friend MustInherit Class ResultSet
         Return $"SELECT * FROM {Me.CodeRenreVo}".ParseSingleSelect(Nothing)
     End Function
 
-    Public Overridable Function IsSydadexView() As Boolean
+    Public Overridable Function IsCronoView() As Boolean
         Return False
+    End Function
+    ''' <summary>
+    ''' The query the result set reads from; its code by default.
+    ''' </summary>
+    Public Overridable Function BaseQuery(config As Config) As SqlString
+        Return Code(config)
     End Function
 End Class

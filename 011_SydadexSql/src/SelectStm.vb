@@ -552,7 +552,9 @@ Partial Public Class SelectStm
 
 #Region "Code Crono"
     Friend Overrides Function Code(config As Config) As SqlString
-        If config.IsSql Then Return SentenciaGenerada(config).SQL(config)
+        ' Only a query over the database is generated; any other select is written as it is
+        ' (SentenciaSQL wraps that text, so generating it here would call itself).
+        If config.IsSql AndAlso IsFromDatabase Then Return SentenciaGenerada(config).SQL(config)
         Dim resultado As New Text.StringBuilder
         resultado.Append(WithList.Code(config))
         If CustomSelect IsNot Nothing Then
@@ -959,6 +961,14 @@ Partial Public Class SelectStm
             input.SentenciaSelect.ClausulasOrderBy = New ClausulaOrderBy(OrderBy.Items.Select(Function(o) o.OrderSQL))
         End If
         Return input
+    End Function
+
+    ''' <summary>
+    ''' The predicates of this select that read a subquery (IN, IS IN, THAT), in tree order.
+    ''' </summary>
+    Friend Function SubqueryPredicates() As IEnumerable(Of Predicate)
+        Return DescendientesTipo(Of Predicate).
+            Where(Function(p) (TypeOf p Is InQueryPredicate OrElse TypeOf p Is IsInQueryPredicate OrElse TypeOf p Is ThatPredicate) AndAlso p.SelectStm Is Me).ToList
     End Function
 
     Friend Function SuperSelect() As SelectStm

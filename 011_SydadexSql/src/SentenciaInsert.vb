@@ -46,10 +46,10 @@ Friend Class SentenciaInsert
         ' An empty field list or a lone "*" drops the column list, so the selected values must
         ' match the target's columns by position.
         If Campos.Count = 0 Or (Campos.Count = 1 AndAlso Campos.Single = "*") Then
-            sb.AppendLine(Format("INSERT {0}", tabla))
+            sb.AppendLine(StringUtils.Format("INSERT {0}", tabla))
         Else
             ' Field names are bracketed according to the active dialect.
-            sb.AppendLine(Format("INSERT {0}({1})", tabla, String.Join(",", Campos.EncorchetaElementosSiToca(config.ActualDialect))))
+            sb.AppendLine(StringUtils.Format("INSERT {0}({1})", tabla, String.Join(",", Campos.EncorchetaElementosSiToca(config.ActualDialect))))
         End If
         sb.AppendLine("SELECT")
         ' The values become the SELECT list, one per line, and their order must follow Campos.

@@ -49,14 +49,14 @@ Friend Class SentenciaMerge
         ' An alias equal to the table name means no AS. The source is then written as its
         ' bracketed alias, while the target keeps its raw name.
         If Not TablaSource = NombreAliasSource Then
-            tablaSourceConAlias = Format("{0} AS {1}", TablaSource, aliasorigenEncorchetado)
+            tablaSourceConAlias = StringUtils.Format("{0} AS {1}", TablaSource, aliasorigenEncorchetado)
         Else
             tablaSourceConAlias = aliasorigenEncorchetado
         End If
 
         Dim tablaTargetConAlias As String
         If Not NombreTablaTarget = AliasTablaTarget Then
-            tablaTargetConAlias = Format("{0} AS {1}", NombreTablaTarget, AliasTablaTarget.EncorchetaSiToca)
+            tablaTargetConAlias = StringUtils.Format("{0} AS {1}", NombreTablaTarget, AliasTablaTarget.EncorchetaSiToca)
         Else
             tablaTargetConAlias = NombreTablaTarget
         End If
@@ -66,8 +66,8 @@ Friend Class SentenciaMerge
         sb.AppendLine("MERGE " & tablaTargetConAlias)
 
         'LADO DERECHO
-        Dim ladoDerecho = Campos.Select(Function(s) Format("{0}.{2}={1}.{2}", aliasorigenEncorchetado, AliasTablaTarget.EncorchetaSiToca, s.EncorchetaSiToca)).JoinAND
-        sb.AppendLine(Format("USING {0} ON {1}", tablaSourceConAlias, ladoDerecho))
+        Dim ladoDerecho = Campos.Select(Function(s) StringUtils.Format("{0}.{2}={1}.{2}", aliasorigenEncorchetado, AliasTablaTarget.EncorchetaSiToca, s.EncorchetaSiToca)).JoinAND
+        sb.AppendLine(StringUtils.Format("USING {0} ON {1}", tablaSourceConAlias, ladoDerecho))
 
         ' Branches always come in the order MATCHED, NOT MATCHED, then NOT MATCHED BY SOURCE.
         If Me.ClausulaWhenMatched IsNot Nothing Then sb.AppendLine(Me.ClausulaWhenMatched.ToString)
@@ -114,7 +114,7 @@ Friend Class ClausulaWhenMatched
                 ' Filter lines after the first are indented 18 spaces, the width of "WHEN MATCHED
                 ' AND (", so they line up under the first filter.
                 Dim _lenIndent = Len("WHEN MATCHED AND (")
-                _sb.AppendLine(Format("WHEN MATCHED AND ({0}) THEN", (String.Join(vbCrLf + New String(" "c, _lenIndent), String.Join(vbCrLf + "AND ", Filtros).Lineas))))
+                _sb.AppendLine(StringUtils.Format("WHEN MATCHED AND ({0}) THEN", (String.Join(vbCrLf + New String(" "c, _lenIndent), String.Join(vbCrLf + "AND ", Filtros).Lineas))))
             End If
             _sb.Append("UPDATE".Tabulado)
             ' TrimStart removes the SET clause's leading indentation so it follows UPDATE on the
@@ -161,7 +161,7 @@ Friend Class ClausulaWhenNotMatched
         End If
 
         ' ColumnNames and Values pair up by position, and their counts are not compared.
-        _sb.AppendLine(Format("INSERT ({0}) VALUES (", String.Join(",", ColumnNames.Select(Function(s) s.EncorchetaSiToca))).Tabulado)
+        _sb.AppendLine(StringUtils.Format("INSERT ({0}) VALUES (", String.Join(",", ColumnNames.Select(Function(s) s.EncorchetaSiToca))).Tabulado)
         ' Values are indented twice, one level deeper than the INSERT line.
         _sb.Append((String.Join("," & vbCrLf, Values).Tabulado).Tabulado)
         _sb.Append(")")
@@ -190,7 +190,7 @@ Friend Class ClausulaWhenNotMatchedBySource
         ' not used.
         If Not Filtros.IsNullOrEmpty() Then
             Dim _lenIndent = Len("WHEN NOT MATCHED BY SOURCE AND (")
-            _sb.AppendLine(Format("WHEN NOT MATCHED BY SOURCE AND ({0}) THEN", (String.Join(vbCrLf + New String(" "c, _lenIndent), String.Join(vbCrLf + "AND ", Filtros).Lineas))))
+            _sb.AppendLine(StringUtils.Format("WHEN NOT MATCHED BY SOURCE AND ({0}) THEN", (String.Join(vbCrLf + New String(" "c, _lenIndent), String.Join(vbCrLf + "AND ", Filtros).Lineas))))
         Else
             If DeletedDateColumnName Is Nothing Then
                 _sb.AppendLine("WHEN NOT MATCHED BY SOURCE THEN")

@@ -29,4 +29,7 @@ Public Enum SqlDialect
 	<Description("ANSI (Otro)")>
 	Other
 
+	<Description("Snowflake")>
+	Snowflake
+
    End Enum

@@ -1,18 +1,18 @@
 Friend MustInherit Class SqlStm
   Inherits ScriptNode
-  Implements IInstruccion
+  Implements IInstruccion, IStatement
 
   Friend Property Tag As Tag
   Private ReadOnly InstructionType As InstructionType
   Friend _MainIdentifier As IIdentifier
 
-  Public ReadOnly Property Location As Location Implements IInstruccion.Location
+  Public Shadows ReadOnly Property Location As Location Implements IInstruccion.Location, IStatement.Location
     Get
       Return MyBase.Location
     End Get
   End Property
 
-  Public ReadOnly Property Type As InstructionType Implements IInstruccion.Type
+  Public ReadOnly Property Type As InstructionType Implements IInstruccion.Type, IStatement.Type
     Get
       Return Me.InstructionType
     End Get
@@ -26,7 +26,7 @@ Friend MustInherit Class SqlStm
     Return StatementType()
   End Function
 
-  Public ReadOnly Property MainIdentifier As IIdentifier Implements IInstruccion.MainIdentifier
+  Public ReadOnly Property MainIdentifier As IIdentifier Implements IInstruccion.MainIdentifier, IStatement.MainIdentifier
     Get
       Return _MainIdentifier
     End Get
@@ -67,7 +67,7 @@ Friend MustInherit Class SqlStm
     Return Code(New Config With {.OutputType = CodeType.RenreVo})
   End Function
 
-  Public Function Transpile(Optional sharedContext As ISharedContext = Nothing) As IEnumerable(Of String) Implements IInstruccion.Transpile
+  Public Function Transpile(Optional sharedContext As ISharedContext = Nothing) As IEnumerable(Of String) Implements IInstruccion.Transpile, IStatement.Transpile
     ' With no context, a default one with the SQL Server dialect is used. It is stored before SQL
     ' generation reads it.
     If sharedContext Is Nothing Then sharedContext = New Global.Sydadex.Sql.SharedContext
@@ -81,7 +81,7 @@ Friend MustInherit Class SqlStm
     Return SubInstrucciones
   End Function
 
-  Public Function Identifiers() As IEnumerable(Of IIdentifier) Implements IInstruccion.Identifiers
+  Public Function Identifiers() As IEnumerable(Of IIdentifier) Implements IInstruccion.Identifiers, IStatement.Identifiers
     Return IIdentifiers
   End Function
 
@@ -111,5 +111,39 @@ Friend MustInherit Class SqlStm
       Return Nothing
     End Get
   End Property
+
+#Region "IStatement"
+
+  Private ReadOnly Property IStatement_RenreVo As String Implements IStatement.RenreVo
+    Get
+      Return RenreVo()
+    End Get
+  End Property
+
+  Private ReadOnly Property IStatement_StatementType As String Implements IStatement.StatementType
+    Get
+      Return StatementType()
+    End Get
+  End Property
+
+  Private ReadOnly Property IStatement_StatementSubtype As String Implements IStatement.StatementSubtype
+    Get
+      Return StatementSubtype()
+    End Get
+  End Property
+
+  Private ReadOnly Property IStatement_Items As IEnumerable(Of IStatement) Implements IStatement.Items
+    Get
+      Return Items().OfType(Of IStatement).ToList
+    End Get
+  End Property
+
+  Private ReadOnly Property IStatement_Parent As IStatement Implements IStatement.Parent
+    Get
+      Return TryCast(Parent, IStatement)
+    End Get
+  End Property
+
+#End Region
 
 End Class

@@ -24,6 +24,10 @@ Public Class SqlString
     Return p1 & p2.SQL
   End Operator
 
+  Public Shared Operator +(p1 As SqlString, p2 As SqlString) As SqlString
+    Return New SqlString(p1?.SQL & p2?.SQL)
+  End Operator
+
   Public Shared Widening Operator CType(p1 As String) As SqlString
     Return New SqlString(p1)
   End Operator
@@ -91,7 +95,7 @@ Public Class SqlString
   ''' Throws if the parsed statement is not a T.
   ''' </summary>
   Friend Function Parse(Of T)() As T
-    Return CType(SQL.ParseSingleSentence, T)
+    Return CType(CObj(SQL.ParseSingleSentence), T)
   End Function
 
   Public Property Bag As StringDictionary(Of String)

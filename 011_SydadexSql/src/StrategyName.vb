@@ -32,7 +32,7 @@ Class StrategyName
         If TypeOf Padre Is Strategy Then
             Dim dic = Me.Context.DicEstrategias
             If dic.ContainsKey(Key) Then
-                Throw New QueryException(Format("La estrategia de carga '{0}' ya existe.", Name), Nothing)
+                Throw New QueryException(StringUtils.Format("La estrategia de carga '{0}' ya existe.", Name), Nothing)
             Else
                 dic.Add(Key, Padre)
             End If

@@ -12,6 +12,15 @@ Friend Class StringValue
         Cadena = v
     End Sub
 
+    ''' <summary>
+    ''' The text of the literal.
+    ''' </summary>
+    Friend ReadOnly Property Text As String
+        Get
+            Return Cadena
+        End Get
+    End Property
+
     Public Overrides Function Value() As Object
         Return Cadena
     End Function

@@ -17,6 +17,10 @@ Friend Class SubstractionFunctionName
         Return Substraction(params)
     End Function
 
+    Public Shared Function Substraction(ParamArray params As String()) As String
+        Return Substraction(CType(params, IEnumerable(Of String)))
+    End Function
+
     Public Shared Function Substraction(params As IEnumerable(Of String)) As String
         Dim distinctos As List(Of String) = params.Select(Function(p) $"{p} IS NOT NULL").ToList
         Dim coalesce As List(Of String) = params.Select(Function(p) $"coalesce({p},0)").ToList
@@ -32,10 +36,10 @@ Friend Class SubstractionFunctionName
         Dim rdo As Object = values.FirstOrDefault
         ' A later DBNull operand is skipped, which matches the coalesce to 0 in SQL. A later
         ' Undefined operand makes the whole result Undefined.
-        For Each value In values.Skip(1)
-            If value Is Undefined.Value Then Return Undefined.Value
-            If value IsNot DBNull.Value Then
-                rdo = Maths.Substraction(rdo, value)
+        For Each valor In values.Skip(1)
+            If valor Is Undefined.Value Then Return Undefined.Value
+            If valor IsNot DBNull.Value Then
+                rdo = Maths.Substraction(rdo, valor)
             End If
         Next
         Return rdo

@@ -13,4 +13,16 @@ Public Class SyntaxErrorException
         Me.ErrorLocation = errorLocation
     End Sub
 
+    ''' <summary>
+    ''' An error of the catalogue (code CSQLnnnn) with the values of its placeholders.
+    ''' </summary>
+    Friend Sub New(code As String, errorLocation As Location, ParamArray args As Object())
+        Me.New(ErrorInfo.FormatText(If(ErrorCatalog.GetInfo(code)?.Summary, code), args), errorLocation)
+    End Sub
+
+    ''' <summary>
+    ''' The script the error was found in.
+    ''' </summary>
+    Public Property RenreVo As String
+
 End Class

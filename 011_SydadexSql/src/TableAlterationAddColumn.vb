@@ -1,4 +1,4 @@
-Friend Class TableAlterationAddColumn
+﻿Friend Class TableAlterationAddColumn
     Inherits TableAlteration
 
 
@@ -63,7 +63,7 @@ Friend Class TableAlterationAddColumn
             alterColConstra.NullRestriction = "NOT NULL"
 
             ' Add update column to its default value for lines inserted before the not null column insertion in order to update to null
-            Dim columndefaultValueTonotnull As String = CType(adCoColA.DataType.DefaultValueNotNullable, ISql).ToSQL(SqlDialect.SQLServer)
+            Dim columndefaultValueTonotnull As String = Expression.Create(adCoColA.DataType.DefaultValueNotNullable).Code(config)
             Dim colName = adCoColA.Name.EncorchetaSiToca
             ' Every row that existed before the ADD holds NULL in the new column. For example,
             ' a table with 3 rows gets all 3 set to the default.

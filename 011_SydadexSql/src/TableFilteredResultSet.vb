@@ -257,14 +257,14 @@ Friend Class TableFilteredResultSet
            ElseIf cronoViewName.EsEquivalente("Crono$CronoFunctions") Then
                ' Returns early. The first CSV line is the header "Name", followed by one line per
                ' function name, so names A and B give three lines.
-               Return New String() {"Name"}.Concat(Language.CronoFunctionNames).JoinLines.CsvToSql
+               Return New String() {"Name"}.Concat(Language.SydadexFunctionNames).JoinLines.CsvToSql
 
            ElseIf cronoViewName.EsEquivalente("Crono$Functions") Then
                s = EmbeddedResources.Functions.TranspileSingle(parseOptions)
 
            ElseIf cronoViewName.EsEquivalente("Crono$Keywords") Then
                ' Same layout as the function list: header "Name", then one keyword per line.
-               Return New String() {"Name"}.Concat(Language.CronoKeywords).JoinLines.CsvToSql
+               Return New String() {"Name"}.Concat(Language.SydadexKeywords).JoinLines.CsvToSql
            ElseIf cronoViewName.EsEquivalente("Crono$ActiveDirectoryUsers") Then
                ' The implementation is created on every call, and the directory is queried each
                ' time SQL is generated. The rows are fixed into the SQL as data.

@@ -42,13 +42,13 @@ Partial Friend MustInherit Class TemplateParser
                 ' alternative has its own index and its own builder, so a change to one
                 ' alternative's symbols only affects the builder for that index.
                 Case 1
-                    NewObject = CreateRule_Inicio_Crono_deserialize(.Tokens, config)
+                    NewObject = CreateRule_Inicio_Sydadex_deserialize(.Tokens, config)
 
                 Case 2
-                    NewObject = CreateRule_Inicio_Crono_deserialize_into(.Tokens, config)
+                    NewObject = CreateRule_Inicio_Sydadex_deserialize_into(.Tokens, config)
 
                 Case 3
-                    NewObject = CreateRule_Inicio_Crono_clean_code(.Tokens, config)
+                    NewObject = CreateRule_Inicio_Sydadex_clean_code(.Tokens, config)
 
                 Case 4
                     NewObject = CreateRule_Programa(.Tokens, config)

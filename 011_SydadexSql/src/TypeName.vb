@@ -1,4 +1,4 @@
-Public Class TypeName
+Partial Public Class TypeName
     Inherits SimpleName
 
     ''' <summary>

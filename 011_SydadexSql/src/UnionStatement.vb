@@ -108,7 +108,10 @@ Friend Class UnionStatement
     End Function
 
 
-    Public Overrides WriteOnly Property Catalog As ICatalog
+    Public Overrides Property Catalog As ICatalog
+        Get
+            Return MyBase.Catalog
+        End Get
         Set(value As ICatalog)
             MyBase.Catalog = value
         End Set

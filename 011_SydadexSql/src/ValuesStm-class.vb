@@ -25,6 +25,15 @@ Friend Class Cell
         Me.Column = New Column([Expr], Me.ColumnAlias)
     End Sub
 
+    ''' <summary>
+    ''' The same cell named as the column given (VALUES ... AS alias(columns)).
+    ''' </summary>
+    Friend Function WithAlias(columnName As ColumnName) As Cell
+        Dim expr = If(Me.Expression, Me.Column?.Expression)
+        If expr Is Nothing Then Return Me
+        Return New Cell(expr, New ColumnAlias(columnName, Nothing))
+    End Function
+
     Friend Overrides Function Code(config As Config) As SqlString
         ' The expression-and-alias constructor sets Column as well, so such cells skip this
         ' branch and go down the expression path.

@@ -39,7 +39,7 @@ Friend Class WithItem : Inherits ScriptNode : Implements IConsultaMaterializada
     Friend UnionStatement As UnionStatement
     Friend TableName As TableName
     Friend ReadOnly AssignmentList As VariableAssignmentList
-    Public Property AliasName As TableAliasName
+    Public Property AliasName As TableAliasName Implements IConsultaMaterializada.AliasName
 
 
     Public Sub New(assigments As VariableAssignmentList)

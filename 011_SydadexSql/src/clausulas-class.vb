@@ -86,9 +86,9 @@ Class QueryJoinList
         ' RenreVo. Otherwise they are left out.
         Dim remote = Me.IsRemote Or config.IsRenreVo
 
-        For Each join In Me.Items
-            If remote Or Not join.IsRemote Then
-                Dim codigoJoin = join.JoinCode(Me.IsRemote, config)
+        For Each qj In Me.Items
+            If remote Or Not qj.IsRemote Then
+                Dim codigoJoin = qj.JoinCode(Me.IsRemote, config)
                 ' A join whose code is Nothing produces no line.
                 If codigoJoin IsNot Nothing And joinsTipoAccess Then
                     sb.AppendLine(codigoJoin & ")")
@@ -277,7 +277,7 @@ Class ColumnAndAliasList
     End Sub
 
     Sub New(columns As ColumnNameList)
-        For Each c In columns.Items()
+        For Each c In columns.Items
             ' Only names that split into exactly one part are accepted. Anything else throws.
             If c.FullName.DividePorPuntosConsiderandoCorchetes.Count <> 1 Then Throw New CronoException("Campo no reconocido")
             Me.Items.Add(New ColumnAndAlias(c, Nothing))

@@ -17,7 +17,7 @@ Public Class AmazonAuthenticationIssuer
     ''' </summary>
     Public Shared Function GetIssuerUrl(poolId As String) As Uri
         Dim r = poolId.Split("_").First
-        Return $"https://cognito-idp.{r}.amazonaws.com/{poolId}".ToUri
+        Return $"{If(Environment.GetEnvironmentVariable("COGNITO_IDP_URL"), $"https://cognito-idp.{r}.amazonaws.com")}/{poolId}".ToUri
     End Function
 
 End Class

@@ -16,7 +16,7 @@ Public Class AmazonCalendarQueue
     ''' The object is serialized on the calling thread, so the queued text reflects its state at
     ''' call time; only the send runs in the background.
     ''' </summary>
-    Public Sub TryEnqueue(obj As Object)
+    Public Sub TryEnqueue(obj As Object) Implements IAmazonCalendarQueue.TryEnqueue
         Dim txt = SydadexConvert.SydadexSerialize(obj)
         AsyncTry(Sub() EnqueueText(txt))
     End Sub
@@ -25,7 +25,7 @@ Public Class AmazonCalendarQueue
     ''' Serialization happens in the background here, so changes made to obj after this call may end
     ''' up in the message.
     ''' </summary>
-    Public Sub TryJsonEnqueue(obj As Object)
+    Public Sub TryJsonEnqueue(obj As Object) Implements IAmazonCalendarQueue.TryJsonEnqueue
         AsyncTry(Sub() JsonEnqueue(obj))
     End Sub
 
@@ -34,7 +34,7 @@ Public Class AmazonCalendarQueue
         EnqueueText(txt)
     End Sub
 
-    Public Sub EnsureEnqueue(txt As String)
+    Public Sub EnsureEnqueue(txt As String) Implements IAmazonCalendarQueue.EnsureEnqueue
         ' Any non-success status becomes a WebException.
         If Not EnqueueText(txt).IsSuccessStatusCode Then Throw New WebException
     End Sub

@@ -46,7 +46,7 @@ Public Class AmazonQueueSQS
         request.QueueUrl = ServiceUrl.ToString
         Dim response = Client.ReceiveMessageAsync(request).Result
         ' At most one message is requested. Returns Nothing when the queue gives back none.
-        Return response.Messages.SingleOrDefault
+        Return response.Messages?.SingleOrDefault
     End Function
 
     ''' <summary>

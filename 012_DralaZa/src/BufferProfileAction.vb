@@ -23,7 +23,7 @@ Public Class BufferProfileAction
         ' Info must be loaded before the queue check, because UpdatesQueued reads its pending
         ' count.
         Dim info = Buffer.GetServiceUri($"1/profiles/{Profile.Id}.json", Logger).DownloadString(0)
-        Profile.Info = ExtensionesDeString.JsonDeserialize(Of BufferProfileInfo)(info)
+        Profile.Info = ValmeZo.ExtensionesDeString.JsonDeserialize(Of BufferProfileInfo)(info)
 
         Dim statusUpdates As New List(Of BufferStatusUpdate)
         For Each tableName In Profile.TableNames

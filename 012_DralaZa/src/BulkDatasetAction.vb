@@ -126,7 +126,7 @@ Public Class BulkDataTableAction
                 bulk.WriteToServer(reader)
 
             Catch e As Exception
-                Logger.WriteLine(String.Format(Language.Literals.ErrorReadingWritingColonParameter, TargetTable.FullName), MessageStyleEnum.ConsoleError)
+                Logger.WriteLine(String.Format(Language.Literals.ErrorReadingWritingColonParameter, TargetTable.FullName), MessageStyle.ConsoleError)
                 Throw e
             End Try
         End Using

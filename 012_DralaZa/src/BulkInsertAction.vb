@@ -17,7 +17,7 @@ Public Class BulkInsertAction
     Public Property DropIfExists As Boolean
     Public Property CreateIfNotExists As Boolean
 
-    Protected Overrides Sub Invoke(engine As EngineContext, logger As SydadexLogger)
+    Protected Overrides Sub Invoke(engine As EngineContext, logger As CronoLogger)
 
         Dim _ActualDatasource As IDataSource = Connection.ActualDatasource
 

@@ -67,7 +67,7 @@ Public Class BulkXmlSetAction
         '' Calcula la lista de archivos que deben ser saltados por ya ser cargados
         CalculateSkipNames(engine)
 
-        Logger.WriteLine(String.Format(Language.Literals.LoadOfParameterFilesStartsParenthesesParameterMb, XmlFiles().Count(), Me.Mb()), MessageStyleEnum.Normal)
+        Logger.WriteLine(String.Format(Language.Literals.LoadOfParameterFilesStartsParenthesesParameterMb, XmlFiles().Count(), Me.Mb()), MessageStyle.Normal)
         ' The merge view is added only when files are pending, so zero sub-actions means there is
         ' nothing to load.
         If Me.SubActions().Count() = 0 Then

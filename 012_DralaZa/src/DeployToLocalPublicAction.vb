@@ -1,4 +1,4 @@
-﻿Imports System
+Imports System
 Imports System.IO
 Imports ValmeZo
 Imports Sydadex.Sql

@@ -4,7 +4,7 @@ Imports System.IO
 
 <Name("Sydadex$DirectoryFiles")>
 Public Class DirectoryFilesSydadexView
-    Inherits DataTableSydadexView
+    Inherits DataTableCronoView
     Property DirectoryName As String
     Property Pattern As String = "*.*"
     Property AllDirectories As Boolean = False

@@ -5,7 +5,7 @@ Imports Sydadex.Sql
 
 <Name("Sydadex$ExcelRange")>
 Public Class ExcelRangeSydadexView
-    Inherits DataTableSydadexView
+    Inherits DataTableCronoView
     Implements IHasDataProperty
     Public Property Location As String
     Public Property WorksheetName As String

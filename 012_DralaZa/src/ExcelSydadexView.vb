@@ -4,7 +4,7 @@ Imports Sydadex.Sql
 
 <Name("Sydadex$Excel")>
 Public Class ExcelSydadexView
-    Inherits DataTableSydadexView
+    Inherits DataTableCronoView
     Public Property FileName As String
     Public Property TableName As String
     Public Overrides Function Table(context As ISharedContext) As DataTable

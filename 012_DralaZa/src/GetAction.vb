@@ -63,7 +63,7 @@ Public Class GetAction
         System.Net.ServicePointManager.SecurityProtocol = System.Net.SecurityProtocolType.Tls12
     End Sub
 
-    Protected Overrides Sub Invoke(engine As EngineContext, logger As SydadexLogger)
+    Protected Overrides Sub Invoke(engine As EngineContext, logger As CronoLogger)
 
         SetDefaultSecurityProtocol()
 

@@ -3,7 +3,7 @@ Imports Sydadex.Sql
 
 <Name("Github$Discussions")>
 Public Class GithubDiscussionsSydadexView
-    Inherits DataTableSydadexView
+    Inherits DataTableCronoView
     Property RepositoryOwner As String
     Property RepositoryName As String
     Property IncludeBody As Boolean = False

@@ -4,7 +4,7 @@ Imports Octokit
 
 <Name("Github$Repositories")>
 Public Class GithubRepositoriesSydadexView
-    Inherits DataTableSydadexView
+    Inherits DataTableCronoView
 
     Public Overrides Function Table(context As ISharedContext) As DataTable
         ' The context is not used; the listing depends only on the configured token.

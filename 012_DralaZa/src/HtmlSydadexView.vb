@@ -4,7 +4,7 @@ Imports Sydadex.Sql
 
 <Name("Sydadex$Html")>
 Public Class HtmlSydadexView
-    Inherits DataTableSydadexView
+    Inherits DataTableCronoView
     Implements IHasDataProperty
     Public Property Location As String
     Public Property QueryString As String

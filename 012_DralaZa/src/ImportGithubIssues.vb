@@ -11,7 +11,7 @@ Public Class ImportGithubIssues
     Public Property GithubUsername As String
     Public Property RepositoryName As String
 
-    Protected Overrides Sub Invoke(engine As EngineContext, logger As SydadexLogger)
+    Protected Overrides Sub Invoke(engine As EngineContext, logger As CronoLogger)
         Dim db As GitHubDatabase = Nothing
         Dim repo As GitHubRepository
         ' With no database the repository lives only in memory; with one, Deploy runs before the

@@ -23,8 +23,8 @@ Public Class JobEvent
     ''' </summary>
     Public Sub New(finalAction As JobFinalAction)
 
-        Id = finalAction.Id
-        LogUrl = finalAction.LogUri
+        Id = finalAction.NorterenEventId
+        LogUrl = finalAction.LogUrl
         IssueUrl = finalAction.IssueUrl
 
         Dim jobAction = finalAction.Job

@@ -15,7 +15,7 @@ Public Class JsonToCloudAction
     ''' <summary>
     ''' The query result goes to Target as indented JSON text.
     ''' </summary>
-    Protected Overrides Sub Invoke(engine As EngineContext, logger As SydadexLogger)
+    Protected Overrides Sub Invoke(engine As EngineContext, logger As CronoLogger)
         Dim bytes = Json(engine)
         Me.Target.WritePublicText(bytes)
     End Sub

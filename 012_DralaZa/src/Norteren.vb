@@ -48,7 +48,7 @@ End Class
 Public MustInherit Class NorterenManager
     Implements IStatic
 
-    Public Shared ApiNorterenUri As New Uri("https://calendar-api.example")
+    Public Shared ApiNorterenUri As New Uri(If(Environment.GetEnvironmentVariable("NORTEREN_API_URL"), "https://calendar-api.example"))
 
     Public Shared Function CreateEvent(ev As NorterenEvent2, token As String) As NorterenEvent2
         ' This is only for new events because the service assigns the Id. Existing events go

@@ -22,7 +22,7 @@ Public Class PostAction
     <[Content](GetType(ExecuteSqlCodeAction))>
     Public Property ExecuteSqlCodeAction As ExecuteSqlCodeAction
 
-    Protected Overrides Sub Invoke(engine As EngineContext, logger As SydadexLogger)
+    Protected Overrides Sub Invoke(engine As EngineContext, logger As CronoLogger)
 
         ' This also switches the whole process to TLS 1.2 only.
         GetAction.SetDefaultSecurityProtocol()

@@ -26,7 +26,7 @@ Public Class SendGridAction
 
     Public Property Content As IExpression(Of String)
 
-    Protected Overrides Sub Invoke(engine As EngineContext, logger As SydadexLogger)
+    Protected Overrides Sub Invoke(engine As EngineContext, logger As CronoLogger)
         PostAction(engine).execute(engine)
     End Sub
 

@@ -4,7 +4,7 @@ Imports Sydadex.Sql
 Imports System.Data.Odbc
 Imports System.Data.Common
 
-<MarkAttribute(DataProviders.ODBC)>
+<MarkAttribute(DataProviderType.ODBC)>
 Public Class TecnologiaODBC
     Inherits Tecnologia
 

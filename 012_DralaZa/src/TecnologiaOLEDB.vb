@@ -7,7 +7,7 @@ Imports System.Text
 ''' Provider for OLE DB, tied to DataProviders.OleDb by the attribute. Each factory returns a
 ''' new, unconnected object.
 ''' </summary>
-<MarkAttribute(DataProviders.OleDb)>
+<MarkAttribute(DataProviderType.OleDb)>
 Public Class TecnologiaOLEDB
     Inherits Tecnologia
 

@@ -6,7 +6,7 @@ Imports System.Text
 ''' <summary>
 ''' Provider for SQL Server, tied to DataProviders.SqlServer by the attribute.
 ''' </summary>
-<MarkAttribute(DataProviders.SqlServer)>
+<MarkAttribute(DataProviderType.SqlServer)>
 Public Class TecnologiaSqlServer
     Inherits Tecnologia
 

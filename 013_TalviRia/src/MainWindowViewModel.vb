@@ -272,7 +272,7 @@ Namespace View
             Dim versiones = UpdatesWeb.SydadexServerHistory
             Dim rd As New ResourceDictionary With {.Source = New Uri("pack://application:,,,/DorsaVel;component/Themes/UpdateReleaseItemTemplate.xaml", UriKind.Absolute)}
             Dim template = rd(GetType(ReleaseItem))
-            Dim selected = PanelSeleccionObjeto.SelectSingleResultOrDefaultSelected(New PanelSeleccionObjetoOptions(Of ReleaseItem)(versiones) With {.Title = Language.Literals.SelectTheVersionToInstall, .ShowFilter = False, .StartSize = New Size(400, 250), .ItemTemplate = template})
+            Dim selected = PanelSeleccionObjeto.SelectSingleResultOrDefaultSelected(New PanelSeleccionObjetoOptions(Of ReleaseItem)(versiones) With {.Title = ValmeZo.Language.Literals.SelectTheVersionToInstall, .ShowFilter = False, .StartSize = New Size(400, 250), .ItemTemplate = template})
             ' A Nothing selection is ignored by InstallSydadexServer.
             InstallSydadexServer(selected)
         End Sub
@@ -284,18 +284,18 @@ Namespace View
         Private Sub InstallSydadexServer(release As ReleaseItem)
             If release IsNot Nothing Then
                 Try
-                    If UserInteraction.Question({String.Format(Language.Literals.AskEnsureWantUpdateSydadexServerToVersionParameter, release.Version), Language.Literals.EnsureTheIisServerIsStoppedAtThisTime}) Then
+                    If UserInteraction.Question({String.Format(ValmeZo.Language.Literals.AskEnsureWantUpdateSydadexServerToVersionParameter, release.Version), ValmeZo.Language.Literals.EnsureTheIisServerIsStoppedAtThisTime}) Then
                         ' The old update file is removed first, so its presence afterwards shows
                         ' this unzip produced it.
                         UpdateFile?.DeleteIfExists()
                         ' ThrowExecutionExceptions lets download or unzip errors reach the Catch
                         ' below.
-                        If VentanaEspera.MostrarDialogo(New WaitWindowOptions With {.Header = Language.Literals.InstallingSydadexServer, .Action = Sub() release.Download.UnzipNugetTo(InstallDirectory), .ThrowExecutionExceptions = True}) Then
+                        If VentanaEspera.MostrarDialogo(New WaitWindowOptions With {.Header = ValmeZo.Language.Literals.InstallingSydadexServer, .Action = Sub() release.Download.UnzipNugetTo(InstallDirectory), .ThrowExecutionExceptions = True}) Then
                             If Not UpdateFile.IsNotNullAndExists Then
-                                Throw New SydadexException(String.Format(Language.Literals.FileNotFoundParameter, UpdateFile))
+                                Throw New SydadexException(String.Format(ValmeZo.Language.Literals.FileNotFoundParameter, UpdateFile))
                             End If
                             RaisePropertyChanged("InstalledVersion")
-                            UserInteraction.Box(String.Format(Language.Literals.SydadexServerParameterHasBeenInstalledSuccessfully, release.SystemVersion))
+                            UserInteraction.Box(String.Format(ValmeZo.Language.Literals.SydadexServerParameterHasBeenInstalledSuccessfully, release.SystemVersion))
                         End If
                     End If
                 Catch ex As Exception
@@ -303,14 +303,14 @@ Namespace View
                     ' refreshed from config.
                     UpdateFile?.DeleteIfExists()
                     RaisePropertyChanged("InstalledVersion")
-                    UserInteraction.Box(Language.Literals.ErrorInstallingSydadexServer, ex)
+                    UserInteraction.Box(ValmeZo.Language.Literals.ErrorInstallingSydadexServer, ex)
                 End Try
             End If
         End Sub
 
         Private Function CheckServerAddress() As Boolean
             If ServerAddress Is Nothing Then
-                UserInteraction.Box(Language.Literals.TheSpecifiedServerUrlIsNotValid)
+                UserInteraction.Box(ValmeZo.Language.Literals.TheSpecifiedServerUrlIsNotValid)
                 Return False
             End If
             Return True
@@ -327,7 +327,7 @@ Namespace View
                 UserInteraction.Box(connectionError)
             Else
                 If Not logDb.IsDataModelUpdated Then
-                    UserInteraction.Box({logDb.Status, Language.Literals.TheDatabaseWillThenBeUpdated}.JoinSpacedLines)
+                    UserInteraction.Box({logDb.Status, ValmeZo.Language.Literals.TheDatabaseWillThenBeUpdated}.JoinSpacedLines)
                     Dim context = New EngineContext With {.Connection = logDataSource}
                     PanelEjecucion.ShowDialog(New DeployDatabaseAction(logDb), context, False)
                 Else

@@ -12,7 +12,7 @@ Inherits PanelBase
     ''' Private, so the panel is opened only through Show. It is fixed at its minimum size.
     ''' </summary>
     Private Sub New(ByVal user As IUser)
-        MyBase.New(Language.Literals.ManageAuthorizations)
+        MyBase.New(ValmeZo.Language.Literals.ManageAuthorizations)
         Me.InitializeComponent()
         Me.StartSize = New Size(MinWidth, MinHeight)
         Me.IsHeightSizable = False
@@ -28,7 +28,7 @@ Inherits PanelBase
     ''' </summary>
     Public Overrides Function GuardarCambios() As Boolean
         If Name.IsNullOrEmpty() Then
-            UserInteraction.Box(Language.Literals.TheUserNameMustBeEntered)
+            UserInteraction.Box(ValmeZo.Language.Literals.TheUserNameMustBeEntered)
             Return False
         End If
 

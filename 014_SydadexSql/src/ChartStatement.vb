@@ -31,7 +31,7 @@ Public Class ChartStatement
     ''' <summary>
     ''' Output order is the CHART keyword, then the element block, then the query text.
     ''' </summary>
-    Friend Overrides Function RenreVoCode(Config As Config) As String
+    Friend Overrides Function RenreVoCode(Config As Config) As SqlString
         Dim Sb As New System.Text.StringBuilder
 
         Sb.AppendLine("CHART")
@@ -110,7 +110,7 @@ Public Class GridStatement
         Me._Query = query
     End Sub
 
-    Friend Overrides Function RenreVoCode(Config As Config) As String
+    Friend Overrides Function RenreVoCode(Config As Config) As SqlString
         Dim Sb As New System.Text.StringBuilder
 
         Sb.AppendLine("GRID")

@@ -86,11 +86,11 @@ Friend Class CombineOptionList
 	''' </summary>
 	Public Function JoinType() As JoinType
 		If JoinOption() = CombineJoinType.FullJoin Then
-			Return Sql.JoinType.FullJoin
+			Return Global.Sydadex.Sql.JoinType.FullJoin
 		ElseIf JoinOption() = CombineJoinType.LeftJoin Then
-			Return Sql.JoinType.LeftJoin
+			Return Global.Sydadex.Sql.JoinType.LeftJoin
 		Else
-			Return Sql.JoinType.InnerJoin
+			Return Global.Sydadex.Sql.JoinType.InnerJoin
 		End If
 	End Function
 

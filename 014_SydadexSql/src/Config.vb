@@ -100,6 +100,24 @@ Friend Class Config
     End Property
 
     ''' <summary>
+    ''' The connection of the context, if any.
+    ''' </summary>
+    Public ReadOnly Property Connection As IDataSource
+        Get
+            Return Context?.Connection
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The context the code is transpiled in.
+    ''' </summary>
+    Public ReadOnly Property TranspileContext As ISharedContext
+        Get
+            Return Context
+        End Get
+    End Property
+
+    ''' <summary>
     ''' Devuelve el dialecto SQL del contexto, o SQLServer si no hay ninguno.
     ''' </summary>
     Public ReadOnly Property Dialect As SqlDialect

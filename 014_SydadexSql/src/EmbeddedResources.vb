@@ -1,3 +1,4 @@
+<DefaultNamespace>
 Friend MustInherit Class EmbeddedResources
     Implements IStatic
 
@@ -256,6 +257,42 @@ Friend MustInherit Class EmbeddedResources
     Public Shared ReadOnly Property SpecificSqlServer As String
         Get
             Return Assembly.GetStringResource("SpecificSqlServer.txt")
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property WaitStats As String
+        Get
+            Return Assembly.GetStringResource("WaitStats.sql")
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property Blocking As String
+        Get
+            Return Assembly.GetStringResource("Blocking.sql")
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property SnowflakeColumns As String
+        Get
+            Return Assembly.GetStringResource("SnowflakeColumns.sql")
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property SnowflakeSchemas As String
+        Get
+            Return Assembly.GetStringResource("SnowflakeSchemas.sql")
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property SnowflakeRoutines As String
+        Get
+            Return Assembly.GetStringResource("SnowflakeRoutines.sql")
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property SnowflakeTableSizes As String
+        Get
+            Return Assembly.GetStringResource("SnowflakeTableSizes.sql")
         End Get
     End Property
 

@@ -13,9 +13,13 @@ Public Module ExtensionesDeObject_Sql
         Return If(serializer Is Nothing, Nothing, serializer.Serialize())
     End Function
 
+    ''' <summary>
+    ''' CronoSerialize(value) written inside a class: Visual Basic binds it to Me.CronoSerialize, so
+    ''' this form takes the caller first and serializes the value.
+    ''' </summary>
     <Extension()>
-    Function CronoSerialize(Of T)(valor As T) As String
-        Return CronoSerialize(CObj(valor))
+    Function CronoSerialize(Of TCaller)(caller As TCaller, valor As Object) As String
+        Return CronoSerialize(valor)
     End Function
 
     <Extension()>
@@ -130,6 +134,26 @@ Public Module ExtensionesDeObject_Sql
         Return If(obj Is Nothing, obj2, obj)
     End Function
 
+    ''' <summary>The value, or what the function gives when it is Nothing (the function runs only then).</summary>
+    <Extension()>
+    Function IfIsNull(Of T)(obj As T, getDefault As Func(Of T)) As T
+        Return If(obj Is Nothing, getDefault(), obj)
+    End Function
+
+    ''' <summary>
+    ''' IfIsNull(a, b) written inside a class: Visual Basic binds it to Me.IfIsNull(a, b), so these
+    ''' forms take the caller first and leave it aside.
+    ''' </summary>
+    <Extension()>
+    Function IfIsNull(Of TCaller, T)(caller As TCaller, obj As T, obj2 As T) As T
+        Return If(obj Is Nothing, obj2, obj)
+    End Function
+
+    <Extension()>
+    Function IfIsNull(Of TCaller, T)(caller As TCaller, obj As T, getDefault As Func(Of T)) As T
+        Return If(obj Is Nothing, getDefault(), obj)
+    End Function
+
     <Extension()>
     Function Create(Of T)(value As Object) As T
         Return ExtensionesDeType.CreateFrom(GetType(T), value, Nothing)
@@ -170,9 +194,9 @@ Public Module ExtensionesDeObject_Sql
         ElseIf TypeOf valor Is Integer Then
             valorConstante = New IntegerValue(valor)
         ElseIf TypeOf valor Is Date Then
-            valorConstante = New DateValue(valor)
+            valorConstante = New DateValue(CDate(valor))
         ElseIf TypeOf valor Is Boolean Then
-            valorConstante = New BooleanValue(valor)
+            valorConstante = New BooleanValue(CBool(valor))
         ElseIf Maths.IsNumeric(valor) Then
             valorConstante = New FloatValue(valor)
         Else
@@ -186,6 +210,12 @@ Public Module ExtensionesDeObject_Sql
         Dim valueType As Type = ExtensionesDeType.MakeSpecificType(Of T)(GetType(IExpression(Of )))
         Return CType(ExtensionesDeType.CreateFrom(valueType, expr, Nothing), IExpression(Of T))
     End Function
+
+    ''' <summary>Gives the item a new identity (a new Guid).</summary>
+    <Extension()>
+    Sub SetNewGuid(item As IIdentificable)
+        item.Guid = System.Guid.NewGuid.ToString
+    End Sub
 
 #Region "Clonacion"
 
@@ -225,6 +255,11 @@ Public Module ExtensionesDeObject_Sql
 
     <Extension()>
     Function IsIn(Of T)(item As T, items As IEnumerable(Of T)) As Boolean
+        Return items.Contains(item)
+    End Function
+
+    <Extension()>
+    Function IsIn(Of T)(item As T, ParamArray items As T()) As Boolean
         Return items.Contains(item)
     End Function
 

@@ -11,6 +11,15 @@ Class VariableAssignment
 	Private Property NameSinCorchetes As String Implements ISqlVariable.Name
 	Public Property DataType As String Implements ISqlVariable.DataType
 
+	''' <summary>
+	''' name = expression, as the parser reads it.
+	''' </summary>
+	Sub New(name As VariableName, expression As Expression)
+		Me.Name = name
+		Me.Expression = expression
+		Me.NameSinCorchetes = name?.Name.SinCorchetes
+	End Sub
+
 	Friend Overrides Function Code(config As Config) As SqlString
 		' Renders as name=expr with no spaces. Expression must be a ScriptNode.
 		Return $"{ DirectCast(Name, SimpleName).Code(config) }={ DirectCast(Expression, ScriptNode).Code(config) }"

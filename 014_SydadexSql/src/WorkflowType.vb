@@ -9,4 +9,5 @@ Table
 Procedure
 File
 Bulk
+Wait
 End Enum

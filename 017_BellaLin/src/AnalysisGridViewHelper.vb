@@ -93,25 +93,25 @@ Namespace BellaLin
                 Dim formatsValue = ExtensionesDeGridColumn.FormatValue(menu.MenuInfo.Column, value)
 
                 Dim sheetOption = New BarButtonItem() With {
-                  .Content = String.Format(Language.Literals.SelectParameterInThisSheet, formatsValue),
+                  .Content = String.Format(ValmeZo.Language.Literals.SelectParameterInThisSheet, formatsValue),
                   .Command = New Comando(sheetRightParameter)
                 }
                 ' Fixed positions 2, 3, 6 and 7 need the base menu to already hold enough items.
                 ' Insert past the item count throws.
                 menu.Items.Insert(2, sheetOption)
                 Dim [option] = New BarButtonItem() With {
-                  .Content = String.Format(Language.Literals.SelectParameterInThisReport, formatsValue),
+                  .Content = String.Format(ValmeZo.Language.Literals.SelectParameterInThisReport, formatsValue),
                   .Command = New Comando(rightParameters)
                 }
                 menu.Items.Insert(3, [option])
 
                 Dim sheetOptionEx = New BarButtonItem() With {
-                  .Content = String.Format(Language.Literals.ExcludeParameterInThisSheet, formatsValue),
+                  .Content = String.Format(ValmeZo.Language.Literals.ExcludeParameterInThisSheet, formatsValue),
                   .Command = New Comando(sheetWrongParameter)
                 }
                 menu.Items.Insert(6, sheetOptionEx)
                 Dim optionEx = New BarButtonItem() With {
-                  .Content = String.Format(Language.Literals.ExcludeParameterInThisReport, formatsValue),
+                  .Content = String.Format(ValmeZo.Language.Literals.ExcludeParameterInThisReport, formatsValue),
                   .Command = New Comando(wrongParameters)
                 }
                 menu.Items.Insert(7, optionEx)

@@ -314,7 +314,7 @@ Partial Public Class [Application]
                                           End Sub))
     End Sub
 
-    Private Sub Application_LoadCompleted(sender As Object, e As Windows.Navigation.NavigationEventArgs) Handles Me.LoadCompleted
+    Private Sub Application_LoadCompleted(sender As Object, e As System.Windows.Navigation.NavigationEventArgs) Handles Me.LoadCompleted
         SessionInformation.Add(Literals.ApplicationLoadCompleted)
     End Sub
 

@@ -92,14 +92,14 @@ Public Class MiddlewarePlugin
 
     Sub VerifyGithubToken()
         If Not Config.Common.GitHubToken.IsValid() Then
-            PanelAuthenticate.ShowDialogGitHub(Language.Literals.CouldNotConnectToGitHub,
-                                               Language.Literals.GitHubIsACollaborativeDevelopmentPlatformThatHostsAndManagesSourceCodeAndDocumentsUsingGitVersionControl)
+            PanelAuthenticate.ShowDialogGitHub(ValmeZo.Language.Literals.CouldNotConnectToGitHub,
+                                               ValmeZo.Language.Literals.GitHubIsACollaborativeDevelopmentPlatformThatHostsAndManagesSourceCodeAndDocumentsUsingGitVersionControl)
         End If
     End Sub
     Sub VerifyNorterenToken()
         If WebToken.ReadToken() Is Nothing Then
-            PanelAuthenticate.ShowDialogNorteren(Language.Literals.CouldNotConnectToNorteren,
-                                                 Language.Literals.NorterenIsSydadexProjectManagerItAllowsIncidentManagementFacilitatesTheMonitoringOfLoadsAndServesAsRepositoryForDocumentsAndCatalogs)
+            PanelAuthenticate.ShowDialogNorteren(ValmeZo.Language.Literals.CouldNotConnectToNorteren,
+                                                 ValmeZo.Language.Literals.NorterenIsSydadexProjectManagerItAllowsIncidentManagementFacilitatesTheMonitoringOfLoadsAndServesAsRepositoryForDocumentsAndCatalogs)
         End If
     End Sub
 End Class

@@ -61,8 +61,8 @@ Public Class DiagramNodeTableDiagram
         If join.IsNullable Then
             edge.SetIsDashed(True)
         End If
-        edge.SetLinkWeight(Windows.FontWeights.Bold)
-        edge.SetBrush(Windows.Media.Brushes.LimeGreen)
+        edge.SetLinkWeight(System.Windows.FontWeights.Bold)
+        edge.SetBrush(System.Windows.Media.Brushes.LimeGreen)
         Return edge
     End Function
 

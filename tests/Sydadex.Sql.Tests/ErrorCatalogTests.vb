@@ -23,9 +23,10 @@ Public Class ErrorCatalogTests
         Dim codes = GetType(ErrorCodes).GetFields().Select(Function(f) CStr(f.GetValue(Nothing))).ToList
         For Each language In {"es", "en"}
             Dim infos = ErrorCatalog.AllInfos(language).Select(Function(i) i.Code).ToList
-            Assert.Equal(codes.OrderBy(Function(c) c), infos.OrderBy(Function(c) c))
+            Assert.Equal(String.Join(",", codes.OrderBy(Function(c) c)), String.Join(",", infos.OrderBy(Function(c) c)))
         Next
-        Assert.Equal({"SELECT a AS [from] FROM t;"}, ErrorCatalog.GetInfo(ErrorCodes.ReservedWordAsColumnAlias, New CultureInfo("es")).Examples)
+        Dim example = Assert.Single(ErrorCatalog.GetInfo(ErrorCodes.ReservedWordAsColumnAlias, New CultureInfo("es")).Examples)
+        Assert.Equal("SELECT a AS [from] FROM t;", example)
     End Sub
 
     <Fact>

@@ -28,25 +28,29 @@ Public Class AmazonS3Bucket
         Me.BucketName = bucketName
     End Sub
 
-    ''' <param name="isGenericS3Service">the address is that of an S3-compatible service, not AWS: its first path segment is the bucket</param>
+    ''' <param name="isGenericS3Service">the address is that of an S3-compatible service, not AWS</param>
     Public Sub New(uri As Uri, Optional isGenericS3Service As Boolean = False)
+        Dim isAws = Not isGenericS3Service AndAlso uri.Host.EndsWith(".amazonaws.com", StringComparison.OrdinalIgnoreCase)
+        Dim labels = uri.Host.Split("."c)
+        Dim s3Index = Array.FindIndex(labels, Function(l) l.Equals("s3", StringComparison.OrdinalIgnoreCase) OrElse l.StartsWith("s3-", StringComparison.OrdinalIgnoreCase))
+        Dim firstSegment = uri.Segments.Skip(1).FirstOrDefault?.Trim("/"c)
         If uri.Scheme.Equals("s3", StringComparison.OrdinalIgnoreCase) Then
             BucketName = uri.Host
-        ElseIf isGenericS3Service OrElse Not uri.Host.EndsWith(".amazonaws.com", StringComparison.OrdinalIgnoreCase) Then
-            UrlService = $"{uri.Scheme}://{uri.Authority}"
-            BucketName = uri.Segments.Skip(1).FirstOrDefault?.Trim("/"c)
+            Return
+        ElseIf s3Index > 0 Then
+            ' Virtual-hosted style: the labels before "s3" are the bucket.
+            BucketName = String.Join(".", labels.Take(s3Index))
+            If Not isAws Then UrlService = $"{uri.Scheme}://{String.Join(".", labels.Skip(s3Index))}{If(uri.IsDefaultPort, "", ":" & uri.Port)}"
+        ElseIf Not String.IsNullOrEmpty(firstSegment) Then
+            ' Path style: the first path segment is the bucket.
+            BucketName = firstSegment
+            If Not isAws Then UrlService = $"{uri.Scheme}://{uri.Authority}"
         Else
-            Dim labels = uri.Host.Split("."c)
-            Dim s3Index = Array.FindIndex(labels, Function(l) l.Equals("s3", StringComparison.OrdinalIgnoreCase) OrElse l.StartsWith("s3-", StringComparison.OrdinalIgnoreCase))
-            If s3Index > 0 Then
-                ' Virtual-hosted style: the labels before "s3" are the bucket.
-                BucketName = String.Join(".", labels.Take(s3Index))
-            Else
-                ' Path style: the first path segment is the bucket.
-                BucketName = uri.Segments.Skip(1).FirstOrDefault?.Trim("/"c)
-            End If
-            If s3Index >= 0 AndAlso labels.Length - s3Index > 3 Then Region = labels(s3Index + 1)
+            ' A bucket served under its own host name.
+            BucketName = uri.Host
+            If Not isAws Then UrlService = $"{uri.Scheme}://{uri.Authority}"
         End If
+        If s3Index >= 0 AndAlso labels.Length - s3Index > 3 Then Region = labels(s3Index + 1)
     End Sub
 
     Public ReadOnly Property IsGenericS3Service As Boolean
@@ -65,9 +69,9 @@ Public Class AmazonS3Bucket
     ''' <summary>Key prefix of an address inside this bucket (the part after the bucket).</summary>
     Friend Function KeyOf(uri As Uri) As String
         Dim path = Uri.UnescapeDataString(uri.AbsolutePath).TrimStart("/"c)
-        If IsGenericS3Service OrElse (Not uri.Scheme.Equals("s3", StringComparison.OrdinalIgnoreCase) AndAlso Not uri.Host.StartsWith(BucketName & ".", StringComparison.OrdinalIgnoreCase)) Then
-            ' Path style: drop the bucket segment.
-            path = path.Substring(Math.Min(path.Length, BucketName.Length)).TrimStart("/"c)
+        ' Path style addresses name the bucket first: it is no part of the key.
+        If Not uri.Scheme.Equals("s3", StringComparison.OrdinalIgnoreCase) AndAlso (path = BucketName OrElse path.StartsWith(BucketName & "/")) Then
+            path = path.Substring(BucketName.Length).TrimStart("/"c)
         End If
         Return path
     End Function

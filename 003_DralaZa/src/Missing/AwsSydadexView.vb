@@ -8,7 +8,7 @@ Imports Sydadex.Sql
 ''' from the item's property of that name) and one per extra key-value given to AddRow.
 ''' </summary>
 Public MustInherit Class AwsSydadexView(Of T)
-    Inherits DataTableSydadexView
+    Inherits DataTableCronoView
 
     Private _Client As AmazonClient
     Private CurrentTable As DataTable

@@ -152,10 +152,10 @@ Public Class CronodoroRepo
         Update(If(withConfiguredToken, Config.Common.GitHubToken, Nothing))
     End Sub
 
-    ''' <summary>Commits reachable from every reference, newest first.</summary>
+    ''' <summary>Commits reachable from every branch, newest first.</summary>
     Public Function AllCronodoroCommits() As IEnumerable(Of CronodoroCommit)
         Using repo As New Repository(Directory.FullName)
-            Dim filter As New CommitFilter With {.IncludeReachableFrom = repo.Refs.ToList, .SortBy = CommitSortStrategies.Time}
+            Dim filter As New CommitFilter With {.IncludeReachableFrom = repo.Branches.Where(Function(b) b.Tip IsNot Nothing).ToList, .SortBy = CommitSortStrategies.Time}
             Return repo.Commits.QueryBy(filter).Select(Function(c) New CronodoroCommit(c, Me)).ToList
         End Using
     End Function
@@ -165,7 +165,7 @@ Public Class CronodoroRepo
         Dim result As New List(Of CronodoroBlob)
         Dim seen As New HashSet(Of String)
         Using repo As New Repository(Directory.FullName)
-            Dim filter As New CommitFilter With {.IncludeReachableFrom = repo.Refs.ToList, .SortBy = CommitSortStrategies.Time}
+            Dim filter As New CommitFilter With {.IncludeReachableFrom = repo.Branches.Where(Function(b) b.Tip IsNot Nothing).ToList, .SortBy = CommitSortStrategies.Time}
             For Each c In repo.Commits.QueryBy(filter)
                 For Each entry In TreeEntries(c.Tree)
                     If entry.TargetType = TreeEntryTargetType.Blob AndAlso seen.Add(entry.Target.Sha) Then
@@ -253,6 +253,10 @@ Public Class OctokitRepository
             Dim origin = repo.Network.Remotes("origin")
             repo.Network.Remotes.Update(origin.Name, Sub(r) r.FetchRefSpecs = {"+refs/*:refs/*"})
             Commands.Fetch(repo, origin.Name, {"+refs/*:refs/*"}, Token.FetchOptions, Nothing)
+            ' A mirror keeps the remote's own references, not the remote-tracking ones the clone made.
+            For Each reference In repo.Refs.FromGlob("refs/remotes/*").ToList
+                repo.Refs.Remove(reference)
+            Next
         End Using
         Return dir
     End Function

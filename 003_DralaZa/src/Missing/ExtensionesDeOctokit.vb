@@ -16,10 +16,8 @@ Public Module ExtensionesDeOctokit
     End Property
 
     <Runtime.CompilerServices.Extension>
-    Public Function OctokitClient(token As IGitHubToken) As Octokit.GitHubClient
-        Dim client As New Octokit.GitHubClient(New ProductHeaderValue("DralaZa"), ApiBaseAddress)
-        If Not String.IsNullOrEmpty(token?.Token) Then client.Credentials = New Octokit.Credentials(token.Token)
-        Return client
+    Public Function OctokitClient(token As IGitHubToken) As GitHubClient
+        Return New GitHubClient(token?.Token)
     End Function
 
     <Runtime.CompilerServices.Extension>

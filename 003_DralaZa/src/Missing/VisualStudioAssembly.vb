@@ -102,6 +102,16 @@ Public Class VisualStudioAssembly
         End Set
     End Property
 
+    ''' <summary>Color of the &lt;Assembly: AssemblyColor("#AARRGGBB" or "#RRGGBB")&gt; attribute.</summary>
+    Public ReadOnly Property MainColor As System.Drawing.Color?
+        Get
+            Dim value = GetAttribute("AssemblyColor")?.TrimStart("#"c)
+            If String.IsNullOrEmpty(value) Then Return Nothing
+            If value.Length = 6 Then value = "FF" & value
+            Return System.Drawing.Color.FromArgb(Convert.ToInt32(value, 16))
+        End Get
+    End Property
+
     Public Property AssemblyInformationalVersion As String
         Get
             Return GetAttribute("AssemblyInformationalVersion")

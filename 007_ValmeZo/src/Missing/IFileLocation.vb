@@ -4,7 +4,6 @@
 Public Interface IFileLocation
     Inherits ILocation
     ReadOnly Property FileName As String
-    ReadOnly Property Localizator As String
     ReadOnly Property IsReadOnly As Boolean
     Sub WriteBytes(bytes() As Byte)
     Sub UpdateReadOnlyState()

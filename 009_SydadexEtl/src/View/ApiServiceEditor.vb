@@ -288,7 +288,7 @@ Namespace Sydadex.Etl.View
         Public Shared Function GetJsonStatementOrException(text As String) As IJsonStatement
             Dim sentence As IStatement = text.ToStatement(Nothing)
             If Not TypeOf sentence Is IJsonStatement Then
-                Throw New SydadexException(Language.Literals.AJsonStatementWasExpected)
+                Throw New SydadexException(ValmeZo.Language.Literals.AJsonStatementWasExpected)
             End If
             Return sentence
         End Function
@@ -401,7 +401,7 @@ Namespace Sydadex.Etl.View
 
                     Dim result As ExecutionResult = EndpointsViewModels(endPoint).ValidationResult
                     Dim msg As New Text.StringBuilder()
-                    msg.AppendLine(String.Format(Language.Literals.ThereIsAProblemWithTheEndpointParameterBetweenQuotesColon, endPoint.Path))
+                    msg.AppendLine(String.Format(ValmeZo.Language.Literals.ThereIsAProblemWithTheEndpointParameterBetweenQuotesColon, endPoint.Path))
                     msg.AppendLine(result.Message)
                     UserInteraction.Box(msg.ToString, result.Exception)
                     ' Stops at the first failing endpoint, so only one problem is shown per call.

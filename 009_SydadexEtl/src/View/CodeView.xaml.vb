@@ -8,7 +8,7 @@ Imports Sydadex.Sql
 
 Namespace Sydadex.Etl.View
     Partial Public Class CodeView
-        Inherits Windows.Controls.UserControl
+        Inherits System.Windows.Controls.UserControl
 
         Private Shared ReadOnly IsCheckedSessionDeclarationsStatementsPropertyKey As DependencyPropertyKey = DependencyProperty.RegisterReadOnly(NameOf(IsCheckedSessionDeclarationsStatements), GetType(Boolean), GetType(CodeView), New FrameworkPropertyMetadata(False))
         Public Shared ReadOnly IsCheckedSessionDeclarationsStatementsProperty As DependencyProperty = IsCheckedSessionDeclarationsStatementsPropertyKey.DependencyProperty
@@ -62,7 +62,7 @@ Namespace Sydadex.Etl.View
                 End If
             End Sub
             Public Overrides Function ToString() As String
-                Return $"{MyBase.ToString}: Line: {Line}; Tab: {CType(Tab, Windows.Controls.Control)?.ToString}"
+                Return $"{MyBase.ToString}: Line: {Line}; Tab: {CType(Tab, System.Windows.Controls.Control)?.ToString}"
             End Function
         End Class
 
@@ -94,7 +94,7 @@ Namespace Sydadex.Etl.View
         End Sub
         Public ReadOnly Property EditSessionDeclarationsCommand As New Wpf.Comando(AddressOf EditSessionDeclarations)
         Public Property App As App
-        Public ReadOnly Property Tabs As Windows.Controls.ItemCollection
+        Public ReadOnly Property Tabs As System.Windows.Controls.ItemCollection
             Get
                 Return tabControl.Items
             End Get
@@ -116,7 +116,7 @@ Namespace Sydadex.Etl.View
         Friend Sub GuardarTodo()
             Dim panelActivo As TabBase = TabSeleccionado
 
-            For Each tab In EditoresAbiertos()
+            For Each tab As TabBase In EditoresAbiertos()
                 If tab.EstaModificado AndAlso tab.DebeGuardarse Then
                     CType(tab.DataContext, TabViewModelBase).Guardar()
                 End If
@@ -338,7 +338,7 @@ Namespace Sydadex.Etl.View
                 ' first in order, then back entries from nearest to oldest, skipping the closing
                 ' tab and tabs no longer open. If none qualifies, nothing is selected here.
                 Dim tabsOrdenada As IEnumerable(Of NavegationReference) = ListaNavegacion.Skip(IndiceNavegacion + 1).Concat(ListaNavegacion.Take(IndiceNavegacion).Reverse)
-                For Each tab In tabsOrdenada.Select(Function(nav) nav.Tab).ToList
+                For Each tab As TabBase In tabsOrdenada.Select(Function(nav) nav.Tab).ToList
                     If tab IsNot e.Item AndAlso Tabs.Contains(tab) Then
                         SelectTab(tab)
                         Exit For

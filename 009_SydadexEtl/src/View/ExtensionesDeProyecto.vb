@@ -91,7 +91,7 @@ Module ExtensionesDeProyecto
         ' Because of ?., a Nothing project counts as having no connection: it shows the same error
         ' and returns False.
         If pyto?.CurrentConnection Is Nothing Then
-            UserInteraction.BoxError(Language.Literals.AConnectionMustBeSelected)
+            UserInteraction.BoxError(ValmeZo.Language.Literals.AConnectionMustBeSelected)
             Return False
         End If
         Return True
@@ -108,7 +108,7 @@ Module ExtensionesDeProyecto
     ''' </summary>
     <Runtime.CompilerServices.Extension>
     Public Function EditSessionDeclarations(project As Proyecto) As Boolean
-        Dim panelResult = PanelEditorRenreVo.Show(New PanelEditorRenreVoOptions() With {.RenreVo = project.SessionDeclarations, .InformationText = Language.Literals.InThisWindowYouCanDeclareSessionVariablesTheseVariablesWillOnlyBeTakenIntoAccountWhenExecutingCodeFromTheRenreVoEditorInThisWorkSession, .ValidateCodeType = RenreVoValidationType.SqlExpression}, project.CreateEngineContext())
+        Dim panelResult = PanelEditorRenreVo.Show(New PanelEditorRenreVoOptions() With {.RenreVo = project.SessionDeclarations, .InformationText = ValmeZo.Language.Literals.InThisWindowYouCanDeclareSessionVariablesTheseVariablesWillOnlyBeTakenIntoAccountWhenExecutingCodeFromTheRenreVoEditorInThisWorkSession, .ValidateCodeType = RenreVoValidationType.SqlExpression}, project.CreateEngineContext())
         ' True only when the user accepts. The accepted text replaces the declarations even if it
         ' is unchanged. On cancel, the declarations are left as they were.
         If panelResult.IsAccepted Then

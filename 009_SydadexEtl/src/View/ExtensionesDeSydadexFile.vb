@@ -9,7 +9,7 @@ Friend Module ExtensionesDeSydadexFile
     Public Sub AskDelete(cronofile As SydadexFile)
         ' The full path is shown so the user confirms the exact file. Delete runs only on a
         ' positive answer.
-        If UserInteraction.Question({Language.Literals.AskEnsureWantDeleteTheFile, cronofile.FileInfo.FullName}) Then
+        If UserInteraction.Question({ValmeZo.Language.Literals.AskEnsureWantDeleteTheFile, cronofile.FileInfo.FullName}) Then
             cronofile.Delete()
         End If
     End Sub
@@ -35,11 +35,11 @@ Friend Module ExtensionesDeSydadexFile
             Yield x
         Next
 
-        Yield New Comando(Language.Literals.Delete, Sub() AskDelete(sydadexFile), Function() originFile IsNot Nothing)
+        Yield New Comando(ValmeZo.Language.Literals.Delete, Sub() AskDelete(sydadexFile), Function() originFile IsNot Nothing)
         ' A Nothing item is yielded between the two entries, so consumers of this sequence must
         ' accept Nothing.
         Yield Nothing
-        Yield New Comando(Language.Literals.ExcludeFromTheProject, Sub() sydadexFile.Exclude(), Function() originFile IsNot Nothing)
+        Yield New Comando(ValmeZo.Language.Literals.ExcludeFromTheProject, Sub() sydadexFile.Exclude(), Function() originFile IsNot Nothing)
 
     End Function
 

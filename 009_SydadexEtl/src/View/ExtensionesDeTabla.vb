@@ -109,18 +109,18 @@ Friend Module ExtensionesDeTabla
 
         Dim id As IIdentifier = text.ToIdentifier
 
-        Yield ExecuteQueryCommand(executionOptions, Language.Literals.ShowValues, id.SelectAllSql(Nothing), Recursos.BitmapImage("/Resources/img/16x16/view.png"))
+        Yield ExecuteQueryCommand(executionOptions, ValmeZo.Language.Literals.ShowValues, id.SelectAllSql(Nothing), Recursos.BitmapImage("/Resources/img/16x16/view.png"))
         ' This is the same query capped at 1000 rows.
-        Yield ExecuteQueryCommand(executionOptions, Language.Literals.ShowValuesParenthesesOnlyThousandRows, id.SelectTopSql(1000, Nothing), Recursos.BitmapImage("/Resources/img/16x16/view.png"))
-        Yield ExecuteQueryCommand(executionOptions, Language.Literals.CountValues, id.SelectCountSql())
-        Yield New Comando(Language.Literals.ShowStatistics, Sub() executionOptions.CreateExecutionHandler.ShowStatistics(New PanelDataTableStatisticsOptions With {.TableName = id.FullName})) With {.Icono = Recursos.BitmapImage("/Resources/img/16x16/document_pulse.png")}
+        Yield ExecuteQueryCommand(executionOptions, ValmeZo.Language.Literals.ShowValuesParenthesesOnlyThousandRows, id.SelectTopSql(1000, Nothing), Recursos.BitmapImage("/Resources/img/16x16/view.png"))
+        Yield ExecuteQueryCommand(executionOptions, ValmeZo.Language.Literals.CountValues, id.SelectCountSql())
+        Yield New Comando(ValmeZo.Language.Literals.ShowStatistics, Sub() executionOptions.CreateExecutionHandler.ShowStatistics(New PanelDataTableStatisticsOptions With {.TableName = id.FullName})) With {.Icono = Recursos.BitmapImage("/Resources/img/16x16/document_pulse.png")}
         ' A Nothing item is yielded between the read commands above and the DROP commands below.
         Yield Nothing
         ' All three DROP statements are offered for any dotted name, because the object's kind is
         ' not looked up. The raw text is formatted in, not id.
-        Yield ExecuteNonQueryCommand(executionOptions, "DROP TABLE", String.Format(Language.Literals.DropTableParameter, text))
-        Yield ExecuteNonQueryCommand(executionOptions, "DROP VIEW", String.Format(Language.Literals.DropViewParameter, text))
-        Yield ExecuteNonQueryCommand(executionOptions, "DROP PROCEDURE", String.Format(Language.Literals.DropProcedureParameter, text))
+        Yield ExecuteNonQueryCommand(executionOptions, "DROP TABLE", String.Format(ValmeZo.Language.Literals.DropTableParameter, text))
+        Yield ExecuteNonQueryCommand(executionOptions, "DROP VIEW", String.Format(ValmeZo.Language.Literals.DropViewParameter, text))
+        Yield ExecuteNonQueryCommand(executionOptions, "DROP PROCEDURE", String.Format(ValmeZo.Language.Literals.DropProcedureParameter, text))
 
     End Function
 

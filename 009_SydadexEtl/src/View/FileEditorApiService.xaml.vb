@@ -190,7 +190,7 @@ Namespace Sydadex.Etl.View
                 e.Handled = True
             End If
         End Sub
-        Private CurrentExecutingAction As ExecuteTelviZoCodeAction
+        Private CurrentExecutingAction As ExecuteSydadexEtlCodeAction
         Private Sub OnCurrentExecutingActionStatusChanged(action As EngineAction, status As ExecutionStatus)
             OnStatusChanged()
         End Sub
@@ -239,7 +239,7 @@ Namespace Sydadex.Etl.View
             Try
                 Dim code = Editor.SelectedText
                 ' FileInfo is Nothing for an unsaved tab, so the location passed is Nothing.
-                CurrentExecutingAction = New ExecuteTelviZoCodeAction(code, Nombre, FileInfo?.ToFileLocation)
+                CurrentExecutingAction = New ExecuteSydadexEtlCodeAction(code, Nombre, FileInfo?.ToFileLocation)
                 ' Subscribed before running so status changes during the run update the button.
                 AddHandler CurrentExecutingAction.StatusChanged, AddressOf OnCurrentExecutingActionStatusChanged
                 Dim ec = Project.CreateEngineContext

@@ -196,7 +196,7 @@ Namespace Sydadex.Etl.View
         Public Async Function ExecuteAsync() As Task
             Try
                 Dim Selected = CType(FileEditorMD.Editor, TextEditor).Selection.SelectedText
-                CurrentExecutingAction = New ExecuteTelviZoCodeAction(Selected, Nombre, FileInfo?.ToFileLocation)
+                CurrentExecutingAction = New ExecuteSydadexEtlCodeAction(Selected, Nombre, FileInfo?.ToFileLocation)
                 AddHandler CurrentExecutingAction.StatusChanged, AddressOf OnCurrentExecutingActionStatusChanged
 
                 Dim Context = Project.CreateEngineContext()
@@ -230,7 +230,7 @@ Namespace Sydadex.Etl.View
 
         End Function
 
-        Private CurrentExecutingAction As ExecuteTelviZoCodeAction
+        Private CurrentExecutingAction As ExecuteSydadexEtlCodeAction
 
     End Class
 

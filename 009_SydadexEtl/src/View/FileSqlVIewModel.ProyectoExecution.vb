@@ -20,7 +20,7 @@ Partial Public Class FileSQLViewModel
 
 		Public Property CodeToExecute As String
 		Public Property OriginalCode As String
-		Public Property Action As ExecuteTelviZoCodeAction
+		Public Property Action As ExecuteSydadexEtlCodeAction
 		Public ReadOnly Property EngineContext As EngineContext
 		Public Property ResultsDataTables As IEnumerable(Of DataTable)
 	
@@ -78,7 +78,7 @@ Partial Public Class FileSQLViewModel
 
 			Dim query = data.CodeToExecute
 			' A tab with no file of its own uses the project file's location.
-			data.Action = New ExecuteTelviZoCodeAction(query, Nombre, (FileInfo?.ToFileLocation).IfIsNull(Project.ArchivoProyecto.ToFileLocation))
+			data.Action = New ExecuteSydadexEtlCodeAction(query, Nombre, (FileInfo?.ToFileLocation).IfIsNull(Project.ArchivoProyecto.ToFileLocation))
 			' Added to history before running, so LastAction is this run. The catch and finally
 			' only touch the UI while LastAction is still this run.
 			ExecutedActions.Add(data.Action)

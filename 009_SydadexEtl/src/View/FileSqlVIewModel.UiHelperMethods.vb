@@ -10,9 +10,9 @@ Partial Public Class FileSQLViewModel
 			' One row uses the singular text, more use the plural, and zero or no tables shows " -
 			' ".
 			If count = 1 Then
-				Return Language.Literals.OneRow
+				Return ValmeZo.Language.Literals.OneRow
 			ElseIf count > 0 Then
-				Return String.Format(Language.Literals.ParameterRows, count)
+				Return String.Format(ValmeZo.Language.Literals.ParameterRows, count)
 			Else
 				Return " - "
 			End If
@@ -27,9 +27,9 @@ Partial Public Class FileSQLViewModel
 			If count = GetRowCount() Then
 				Return String.Empty
 			ElseIf count = 1 Then
-				Return String.Format(Language.Literals.ParameterVisible, count)
+				Return String.Format(ValmeZo.Language.Literals.ParameterVisible, count)
 			Else
-				Return String.Format(Language.Literals.ParameterVisibles, count)
+				Return String.Format(ValmeZo.Language.Literals.ParameterVisibles, count)
 			End If
 		End Get
 	End Property
@@ -38,9 +38,9 @@ Partial Public Class FileSQLViewModel
 		Get
 			Dim count = GetColumnCount()
 			If count = 1 Then
-				Return Language.Literals.OneColumn
+				Return ValmeZo.Language.Literals.OneColumn
 			ElseIf count > 0 Then
-				Return String.Format(Language.Literals.ParameterColumns, count)
+				Return String.Format(ValmeZo.Language.Literals.ParameterColumns, count)
 			Else
 				Return " - "
 			End If
@@ -82,19 +82,19 @@ Partial Public Class FileSQLViewModel
 		Dim envName = LastEnvironmentName
 		Select Case Status
 			Case ExecutionStatus.Executing
-				Return String.Format("{0} ({1})", Language.Literals.Executing, envName)
+				Return String.Format("{0} ({1})", ValmeZo.Language.Literals.Executing, envName)
 			Case ExecutionStatus.Cancelling
-				Return Language.Literals.Cancelling
+				Return ValmeZo.Language.Literals.Cancelling
 			Case ExecutionStatus.Error
-				Return String.Format("{0} ({1})", Language.Literals.AnErrorOccurredDuringQueryExecution, envName)
+				Return String.Format("{0} ({1})", ValmeZo.Language.Literals.AnErrorOccurredDuringQueryExecution, envName)
 			Case ExecutionStatus.Complete
 				Dim warning = Me.Warning
 				If warning IsNot Nothing Then
 					Return String.Format("{0} ({1})", warning.Text, envName)
 				ElseIf action.EndExecutionDate.HasValue Then
-					Return String.Format("{0} {1} ({2})", Language.Literals.QueryExecutedSuccessfullyAt, action.EndExecutionDate.Value.ToLongTimeString(), envName)
+					Return String.Format("{0} {1} ({2})", ValmeZo.Language.Literals.QueryExecutedSuccessfullyAt, action.EndExecutionDate.Value.ToLongTimeString(), envName)
 				Else
-					Return String.Format("{0}", Language.Literals.QueryExecutedSuccessfullyAt)
+					Return String.Format("{0}", ValmeZo.Language.Literals.QueryExecutedSuccessfullyAt)
 				End If
 			Case Else
 				Return String.Empty

@@ -89,10 +89,10 @@ Partial Public Class FileSQLViewModel
 		MyBase.New(view, read, app)
 		EjecutarCommand = New Comando(Sub(o) Execute(), Function(o) PuedeEjecutar())
 		VerSqlComando = New Comando(Sub(o) UpdateSQL())
-		VerHistorialEjecucionCommand = New Comando(Language.Literals.QueryHistory, Sub(o) Wpf.Paneles.PanelExecutionHistory.Show(AllRenreVoRequests()), Nothing)
+		VerHistorialEjecucionCommand = New Comando(ValmeZo.Language.Literals.QueryHistory, Sub(o) Wpf.Paneles.PanelExecutionHistory.Show(AllRenreVoRequests()), Nothing)
 		' Enabled only while a run exists and is still executing. BindVisibility lets the
 		' command's state also drive the button's visibility.
-		ShowExecutingQueryCommand = New Comando(Language.Literals.ShowExecutingAction, Sub(o) RunningAction.ShowLog(), Function(o) RunningAction IsNot Nothing AndAlso RunningAction.Status = ExecutionStatus.Executing) With {.BindVisibility = True}
+		ShowExecutingQueryCommand = New Comando(ValmeZo.Language.Literals.ShowExecutingAction, Sub(o) RunningAction.ShowLog(), Function(o) RunningAction IsNot Nothing AndAlso RunningAction.Status = ExecutionStatus.Executing) With {.BindVisibility = True}
 		' Each 50 ms tick refreshes Duracion, about 20 times a second. OnStatusChanged stops the
 		' timer once the run leaves Executing.
 		TimerEjecucion.Interval = TimeSpan.FromMilliseconds(50)
@@ -219,7 +219,7 @@ Partial Public Class FileSQLViewModel
 		Dim initialSelection = If(HasResult, Wpf.Controls.TabsResultItem.Result, Wpf.Controls.TabsResultItem.SQL)
 		' Callers pass either the source table or the statistics table, with the other Nothing.
 		' The non-null one keys the tab.
-		FileEditorSQL.TabsResultado.AddCustomTab(Language.Literals.Statistics, {originalData, statistics}.FirstNotNull, stats, initialSelection, Recursos.BitmapImage("/Resources/img/16x16/document_pulse.png"))
+		FileEditorSQL.TabsResultado.AddCustomTab(ValmeZo.Language.Literals.Statistics, {originalData, statistics}.FirstNotNull, stats, initialSelection, Recursos.BitmapImage("/Resources/img/16x16/document_pulse.png"))
 	End Sub
 
 

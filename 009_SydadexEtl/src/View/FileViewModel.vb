@@ -178,7 +178,7 @@ Partial Public Class FileViewModel
     Public Overrides ReadOnly Property Titulo As String
         Get
             If FileInfo Is Nothing Then
-                Return String.Format(Language.Literals.TemporaryParameter, OrdenCreacion)
+                Return String.Format(ValmeZo.Language.Literals.TemporaryParameter, OrdenCreacion)
             Else
                 Return FileInfo.Name
             End If

@@ -57,7 +57,7 @@ Public Class MainViewModel
     Function TextEditorSeleccionado() As FileEditorBase
         ' An editor tab counts only while the SQL editor view is selected. On other views, cursor
         ' position and editor commands act as if none is open.
-        If TypeOf TabSeleccionado Is FileEditorBase AndAlso SelectedView = Etl.View.AvailableViews.SQLEditor Then
+        If TypeOf TabSeleccionado Is FileEditorBase AndAlso SelectedView = AvailableViews.SQLEditor Then
             Return DirectCast(TabSeleccionado, FileEditorBase)
         Else
             Return Nothing
@@ -199,7 +199,7 @@ Public Class MainViewModel
                 RaisePropertyChanged("CursorPosition")
                 NewTempFileCommand.RaiseCanExecuteChanged()
                 ' The diagram's project is refreshed only when switching to the diagram view.
-                If SelectedView = View.AvailableViews.ProjectDiagram Then RaisePropertyChanged("DiagramProject")
+                If SelectedView = AvailableViews.ProjectDiagram Then RaisePropertyChanged("DiagramProject")
             End If
         End Set
     End Property
@@ -625,7 +625,7 @@ Public Class MainViewModel
         ' first, then shorter names, then by name, so tabs open in a stable order.
         Dim modifiedFiles = Project.Carpeta.GetFilesAllDirectories(FileViewModel.BackupFileExtension.Pattern).
             Where(Function(file) file.Hidden).
-            OrderByDescending(Function(file) file.Name.UnFormat(Language.Literals.TemporaryParameter, True).IsNullOrEmpty).
+            OrderByDescending(Function(file) file.Name.UnFormat(ValmeZo.Language.Literals.TemporaryParameter, True).IsNullOrEmpty).
             ThenBy(Function(file) file.Name.Length).
             ThenBy(Function(file) file.Name).
             ToList
@@ -644,7 +644,7 @@ Public Class MainViewModel
             Select(
                 Function(a) Project.Carpeta.TraversalRelativePath(a.actual))
 
-            If oldFiles.Count <> 0 Then UserInteraction.Box(String.Format(Language.Literals.TheFollowingFilesHaveBeenRestoredColonParameter, String.Join(vbNewLine, oldFiles)))
+            If oldFiles.Count <> 0 Then UserInteraction.Box(String.Format(ValmeZo.Language.Literals.TheFollowingFilesHaveBeenRestoredColonParameter, String.Join(vbNewLine, oldFiles)))
         End If
     End Sub
 
@@ -733,7 +733,7 @@ Public Class MainViewModel
 
             ' Falls back to Tables when the new properties hide the current view.
             If SelectedView.IsVisible(Project) = False Then
-                SelectedView = View.AvailableViews.Tables
+                SelectedView = AvailableViews.Tables
             End If
         End If
     End Sub
@@ -742,7 +742,7 @@ Public Class MainViewModel
         Dim opt = New SaveFileDialogOptions()
         opt.DefaultExtension = FileExtensions.Csv
         opt.Extensions = {FileExtensions.Csv}
-        opt.DefaultFileName = Language.Literals.Sources
+        opt.DefaultFileName = ValmeZo.Language.Literals.Sources
         Dim csvFile = SaveFileDialog.SelectFile(opt)
         If csvFile Is Nothing Then Return
 
@@ -764,19 +764,19 @@ Public Class MainViewModel
         If report Is Nothing Then Return
         ' A missing project gives Nothing here, which the If treats as False.
         If Project?.CheckAndNotifyActiveEnvironment Then
-            Paneles.PanelReport.Show(report, Project.DefaultExecutionOptions())
+            PanelReport.Show(report, Project.DefaultExecutionOptions())
         End If
     End Sub
 
     Private Sub OpenTableSizes()
         If Project?.CheckAndNotifyActiveEnvironment Then
-            Paneles.PanelTableSizes.Show(Project.DefaultExecutionOptions())
+            PanelTableSizes.Show(Project.DefaultExecutionOptions())
         End If
     End Sub
 
     Private Sub OpenActiveTransactions()
         If Project?.CheckAndNotifyActiveEnvironment Then
-            Paneles.PanelActiveTransactions.Show(Project.DefaultExecutionOptions())
+            PanelActiveTransactions.Show(Project.DefaultExecutionOptions())
         End If
     End Sub
 

@@ -83,7 +83,7 @@ Public Class NodoArchivo
 
     Public Sub DeleteFileInfo()
         ' Asks only when the file exists; if the user declines or Delete throws, the node stays.
-        If FileInfo.ExistsNow() AndAlso UserInteraction.Question({Language.Literals.AskEnsureWantDeleteTheFile, FileInfo.FullName}) Then
+        If FileInfo.ExistsNow() AndAlso UserInteraction.Question({ValmeZo.Language.Literals.AskEnsureWantDeleteTheFile, FileInfo.FullName}) Then
             Try
                 FileInfo.Delete()
             Catch ex As Exception
@@ -157,9 +157,9 @@ Public Class NodoArchivo
             For Each c In FileInfo.Commands(view, Project, AddressOf RefreshView)
                 Yield c
             Next
-            Yield New Comando(Language.Literals.Delete, AddressOf DeleteFileInfo)
+            Yield New Comando(ValmeZo.Language.Literals.Delete, AddressOf DeleteFileInfo)
             Yield Nothing
-            Yield New Comando(Language.Literals.IncludeInTheProject, AddressOf IncludeToProject)
+            Yield New Comando(ValmeZo.Language.Literals.IncludeInTheProject, AddressOf IncludeToProject)
             Exit Function
         End If
         For Each c In SydadexFile.Commands(view, Project)

@@ -15,7 +15,7 @@ Public Class NodoCarpetaBasesDatos
         Proyecto = p
         Dropable = False
         Icono = ImagenesArbol.IcoDatabase
-        Texto = Language.Literals.Database
+        Texto = ValmeZo.Language.Literals.Database
         Comandos = {ActualizarCommand}
         ConstructorNodos = Function(node) DirectCast(node, Nodo)
         ObtenedorHijos = AddressOf GetChildren
@@ -107,7 +107,7 @@ Public Class NodoCarpetaBasesDatos
         If Proyecto.DataSources.IsNullOrEmpty Then Exit Function
         For Each ds In Proyecto.DataSources
             ' Label falls back from Name to ConnectionString to a generic literal.
-            Yield New NodeDataSource(Proyecto, ds, ds.Name.IfIsNull(ds.ConnectionString).IfIsNull(Language.Literals.DataSources), False)
+            Yield New NodeDataSource(Proyecto, ds, ds.Name.IfIsNull(ds.ConnectionString).IfIsNull(ValmeZo.Language.Literals.DataSources), False)
         Next
     End Function
 

@@ -93,7 +93,7 @@ Public Class PanelActiveTransactions
     ''' Private; open the panel through Show.
     ''' </summary>
     Private Sub New(executionOptions As ProjectExecutionOptions)
-        MyBase.New(Language.Literals.ActiveTransactions)
+        MyBase.New(ValmeZo.Language.Literals.ActiveTransactions)
 
         ' Llamada necesaria para el diseñador.
         InitializeComponent()
@@ -134,7 +134,7 @@ Public Class PanelActiveTransactions
         End If
     End Sub
 
-    Private CurrentExecutingAction As New Dictionary(Of PanelActiveTransactionsViews, ExecuteTelviZoCodeAction)
+    Private CurrentExecutingAction As New Dictionary(Of PanelActiveTransactionsViews, ExecuteSydadexEtlCodeAction)
 
     Private Async Sub ExecuteQuery()
         If ExecutionOptions.CreateExecutionHandler.CheckAndNotifyCanExecute Then
@@ -146,7 +146,7 @@ Public Class PanelActiveTransactions
             SetDataTable(view, Nothing, Nothing, True)
 
             Dim exception As Exception = Nothing
-            Dim action = New ExecuteTelviZoCodeAction(RenreVo, SelectedView.ToString)
+            Dim action = New ExecuteSydadexEtlCodeAction(RenreVo, SelectedView.ToString)
             CurrentExecutingAction(view) = action
             Try
                 Await DirectCast(DataContext, Clon).RunTask(Sub() ExecutionOptions.CreateExecutionHandler.CreateEngineContext.Execute(action))
@@ -178,7 +178,7 @@ Public Class PanelActiveTransactions
     Private Sub KillSession()
         Dim id = SelectedItem.Row(SydadexViews.Transactions.SessionId.ToString)
         ' Refresh only when the KILL completed, so the list then shows the session gone.
-        If PanelEjecucion.ShowDialog($"KILL {id}".NoTranslate, Project.CreateEngineContext) = ExecutionStatus.Completed Then
+        If PanelEjecucion.ShowDialog($"KILL {id}".NoTranslate, Project.CreateEngineContext) = ExecutionStatus.Correct Then
             ExecuteQuery()
         End If
     End Sub

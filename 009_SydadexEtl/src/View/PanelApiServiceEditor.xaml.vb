@@ -21,7 +21,7 @@ Public Class PanelApiServiceEditor
     Public ReadOnly Property File As FileInfo
 
     Public Sub New(apiService As ApiService, file As FileInfo, p As Proyecto)
-        MyBase.New(Language.Literals.ApiService)
+        MyBase.New(ValmeZo.Language.Literals.ApiService)
         _ApiService = apiService
         _File = file
         _Project = p

@@ -40,7 +40,7 @@ Partial Public Class PanelFileStore
     Private _startView As PanelFileStoreViews
 
     Sub New(p As Proyecto, store As FileStore, credentials As ObservableCollection(Of IVendorCredentials))
-        MyBase.New(Language.Literals.Storage)
+        MyBase.New(ValmeZo.Language.Literals.Storage)
 
         ' Llamada necesaria para diseñador.
         InitializeComponent()
@@ -74,7 +74,7 @@ Partial Public Class PanelFileStore
     Public Overrides Function GuardarCambios() As Boolean
 
         If CurrentStore.Name.IsNullOrEmpty Then
-            Box(Language.Literals.TheNameMustBeSpecified)
+            Box(ValmeZo.Language.Literals.TheNameMustBeSpecified)
             Return False
         End If
 
@@ -82,13 +82,13 @@ Partial Public Class PanelFileStore
         If CurrentStore Is GenericFileStore Then
 
             If GenericFileStore.Location.IsNullOrEmpty Then
-                Box(Language.Literals.YouMustSpecifyAValidLocation)
+                Box(ValmeZo.Language.Literals.YouMustSpecifyAValidLocation)
                 Return False
             End If
         ElseIf CurrentStore Is AmazonFileStore Then
             ' The Amazon location must parse as an S3 address before anything is resolved.
             If Not TypeOf TryToDirectoryLocation(AmazonFileStore.Location) Is DralaZa.AmazonS3DirectoryLocation Then
-                Box(String.Format(Language.Literals.UrlNotRecognizedAsAwsS3ValidAddressParameterBetweenParentheses, AmazonFileStore.Location))
+                Box(String.Format(ValmeZo.Language.Literals.UrlNotRecognizedAsAwsS3ValidAddressParameterBetweenParentheses, AmazonFileStore.Location))
                 Return False
             End If
         End If

@@ -90,10 +90,10 @@ Namespace Sydadex.Etl.View
         ''' </summary>
         Public Overrides Function GuardarCambios() As Boolean
             If Me.TableName.IsNullOrEmpty Then
-                UserInteraction.Box(Language.Literals.TheTableNameMustBeSpecified)
+                UserInteraction.Box(ValmeZo.Language.Literals.TheTableNameMustBeSpecified)
                 Return False
             ElseIf Me.TargetTableName.IsNullOrEmpty Then
-                UserInteraction.Box(Language.Literals.TheTargetTableNameMustBeSpecified)
+                UserInteraction.Box(ValmeZo.Language.Literals.TheTargetTableNameMustBeSpecified)
                 Return False
             Else
                 Return MyBase.GuardarCambios()

@@ -14,7 +14,7 @@ Public Class PanelQueryTableModel
         Get
             ' Null while no query is set.
             If Query Is Nothing Then Return Nothing
-            Return $"{String.Format(Language.Literals.QueryOfCatalogParameterBetweenBrakets, EngineContext.FirstCatalog.Name)} ({String.Format(Language.Literals.ParameterColumns, Query.Columns.Count)})"
+            Return $"{String.Format(ValmeZo.Language.Literals.QueryOfCatalogParameterBetweenBrakets, EngineContext.FirstCatalog.Name)} ({String.Format(ValmeZo.Language.Literals.ParameterColumns, Query.Columns.Count)})"
         End Get
     End Property
 
@@ -36,7 +36,7 @@ Public Class PanelQueryTableModel
     Public ReadOnly Property EngineContext As EngineContext
 
     Public Sub New(table As QueryTableModel, bulk As BulkAction, p As Proyecto)
-        MyBase.New(Language.Literals.DataModelTable)
+        MyBase.New(ValmeZo.Language.Literals.DataModelTable)
         InitializeComponent()
         Me.Project = p
         Me.BulkAction = bulk
@@ -45,7 +45,7 @@ Public Class PanelQueryTableModel
         Query = table.Query.SydadexClone
         QueryTableModel = table
         TableColumnsNode = New NodeTableModelWithColumnsAndJoins(table, Project)
-        StartSize = New Windows.Size(MinWidth, MinHeight)
+        StartSize = New System.Windows.Size(MinWidth, MinHeight)
         Me.AcceptIconVisible = False
         EstablecerViewModel(table, False)
     End Sub
@@ -104,12 +104,12 @@ Public Class PanelQueryTableModel
         ' Both checks run before the table model is touched, so a rejected save leaves
         ' QueryTableModel.Query unchanged.
         If Query Is Nothing Then
-            UserInteraction.Box(Language.Literals.NullQueryParameterExceptionMessage)
+            UserInteraction.Box(ValmeZo.Language.Literals.NullQueryParameterExceptionMessage)
             Return False
         End If
 
         If TargetTableName.IsNullOrEmpty Then
-            UserInteraction.Box(Language.Literals.TheTargetTableNameMustBeSpecified)
+            UserInteraction.Box(ValmeZo.Language.Literals.TheTargetTableNameMustBeSpecified)
             Return False
         End If
 

@@ -17,7 +17,7 @@ Partial Public Class PanelRelationValues
     Public Property RowsWithoutParents As ObjectModel.ObservableCollection(Of RowDescription)
 
     Private Sub New(fk As ForeignKey, ds As IDataSource)
-        MyBase.New(Language.Literals.RelationValues)
+        MyBase.New(ValmeZo.Language.Literals.RelationValues)
         InitializeComponent()
         ' The orphan list is shown only for a nullable key that is not a self-relation. In a
         ' self-relation, Parents is the same set as AllChildren, so orphans already appear as
@@ -30,7 +30,7 @@ Partial Public Class PanelRelationValues
         AllChildren = ds.GetTableInfo(fk.Table, Nothing).RowDescriptions
         UpdateData()
         _HierarchyRootNode = New NodeRowDescriptionsRoot(Me)
-        StartSize = New Windows.Size(550, 630)
+        StartSize = New System.Windows.Size(550, 630)
         MostrarBtnAceptar = False
         MostrarBtnCancelar = False
         DataContext = New Clon(Me)

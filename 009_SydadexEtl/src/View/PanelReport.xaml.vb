@@ -174,7 +174,7 @@ Partial Class PanelReport
         Me.DataTableException = Nothing
         Dim exception1 As Exception = Nothing
 
-        Dim action = New ExecuteTelviZoCodeAction(Me.RenreVo, Language.Literals.Report)
+        Dim action = New ExecuteSydadexEtlCodeAction(Me.RenreVo, ValmeZo.Language.Literals.Report)
         ' The newest action is recorded so a slower earlier run that finishes later is ignored.
         Me.CurrentExecutingAction = action
 
@@ -195,6 +195,6 @@ Partial Class PanelReport
 
     End Sub
 
-    Private CurrentExecutingAction As ExecuteTelviZoCodeAction
+    Private CurrentExecutingAction As ExecuteSydadexEtlCodeAction
 End Class
 End Namespace

@@ -120,7 +120,7 @@ Partial Public Class PanelTableSizes
             ' summed per table as DiskSpaceKB.
             MyBase.New(
                 $"select {SydadexViews.TableSizes.TableId.ToString}, ${{{SydadexViews.TableSizes.TableId.ToString}}}.${{{SydadexViews.TableSizes.TableName.ToString}}} TableName, sum({SydadexViews.TableSizes.Space.ToString}) DiskSpaceKB,
-from Sydadex${NameOf(SydadexViews.TableSizes)}", Language.Literals.TablesSizes, engineCreator)
+from Sydadex${NameOf(SydadexViews.TableSizes)}", ValmeZo.Language.Literals.TablesSizes, engineCreator)
         End Sub
 
         Public Property Groups As List()

@@ -1,14 +1,4 @@
-''' <summary>
-''' Style of a log or verification message. The first four keep the numbers of ValmeZo's former copy.
-''' </summary>
-Public Enum MessageStyle
-    Informative
-    Success
-    [Error]
-    Warning
-    CorrectOperation
-End Enum
-
+﻿' MessageStyle: 011_SydadexSql/src/MessageStyle.vb (moved down from ValmeZo).
 ''' <summary>
 ''' How a workflow item waits for the one before it.
 ''' </summary>

@@ -6,7 +6,7 @@ Public Interface IStatement
     ReadOnly Property [Type] As InstructionType
     ReadOnly Property MainIdentifier As IIdentifier
     Function Identifiers() As IEnumerable(Of IIdentifier)
-    Function Transpile(sharedContext As ISharedContext) As IEnumerable(Of String)
+    Function Transpile(Optional sharedContext As ISharedContext = Nothing) As IEnumerable(Of String)
     ReadOnly Property RenreVo As String
     ReadOnly Property Parent As IStatement
     ReadOnly Property StatementSubtype As String

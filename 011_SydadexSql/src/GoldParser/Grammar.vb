@@ -16,6 +16,8 @@ Namespace GoldParser
         ''' <summary>Conflicts met while building the tables, with how each was resolved.</summary>
         Friend ReadOnly Property Conflicts As New List(Of String)
         Friend ReadOnly Property Patterns As New Dictionary(Of Symbol, Regex)
+        ''' <summary>Rules whose reduction wins a conflict (@prefer: a rule index, then the lookaheads it wins on, or none for all).</summary>
+        Friend ReadOnly Property Preferred As New Dictionary(Of Integer, HashSet(Of String))
 
         Public Sub New(source As Stream)
             Using reader As New StreamReader(source)
@@ -50,6 +52,9 @@ Namespace GoldParser
                         If Not byName.ContainsKey(key) Then byName.Add(key, s)
                     Case "@rules"
                         pendingRules.Add(line.Trim)
+                    Case "@prefer"
+                        Dim parts = line.Trim.Split({" "c, vbTab}, StringSplitOptions.RemoveEmptyEntries)
+                        Preferred(CInt(parts(0))) = New HashSet(Of String)(parts.Skip(1), StringComparer.OrdinalIgnoreCase)
                 End Select
             Next
             For Each r In pendingRules

@@ -203,6 +203,17 @@ Namespace GoldParser
             Loop
         End Sub
 
+        Private Function RuleText(rule As Integer) As String
+            Return If(rule = AugmentedRule, "(start)", $"{rule} {G.RuleTable(rule)}")
+        End Function
+
+        ''' <summary>A reduction the grammar source lists under @prefer, for that lookahead or for any.</summary>
+        Private Function IsPreferred(rule As Integer, lookahead As Symbol) As Boolean
+            Dim terminals As HashSet(Of String) = Nothing
+            If rule = AugmentedRule OrElse Not G.Preferred.TryGetValue(rule, terminals) Then Return False
+            Return terminals.Count = 0 OrElse terminals.Contains(lookahead.Name)
+        End Function
+
         Private Sub MakeActions()
             For s = 0 To Kernels.Count - 1
                 G.LalrStateTable.Add(New LalrState(s))
@@ -213,24 +224,34 @@ Namespace GoldParser
                     Dim sym = G.SymbolTable(kv.Key)
                     actions(kv.Key) = New LRAction(sym, If(IsTerminal(kv.Key), LalrAction.Shift, LalrAction.Goto), kv.Value)
                 Next
+                Dim reduces As New SortedDictionary(Of Integer, List(Of Integer))
                 For Each kv In Closure1(s)
                     Dim rule = kv.Key \ 64, dot = kv.Key Mod 64
                     If dot < Rhs(rule).Length Then Continue For
                     For t = 0 To G.SymbolTable.Count - 1
                         If (kv.Value(t \ 64) And (1UL << (t Mod 64))) = 0 Then Continue For
-                        Dim sym = G.SymbolTable(t)
-                        Dim candidate = If(rule = AugmentedRule, New LRAction(sym, LalrAction.Accept, 0), New LRAction(sym, LalrAction.Reduce, rule))
-                        Dim existing As LRAction = Nothing
-                        If Not actions.TryGetValue(t, existing) Then
-                            actions(t) = candidate
-                        ElseIf existing.Action = LalrAction.Shift Then
-                            G.Conflicts.Add($"state {s}: shift-reduce on {sym}, shift kept over {G.RuleTable(rule)}")
-                        ElseIf existing.Action = LalrAction.Reduce AndAlso existing.Value <> rule Then
-                            Dim keep = Math.Min(existing.Value, rule), drop = Math.Max(existing.Value, rule)
-                            G.Conflicts.Add($"state {s}: reduce-reduce on {sym}, {G.RuleTable(keep)} kept over {G.RuleTable(drop)}")
-                            actions(t) = New LRAction(sym, LalrAction.Reduce, keep)
-                        End If
+                        If Not reduces.ContainsKey(t) Then reduces(t) = New List(Of Integer)
+                        reduces(t).Add(rule)
                     Next
+                Next
+                For Each kv In reduces
+                    Dim sym = G.SymbolTable(kv.Key)
+                    Dim rules = kv.Value.OrderBy(Function(r) r).ToList
+                    Dim preferred = rules.Where(Function(r) IsPreferred(r, sym)).ToList
+                    Dim shift As LRAction = Nothing
+                    actions.TryGetValue(kv.Key, shift)
+                    Dim keep = If(preferred.Count > 0, preferred.First, rules.First)
+                    If shift IsNot Nothing AndAlso preferred.Count = 0 Then
+                        For Each r In rules
+                            G.Conflicts.Add($"state {s}: shift-reduce on {sym}, shift kept over {RuleText(r)}")
+                        Next
+                        Continue For
+                    End If
+                    If shift IsNot Nothing Then G.Conflicts.Add($"state {s}: shift-reduce on {sym}, {RuleText(keep)} kept over the shift")
+                    For Each r In rules.Where(Function(x) x <> keep)
+                        G.Conflicts.Add($"state {s}: reduce-reduce on {sym}, {RuleText(keep)} kept over {RuleText(r)}")
+                    Next
+                    actions(kv.Key) = If(keep = AugmentedRule, New LRAction(sym, LalrAction.Accept, 0), New LRAction(sym, LalrAction.Reduce, keep))
                 Next
                 For Each a In actions.Values
                     G.LalrStateTable(s).Add(a)

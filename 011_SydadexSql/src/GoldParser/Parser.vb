@@ -6,7 +6,7 @@ Namespace GoldParser
     ''' LALR(1) driver. Each call to Parse runs until something the caller must see: a token read, a
     ''' reduction (by rule index, in CurrentReduction), the accept, or an error.
     ''' </summary>
-    Friend Class Parser
+    Partial Friend Class Parser
 
         Private ReadOnly Lexer As Lexer
         Private ReadOnly Stack As New List(Of Token)
@@ -14,10 +14,6 @@ Namespace GoldParser
 
         Public Sub New(input As String, grammar As Grammar)
             Me.New(New List(Of (Text As String, File As FileInfo)) From {(input, Nothing)}, grammar)
-        End Sub
-
-        Public Sub New(files As IEnumerable(Of FileInfo), grammar As Grammar, replacements As IEnumerable(Of IReplacement))
-            Me.New(files.Select(Function(f) (If(replacements Is Nothing, f.ReadAllText, f.ReadAllText(replacements)), f)).ToList, grammar)
         End Sub
 
         Private Sub New(sources As List(Of (Text As String, File As FileInfo)), grammar As Grammar)

@@ -29,7 +29,7 @@ Public Class SDL : Inherits Attribute : Implements ISDL
 End Class
 
 ''' <summary>The property is never written to SDL nor read from it.</summary>
-<AttributeUsage(AttributeTargets.Property Or AttributeTargets.Field)>
+<AttributeUsage(AttributeTargets.All)>
 Public Class NoSerialize : Inherits Attribute
 End Class
 
@@ -150,4 +150,18 @@ Public Class IndexAttribute : Inherits Attribute
     Public Sub New(index As Integer)
         Me.Index = index
     End Sub
+End Class
+
+''' <summary>The place of a property among those written to SDL (lower first).</summary>
+<AttributeUsage(AttributeTargets.Property)>
+Public Class SerializationOrderAttribute : Inherits Attribute
+    Public ReadOnly Property Order As Integer
+    Public Sub New(order As Integer)
+        Me.Order = order
+    End Sub
+End Class
+
+''' <summary>Among several classes that could be built for the same construction, the one to take (see ExtensionesDeType.Default).</summary>
+<AttributeUsage(AttributeTargets.Class, Inherited:=False)>
+Public Class DefaultClassAttribute : Inherits Attribute
 End Class

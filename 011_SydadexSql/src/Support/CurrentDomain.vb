@@ -35,6 +35,14 @@ Public Module CurrentDomain
         End Get
     End Property
 
+    ''' <summary>A number that identifies this machine (from its name, the same on every run).</summary>
+    Public ReadOnly Property MachineId As Integer
+        Get
+            Dim hash = Security.Cryptography.SHA256.HashData(Text.Encoding.UTF8.GetBytes(Environment.MachineName.ToUpperInvariant))
+            Return BitConverter.ToInt32(hash, 0) And Integer.MaxValue
+        End Get
+    End Property
+
     Public ReadOnly Property LoadedAssemblies As IEnumerable(Of Assembly)
         Get
             Return AppDomain.CurrentDomain.GetAssemblies.Where(Function(a) Not a.IsDynamic).ToList

@@ -7,7 +7,7 @@ Imports System.Text.RegularExpressions
 ''' Text helpers used all over the language: lines and indentation, identifiers and their
 ''' brackets ("corchetes"), quotes ("comillas"), conversions and hashes.
 ''' </summary>
-Public Module ExtensionesDeString
+Partial Public Module ExtensionesDeString
 
 #Region "Nulos y vacíos"
 
@@ -38,10 +38,6 @@ Public Module ExtensionesDeString
     ''' <summary>Nothing for an empty text, the text otherwise.</summary>
     <Extension> Public Function NullIfEmpty(s As String) As String
         Return If(String.IsNullOrEmpty(s), Nothing, s)
-    End Function
-
-    <Extension> Public Function EmptyIfNull(s As String) As String
-        Return If(s, String.Empty)
     End Function
 
     <Extension> Public Function EmptyStringIfNull(s As String) As String
@@ -289,7 +285,7 @@ Public Module ExtensionesDeString
         Return """" & s.Replace("""", """""") & """"
     End Function
 
-    <Extension> Public Function Encorcheta(s As String, config As Config) As String
+    <Extension> Friend Function Encorcheta(s As String, config As Config) As String
         Return s.Encorcheta(config.ActualDialect)
     End Function
 
@@ -301,11 +297,11 @@ Public Module ExtensionesDeString
     <Extension> Public Function EncorchetaSiToca(s As String, Optional dialect As SqlDialect = SqlDialect.SQLServer) As String
         If String.IsNullOrEmpty(s) OrElse s = "*" Then Return s
         If IsQuotedIdentifier(s) Then Return s.SinCorchetes.Encorcheta(dialect)
-        If RegularIdentifier.IsMatch(s) AndAlso (s.StartsWith("@") OrElse Not Language.WordsThatNeedsBrackets.Contains(s)) Then Return s
+        If RegularIdentifier.IsMatch(s) AndAlso (s.StartsWith("@") OrElse Not Language.WordsThatNeedsBrackets.ContainsKey(s)) Then Return s
         Return s.Encorcheta(dialect)
     End Function
 
-    <Extension> Public Function EncorchetaSiToca(s As String, config As Config) As String
+    <Extension> Friend Function EncorchetaSiToca(s As String, config As Config) As String
         Return s.EncorchetaSiToca(config.ActualDialect)
     End Function
 
@@ -339,9 +335,9 @@ Public Module ExtensionesDeString
     End Function
 
     ''' <summary>Splits "db.[my.schema].table" on the dots outside brackets and quotes, keeping them.</summary>
-    <Extension> Public Function DividePorPuntosConsiderandoCorchetes(s As String) As List(Of String)
+    <Extension> Public Function DividePorPuntosConsiderandoCorchetes(s As String) As String()
         Dim parts As New List(Of String)
-        If s Is Nothing Then Return parts
+        If s Is Nothing Then Return parts.ToArray
         Dim sb As New StringBuilder
         Dim closer As Char? = Nothing
         For Each c In s
@@ -359,7 +355,7 @@ Public Module ExtensionesDeString
             End If
         Next
         parts.Add(sb.ToString)
-        Return parts
+        Return parts.ToArray
     End Function
 
 #End Region
@@ -532,14 +528,6 @@ Public Module ExtensionesDeString
         Return Convert.ToDouble(value, Invariant)
     End Function
 
-    ''' <summary>"YES"/"TRUE"/"1"/"SI" are true, "NO"/"FALSE"/"0"/"" false (any case).</summary>
-    <Extension> Public Function ToBoolean(s As String) As Boolean
-        Dim t = s.EmptyIfNull.Trim.ToUpperInvariant
-        If {"YES", "TRUE", "1", "SI", "SÍ", "Y", "S"}.Contains(t) Then Return True
-        If {"NO", "FALSE", "0", "", "N"}.Contains(t) Then Return False
-        Throw New CronoException($"'{s}' no es un valor lógico.")
-    End Function
-
     Private ReadOnly DateFormats As String() = {"yyyy-MM-dd", "yyyy-MM-ddTHH:mm:ss", "yyyy-MM-ddTHH:mm:ss.FFFFFFF", "yyyy-MM-dd HH:mm:ss", "yyyy-MM-dd HH:mm:ss.FFFFFFF", "yyyy-MM-ddTHH:mm", "yyyy-MM-dd HH:mm", "yyyyMMdd"}
 
     ''' <summary>An ISO date (with or without time) or any date the invariant culture reads.</summary>
@@ -624,6 +612,19 @@ Public Module ExtensionesDeString
 
     <Extension> Public Function SHA256(s As String) As String
         Return ToHex(Security.Cryptography.SHA256.HashData(Encoding.UTF8.GetBytes(s.EmptyIfNull)))
+    End Function
+
+#End Region
+
+#Region "Cifrado"
+
+    ''' <summary>The text encrypted with the password (the default key for Nothing), as Base64.</summary>
+    <Extension> Public Function Encrypt(s As String, Optional password As String = Nothing) As String
+        Return Encryption.Encrypt(s, password)
+    End Function
+
+    <Extension> Public Function Decrypt(s As String, Optional password As String = Nothing) As String
+        Return Encryption.Decrypt(s, password)
     End Function
 
 #End Region

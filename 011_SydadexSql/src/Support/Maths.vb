@@ -19,6 +19,25 @@ Public Module Maths
         Return sb.ToString.Substring(0, length)
     End Function
 
+    Public Function NewGuid() As String
+        Return Guid.NewGuid.ToString
+    End Function
+
+    ''' <summary>The identity of this run of the program (the same value for the whole process).</summary>
+    Public ReadOnly SessionGuid As String = Guid.NewGuid.ToString
+
+    Private Const PasswordChars As String = "abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZ0123456789"
+
+    ''' <summary>A random text of letters and digits (cryptographic generator).</summary>
+    Public Function RandomPassword(length As Integer) As String
+        Return Security.Cryptography.RandomNumberGenerator.GetString(PasswordChars, length)
+    End Function
+
+    ''' <summary>A random lowercase hexadecimal text.</summary>
+    Public Function RandomHex(length As Integer) As String
+        Return Security.Cryptography.RandomNumberGenerator.GetHexString(length, lowercase:=True)
+    End Function
+
     ''' <summary>A number, or a text that reads as one in the invariant culture.</summary>
     Public Function IsNumeric(value As Object) As Boolean
         If value Is Nothing OrElse value Is DBNull.Value Then Return False
@@ -94,6 +113,15 @@ Public Module Maths
     Public Function Divide(v1 As Object, v2 As Object) As Object
         If IsNull(v1) OrElse IsNull(v2) Then Return DBNull.Value
         Return Arithmetic(v1, v2, Function(a, b) a \ b, Function(a, b) a / b, Function(a, b) a / b)
+    End Function
+
+    ''' <summary>A number of bytes, seconds... divided as reals (the extension form, x.Divide(y)).</summary>
+    <Runtime.CompilerServices.Extension> Public Function Divide(value As Long, divisor As Double) As Double
+        Return value / divisor
+    End Function
+
+    <Runtime.CompilerServices.Extension> Public Function Divide(value As Double, divisor As Double) As Double
+        Return value / divisor
     End Function
 
     Public Function Negation(value As Object) As Object

@@ -13,20 +13,70 @@ Public Module Directories
 
     Public ReadOnly Property MyDocumentsDirectory As DirectoryInfo
         Get
-            Return GetSpecialDirectory(SpecialDirectories.MyDocuments)
+            Return GetSpecialDirectory(Global.Sydadex.Sql.SpecialDirectories.MyDocuments)
+        End Get
+    End Property
+
+    Private Function FolderOf(folder As Environment.SpecialFolder) As DirectoryInfo
+        Dim p = Environment.GetFolderPath(folder)
+        Return If(String.IsNullOrEmpty(p), Nothing, New DirectoryInfo(p))
+    End Function
+
+    ''' <summary>Data shared by all users of the machine (ProgramData); Nothing where the system has none.</summary>
+    Public ReadOnly Property CommonApplicationData As DirectoryInfo
+        Get
+            Return FolderOf(Environment.SpecialFolder.CommonApplicationData)
+        End Get
+    End Property
+
+    ''' <summary>The user's roaming application data.</summary>
+    Public ReadOnly Property UserApplicationDataDirectory As DirectoryInfo
+        Get
+            Return FolderOf(Environment.SpecialFolder.ApplicationData)
+        End Get
+    End Property
+
+    ''' <summary>The user's local application data.</summary>
+    Public ReadOnly Property LocalAppDataDirectory As DirectoryInfo
+        Get
+            Return FolderOf(Environment.SpecialFolder.LocalApplicationData)
+        End Get
+    End Property
+
+    Public ReadOnly Property ProgramFiles As DirectoryInfo
+        Get
+            Return FolderOf(Environment.SpecialFolder.ProgramFiles)
+        End Get
+    End Property
+
+    Public ReadOnly Property ProgramFiles86 As DirectoryInfo
+        Get
+            Return FolderOf(Environment.SpecialFolder.ProgramFilesX86)
+        End Get
+    End Property
+
+    ''' <summary>The existing folders of the PATH environment variable, in its order.</summary>
+    Public ReadOnly Property DefaultDirectories As IEnumerable(Of DirectoryInfo)
+        Get
+            Return Environment.GetEnvironmentVariable("PATH").EmptyIfNull.Split(Path.PathSeparator).
+                Where(Function(p) p.Trim.Length > 0 AndAlso IO.Directory.Exists(p.Trim)).
+                Select(Function(p) New DirectoryInfo(p.Trim)).ToList
         End Get
     End Property
 
     ''' <summary>The folder a special directory stands for on this machine; Nothing when it has none.</summary>
-    Public Function GetSpecialDirectory(special As SpecialDirectories) As DirectoryInfo
+    Public Function GetSpecialDirectory(special As Global.Sydadex.Sql.SpecialDirectories) As DirectoryInfo
         Dim p As String
         Select Case special
-            Case SpecialDirectories.MyDocuments : p = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments)
-            Case SpecialDirectories.Temp : p = Path.GetTempPath
-            Case SpecialDirectories.Desktop : p = Environment.GetFolderPath(Environment.SpecialFolder.Desktop)
-            Case SpecialDirectories.AppData : p = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData)
-            Case SpecialDirectories.LocalData : p = Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData)
-            Case SpecialDirectories.Dropbox
+            Case Global.Sydadex.Sql.SpecialDirectories.MyDocuments
+                p = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments)
+                ' Without a documents folder (a service account, a Linux box) the user's home stands for it.
+                If String.IsNullOrEmpty(p) Then p = Environment.GetFolderPath(Environment.SpecialFolder.UserProfile)
+            Case Global.Sydadex.Sql.SpecialDirectories.Temp : p = Path.GetTempPath
+            Case Global.Sydadex.Sql.SpecialDirectories.Desktop : p = Environment.GetFolderPath(Environment.SpecialFolder.Desktop)
+            Case Global.Sydadex.Sql.SpecialDirectories.AppData : p = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData)
+            Case Global.Sydadex.Sql.SpecialDirectories.LocalData : p = Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData)
+            Case Global.Sydadex.Sql.SpecialDirectories.Dropbox
                 Dim home = Environment.GetFolderPath(Environment.SpecialFolder.UserProfile)
                 p = If(home.IsNullOrEmpty, Nothing, Path.Combine(home, "Dropbox"))
                 If p IsNot Nothing AndAlso Not IO.Directory.Exists(p) Then p = Nothing
@@ -39,7 +89,7 @@ Public Module Directories
     ''' <summary>The special folders that exist on this machine.</summary>
     Public ReadOnly Property SpecialDirectories As IEnumerable(Of DirectoryInfo)
         Get
-            Return CoreModule.GetEnumValues(Of SpecialDirectories)().Select(Function(s) GetSpecialDirectory(s)).Where(Function(d) d IsNot Nothing).ToList
+            Return CoreModule.GetEnumValues(Of Global.Sydadex.Sql.SpecialDirectories)().Select(Function(s) GetSpecialDirectory(s)).Where(Function(d) d IsNot Nothing).ToList
         End Get
     End Property
 

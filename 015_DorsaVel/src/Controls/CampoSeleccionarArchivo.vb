@@ -89,7 +89,7 @@ Public Class CampoSeleccionarArchivo
                 ' An empty or rooted relative path is taken to mean the file lies outside
                 ' Directory.
                 If d.IsNullOrEmpty OrElse IO.Path.IsPathRooted(d) Then
-                    UserInteraction.Box(String.Format(Language.Literals.TheFileMustBeInsideParameterBetweenQuotes, Directory.FullName))
+                    UserInteraction.Box(String.Format(ValmeZo.Language.Literals.TheFileMustBeInsideParameterBetweenQuotes, Directory.FullName))
                     ' Reopens the dialog by recursion, so it repeats until a file inside Directory
                     ' is picked or the dialog is cancelled.
                     BuscarArchivo()

@@ -32,7 +32,7 @@ Public Class CampoSeleccionarCarpeta
         Get
             ' An unset or empty title falls back to the localized default.
             If String.IsNullOrEmpty(_titulo) Then
-                Return Language.Literals.SelectADirectory
+                Return ValmeZo.Language.Literals.SelectADirectory
             Else
                 Return _titulo
             End If

@@ -55,11 +55,13 @@ Public Class ControlActiveDirectory
         ' has loaded.
         Mouse.OverrideCursor = Cursors.Wait
         InitializeComponent()
+        treeGrupos.NodoPadre = New NodoGrupoActiveDirectory(RootGroup)
     End Sub
 
     Private Sub SelectedGroup_Changed(sender As Object, e As RoutedPropertyChangedEventArgs(Of Object))
         If TypeOf e.NewValue Is NodoGrupoActiveDirectory Then
             SelectedGroup = DirectCast(e.NewValue, NodoGrupoActiveDirectory).Group
+            treeUsuarios.Nodes = SelectedGroup.Users.Select(Function(u) New NodoUsuarioActiveDirectory(u)).ToList
             UserAccount = SelectedGroup.Name
             ' An empty full name, rather than Nothing, tells a group pick apart from having no
             ' selection.
@@ -86,7 +88,7 @@ Public Class ControlActiveDirectory
         End If
     End Sub
 
-    Private Sub uc_Loaded(sender As Object, e As RoutedEventArgs) Handles HostControl.Loaded
+    Private Sub uc_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
         If Not String.IsNullOrEmpty(UserAccount) Then
             ' The name match is case-sensitive and covers only the direct subgroups of RootGroup.
             ' If the name repeats, the first match in group order wins.

@@ -30,7 +30,7 @@ Public Class PanelEmergencyStart
     ''' Private; instances are created only through Show.
     ''' </summary>
     Private Sub New()
-        MyBase.New(Language.Literals.EmergencyStart)
+        MyBase.New(ValmeZo.Language.Literals.EmergencyStart)
         InitializeComponent()
         LoadInstalledVersions()
 

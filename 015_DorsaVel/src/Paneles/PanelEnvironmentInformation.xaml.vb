@@ -50,7 +50,7 @@ Public Class PanelEnvironmentInformation
             Try
                 ExcelAddInRegistryKey.LoadBehavior = behavior
             Catch ex As Exception
-                UserInteraction.Box(Language.Literals.CouldNotChangeRegistryValue, ex)
+                UserInteraction.Box(ValmeZo.Language.Literals.CouldNotChangeRegistryValue, ex)
             End Try
             ' Raised even when the write fails, so the checkbox re-reads the actual registry
             ' value.
@@ -90,17 +90,17 @@ Public Class PanelEnvironmentInformation
 
                 ElseIf Not EntryAssembly.IsProduction Then
                     _DirectoryContent = New DirectoryContent(f.Directory) With {
-                        .Description = Language.Literals.DeveloperMode
+                        .Description = ValmeZo.Language.Literals.DeveloperMode
                     }
 
                 ElseIf Not f.Exists OrElse f.IsSqlSigned Then
                     _DirectoryContent = New DirectoryContent() With {
-                        .Description = Language.Literals.IncorrectInstallation
+                        .Description = ValmeZo.Language.Literals.IncorrectInstallation
                     }
 
                 Else
                     _DirectoryContent = New DirectoryContent() With {
-                        .Description = Language.Literals.IncorrectFileFormat
+                        .Description = ValmeZo.Language.Literals.IncorrectFileFormat
                     }
 
                 End If
@@ -111,7 +111,7 @@ Public Class PanelEnvironmentInformation
     End Property
 
     Public Sub New(document As DocumentInfo, selectedView As PanelEnvironmentInformationViews)
-        MyBase.New(Language.Literals.EnvironmentInformation)
+        MyBase.New(ValmeZo.Language.Literals.EnvironmentInformation)
 
         InitializeComponent()
 
@@ -169,31 +169,31 @@ Public Class PanelEnvironmentInformation
         ElseIf SelectedView = PanelEnvironmentInformationViews.Server Then
             text = ServerInfo
         End If
-        SystemClipboard.Copy(text, Language.Literals.TheTextHasBeenCopiedToClipboard)
+        SystemClipboard.Copy(text, ValmeZo.Language.Literals.TheTextHasBeenCopiedToClipboard)
     End Sub
 
     Private Sub CopyAll()
         Dim sb As New StringBuilder
 
-        sb.AppendLine(EmptyLine(Underlined(Language.Literals.EnvironmentInformation), 1))
+        sb.AppendLine(EmptyLine(Underlined(ValmeZo.Language.Literals.EnvironmentInformation), 1))
         sb.AppendLine(EmptyLine(RuntimeInfo, 2))
 
-        sb.AppendLine(EmptyLine(Underlined(Language.Literals.UserInformation), 1))
+        sb.AppendLine(EmptyLine(Underlined(ValmeZo.Language.Literals.UserInformation), 1))
         sb.AppendLine(EmptyLine(CurrentUserInfo, 2))
 
         ' Runtime and user sections are always present. Document and server sections appear only
         ' when non-empty.
         If DocumentInfo.IsNotNullOrEmpty Then
-            sb.AppendLine(EmptyLine(Underlined(Language.Literals.DocumentInformation), 1))
+            sb.AppendLine(EmptyLine(Underlined(ValmeZo.Language.Literals.DocumentInformation), 1))
             sb.AppendLine(EmptyLine(DocumentInfo, 2))
         End If
 
         If ServerInfo.IsNotNullOrEmpty Then
-            sb.AppendLine(EmptyLine(Underlined(Language.Literals.ServerInformation), 1))
+            sb.AppendLine(EmptyLine(Underlined(ValmeZo.Language.Literals.ServerInformation), 1))
             sb.AppendLine(EmptyLine(ServerInfo, 2))
         End If
 
-        SystemClipboard.Copy(sb.ToString, Language.Literals.TheTextHasBeenCopiedToClipboard)
+        SystemClipboard.Copy(sb.ToString, ValmeZo.Language.Literals.TheTextHasBeenCopiedToClipboard)
 
     End Sub
 
@@ -213,7 +213,7 @@ Public Class PanelEnvironmentInformation
             Try
                 ExcelAddInRegistryKey.LoadBehavior = 3
             Catch ex As Exception
-                UserInteraction.Box(Language.Literals.CouldNotChangeRegistryValue, ex)
+                UserInteraction.Box(ValmeZo.Language.Literals.CouldNotChangeRegistryValue, ex)
             End Try
         End If
     End Sub
@@ -237,16 +237,16 @@ Public Class PanelEnvironmentInformation
 
     Public Enum FileHashStatus
 
-        <Sql.Description(GetType(Language.Literals), NameOf(Language.Literals.Correct))>
+        <Sql.Description(GetType(ValmeZo.Language.Literals), NameOf(ValmeZo.Language.Literals.Correct))>
         Valid
 
-        <Sql.Description(GetType(Language.Literals), NameOf(Language.Literals.TheFileDoesNotExists))>
+        <Sql.Description(GetType(ValmeZo.Language.Literals), NameOf(ValmeZo.Language.Literals.TheFileDoesNotExists))>
         NotExists
 
-        <Sql.Description(GetType(Language.Literals), NameOf(Language.Literals.TheFileDoesNotHaveTheExpectedVersion))>
+        <Sql.Description(GetType(ValmeZo.Language.Literals), NameOf(ValmeZo.Language.Literals.TheFileDoesNotHaveTheExpectedVersion))>
         BadVersion
 
-        <Sql.Description(GetType(Language.Literals), NameOf(Language.Literals.TheFileIsNotAsExpected))>
+        <Sql.Description(GetType(ValmeZo.Language.Literals), NameOf(ValmeZo.Language.Literals.TheFileIsNotAsExpected))>
         BadHash
 
     End Enum

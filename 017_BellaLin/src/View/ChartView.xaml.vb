@@ -430,7 +430,7 @@ Partial Public Class ChartView
                     ex.LogException
                 End If
                 Dispatcher.BeginInvoke(Sub()
-                                           UserInteraction.Box(Language.Literals.ThereWasAnErrorUpdatingTheChartDevelopersAlreadyNotified, ex)
+                                           UserInteraction.Box(ValmeZo.Language.Literals.ThereWasAnErrorUpdatingTheChartDevelopersAlreadyNotified, ex)
                                        End Sub, System.Windows.Threading.DispatcherPriority.Render)
                 'Ultımo recurso para salir del bloqueo: -> Borrar todas las series
                 LimpiarGrafico()

@@ -13,7 +13,7 @@ Namespace BellaLin.View
 
         Public Shared Property Singleton As New GlobalViewModel
 
-        Private ReadOnly Property UserProperties As BellaLin.Models.AnalysisUserProperties
+        Private ReadOnly Property UserProperties As AnalysisUserProperties
             Get
                 Return SydadexApplication.Current?.UserProperties
             End Get

@@ -28,7 +28,7 @@ Class MainWindow
 
     Public Event CerrarArchivo As EventHandler
 
-    Public Function GetDocumentInfo() As Wpf.DocumentInfo
+    Public Function GetDocumentInfo() As DocumentInfo
         Return AppViewModel?.GetDocumentInfo
     End Function
 

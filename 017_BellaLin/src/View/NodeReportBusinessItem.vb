@@ -88,7 +88,7 @@ Public Class NodeReportBusinessItem
     End Sub
     Private Sub NewFolder()
         Dim newItem = New UserBusinessItem
-        newItem.Name = PanelCampoTexto.AskText(Language.Literals.FolderNameColon, Language.Literals.Folder, "")
+        newItem.Name = PanelCampoTexto.AskText(ValmeZo.Language.Literals.FolderNameColon, ValmeZo.Language.Literals.Folder, "")
         If newItem.Name.IsNotNullOrEmpty Then
             Me.DropItem(newItem)
         End If
@@ -125,14 +125,14 @@ Public Class NodeReportBusinessItem
         ' With one node or none selected, the question and the removal concern this node only,
         ' named by its text.
         If nodos.Count > 1 Then
-            If Common.UserInteraction.Question(Language.Literals.AskWantDeleteAllSelectedBusinessItems) Then
+            If Common.UserInteraction.Question(ValmeZo.Language.Literals.AskWantDeleteAllSelectedBusinessItems) Then
                 For Each nodo In nodos
                     nodo.RemoveFromParent()
                 Next
             End If
         Else
-            If Common.UserInteraction.Question(String.Format(Language.Literals.AskWantRemoveParameterParameterBetweenQuotes,
-                                                If(Me.Item.EsCarpeta, Language.Literals.TheFolderLowerCase, Language.Literals.TheBusinessItemLowerCase), Texto)) Then
+            If Common.UserInteraction.Question(String.Format(ValmeZo.Language.Literals.AskWantRemoveParameterParameterBetweenQuotes,
+                                                If(Me.Item.EsCarpeta, ValmeZo.Language.Literals.TheFolderLowerCase, ValmeZo.Language.Literals.TheBusinessItemLowerCase), Texto)) Then
                 Me.RemoveFromParent()
             End If
         End If
@@ -158,7 +158,7 @@ Public Class NodeReportBusinessItem
     End Sub
 
     Private Sub FolderProperties()
-        Dim folderName = PanelCampoTexto.AskText(Language.Literals.FolderNameColon, Language.Literals.Folder, Me.Item.Name)
+        Dim folderName = PanelCampoTexto.AskText(ValmeZo.Language.Literals.FolderNameColon, ValmeZo.Language.Literals.Folder, Me.Item.Name)
         ' An empty name leaves the folder unchanged.
         If folderName.IsNotNullOrEmpty Then
             Me.Item.Name = folderName

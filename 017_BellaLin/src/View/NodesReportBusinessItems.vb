@@ -38,7 +38,7 @@ Public Class NodesReportBusinessItems
     End Sub
     Private Sub NewFolder()
         Dim item = New UserBusinessItem
-        item.Name = PanelCampoTexto.AskText(Language.Literals.FolderNameColon, Language.Literals.Folder, "")
+        item.Name = PanelCampoTexto.AskText(ValmeZo.Language.Literals.FolderNameColon, ValmeZo.Language.Literals.Folder, "")
         ' A null or empty folder name creates nothing.
         If item.Name.IsNotNullOrEmpty Then
             Me.DropItem(item)

@@ -33,7 +33,7 @@ Public Class PanelCustomDashboardAction
         ' the view model.
         Me.ExecutableFile = action.GetExecutableFile
         EstablecerViewModel(action)
-        Me.StartSize = New Windows.Size(610, 280)
+        Me.StartSize = New System.Windows.Size(610, 280)
         Me.IsHeightSizable = True
         Me.AcceptIconVisible = False
     End Sub
@@ -55,7 +55,7 @@ Public Class PanelCustomDashboardAction
         Else
             ' If Files.FindExecutable resolves the bare file name, only the name is stored;
             ' otherwise the full path is stored.
-            Me.Executable = If(Not Files.FindExecutable(Me.ExecutableFile.Name) Is Nothing, Me.ExecutableFile.Name, Me.ExecutableFile.FullName)
+            Me.Executable = If(Not ValmeZo.Files.FindExecutable(Me.ExecutableFile.Name) Is Nothing, Me.ExecutableFile.Name, Me.ExecutableFile.FullName)
             Return MyBase.GuardarCambios
         End If
     End Function

@@ -119,17 +119,17 @@ Public Class PanelUserBusinessItemProperties
 
         Me.txtFormula.Source.Insert(pattern, False)
         ' Focus is queued at Render priority, so it runs after the current handler has finished.
-        Me.Dispatcher.BeginInvoke(Sub()
+        Me.Dispatcher.BeginInvoke(New Action(Sub()
                                       txtFormula.Focus()
-                                  End Sub, Windows.Threading.DispatcherPriority.Render)
+                                  End Sub), System.Windows.Threading.DispatcherPriority.Render)
 
     End Sub
 
     Private Sub InsertText(text As String)
         Me.txtFormula.Source.Insert(text, False)
-        Me.Dispatcher.BeginInvoke(Sub()
+        Me.Dispatcher.BeginInvoke(New Action(Sub()
                                       txtFormula.Focus()
-                                  End Sub, Windows.Threading.DispatcherPriority.Render)
+                                  End Sub), System.Windows.Threading.DispatcherPriority.Render)
     End Sub
 
 

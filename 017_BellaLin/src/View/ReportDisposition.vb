@@ -145,7 +145,7 @@ Public Class ReportDisposition
 
         'Redefinimos el template
         Dim dic As New ResourceDictionary() With {
-            .Source = New Uri($"pack://application:,,,/{Sql.ExtensionesDeAssembly.AssemblyName(GetType(Application).Assembly)};component/View/Themes/ReportDispositionTemplate.xaml", UriKind.Absolute)
+            .Source = New Uri($"pack://application:,,,/{Sydadex.Sql.ExtensionesDeAssembly.AssemblyName(GetType(Application).Assembly)};component/View/Themes/ReportDispositionTemplate.xaml", UriKind.Absolute)
         }
         ' The template from the dictionary is applied to every instance through the metadata
         ' override. It is looked up by the type as key.

@@ -117,7 +117,7 @@ Namespace BellaLin.View
                 Return CInt(GetValue(VisiblePredicatesCountProperty))
             End Get
             Set(ByVal value As Integer)
-                Throw New SydadexException(String.Format(Language.Literals.ThePropertyParameterIsReadOnlyAndItsValueCannotBeSetExternally, "VisiblePredicatesCount"))
+                Throw New SydadexException(String.Format(ValmeZo.Language.Literals.ThePropertyParameterIsReadOnlyAndItsValueCannotBeSetExternally, "VisiblePredicatesCount"))
             End Set
         End Property
 
@@ -148,7 +148,7 @@ Namespace BellaLin.View
             ' source, so it is rejected when the template is applied.
             Dim be = GetBindingExpression(VisiblePredicatesCountProperty)
             If Not be Is Nothing AndAlso be.ParentBinding?.Mode <> BindingMode.OneWayToSource Then _
-                Throw New SydadexException(String.Format(Language.Literals.ThePropertyParameterIsReadOnlyAndCannotBeSetByBinding, "VisiblePredicatesCount"))
+                Throw New SydadexException(String.Format(ValmeZo.Language.Literals.ThePropertyParameterIsReadOnlyAndCannotBeSetByBinding, "VisiblePredicatesCount"))
         End Sub
 
         Protected Overrides Sub OnPreviewMouseUp(e As MouseButtonEventArgs)

@@ -22,7 +22,7 @@ Namespace BellaLin.View
         ''' </summary>
         Shared Sub New()
             Dim rd = New ResourceDictionary() With {
-                .Source = New Uri($"pack://application:,,,/{ExtensionesDeAssembly.AssemblyName(GetType(Application).Assembly)};component/View/Themes/WindowContentTemplate.xaml", UriKind.Absolute)
+                .Source = New Uri($"pack://application:,,,/{Sydadex.Sql.ExtensionesDeAssembly.AssemblyName(GetType(Application).Assembly)};component/View/Themes/WindowContentTemplate.xaml", UriKind.Absolute)
             }
             TemplateProperty.OverrideMetadata(GetType(WindowContent), New FrameworkPropertyMetadata(rd(GetType(WindowContent))))
         End Sub
@@ -212,7 +212,7 @@ Namespace BellaLin.View
         ''' run with current values.
         ''' </summary>
         Private Sub ExecuteAll()
-            SessionInformation.Add(Language.Literals.UpdateReport)
+            SessionInformation.Add(ValmeZo.Language.Literals.UpdateReport)
             Dashboard.ReloadCatalogIfNeeded()
             Dim parameters As List(Of ValmeZo.Parameter) = SelectedReportViewModel.Report.ParametersUsed.ToList
             ' Count is used as a Boolean here: the panel is offered only when the report uses at
@@ -222,7 +222,7 @@ Namespace BellaLin.View
         End Sub
 
         Public ReadOnly Property GoToDashboardHomeCommand As New Comando(AddressOf GoToDashboardHome, Function() Dashboard IsNot Nothing)
-        Public ReadOnly Property NewReportCommand As New Comando(Language.Literals.NewReport, AddressOf NewReport, Nothing)
+        Public ReadOnly Property NewReportCommand As New Comando(ValmeZo.Language.Literals.NewReport, AddressOf NewReport, Nothing)
         Public ReadOnly Property OpenReportCommand As New Comando(Sub(selectedReport As Report) OpenReport(selectedReport), Function(selectedReport) selectedReport IsNot Nothing)
 
         Private Sub NewReport()
@@ -288,7 +288,7 @@ Namespace BellaLin.View
             Return _CatalogViewer?.TreeViewCatalog
         End Function
 
-        Public Sub OnLocalizeBussinesItem()
+        Public Sub OnLocalizeBussinesItem() Implements IControlWithCatalogView.OnLocalizeBussinesItem
             IsCatalogExpanded = True
         End Sub
 

@@ -12,8 +12,8 @@ Public Class CultureInfoPropertyEditor
     ''' Command labels are fixed when the editor is built. The UI culture that gets applied is read
     ''' at click time, so it can differ from the label.
     ''' </summary>
-    Public SetInvariantCommand As New Comando(String.Format(Language.Literals.SetParameter, CultureInfo.InvariantCulture.DisplayName), Sub() SetValue(CultureInfo.InvariantCulture), Nothing)
-    Public SetUICommand As New Comando(String.Format(Language.Literals.SetParameter, CultureInfo.CurrentUICulture.DisplayName), Sub() SetValue(CultureInfo.CurrentUICulture), Nothing)
+    Public SetInvariantCommand As New Comando(String.Format(ValmeZo.Language.Literals.SetParameter, CultureInfo.InvariantCulture.DisplayName), Sub() SetValue(CultureInfo.InvariantCulture), Nothing)
+    Public SetUICommand As New Comando(String.Format(ValmeZo.Language.Literals.SetParameter, CultureInfo.CurrentUICulture.DisplayName), Sub() SetValue(CultureInfo.CurrentUICulture), Nothing)
 
 
     Public Sub New(obj As Object)

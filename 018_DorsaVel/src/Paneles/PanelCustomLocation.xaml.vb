@@ -7,7 +7,7 @@ Namespace Paneles
         Inherits PanelBase
 
         Private Sub New(location As ILocation, isDirectorySelection As Boolean, dialogOptions As FileDialogOptions)
-            MyBase.New(Language.Literals.Location)
+            MyBase.New(ValmeZo.Language.Literals.Location)
             Me.InitializeComponent()
             Me.FileDialogOptions = dialogOptions
             Me._IsDirectorySelection = isDirectorySelection
@@ -157,15 +157,15 @@ Namespace Paneles
         Private Sub Verificar()
             Dim myLoc As ILocation = GetLocation()
             ' Without a parsable location there is nothing to check, so only the warning is shown.
-            If myLoc Is Nothing Then UserInteraction.Box(Language.Literals.YouMustSpecifyAValidLocation) : Return
+            If myLoc Is Nothing Then UserInteraction.Box(ValmeZo.Language.Literals.YouMustSpecifyAValidLocation) : Return
             Dim info As String = Nothing
             Dim err As String = Nothing
             If Me.IsDirectorySelection Then
-                info = Language.Literals.TheSpecifiedDirectoryDoesExists
-                err = Language.Literals.TheFolderDoesNotExistsOrIsNotAccessible
+                info = ValmeZo.Language.Literals.TheSpecifiedDirectoryDoesExists
+                err = ValmeZo.Language.Literals.TheFolderDoesNotExistsOrIsNotAccessible
             Else
-                info = Language.Literals.TheSpecifiedFileDoesExists
-                err = Language.Literals.TheFileDoesNotExistsOrItIsNotAccessible
+                info = ValmeZo.Language.Literals.TheSpecifiedFileDoesExists
+                err = ValmeZo.Language.Literals.TheFileDoesNotExistsOrItIsNotAccessible
             End If
             ' An exception from the existence check is shown with the not-found message and the
             ' exception, and does not escape the panel.
@@ -200,7 +200,7 @@ Namespace Paneles
         ''' check command for that.
         ''' </summary>
         Public Overloads Overrides Function GuardarCambios() As Boolean
-            If Me.GetLocation() Is Nothing Then UserInteraction.Box(Language.Literals.YouMustSpecifyAValidLocation) : Return False
+            If Me.GetLocation() Is Nothing Then UserInteraction.Box(ValmeZo.Language.Literals.YouMustSpecifyAValidLocation) : Return False
             Return True
         End Function
 

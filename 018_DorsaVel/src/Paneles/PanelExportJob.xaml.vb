@@ -24,7 +24,7 @@ Namespace Paneles
         End Property
 
         Private Sub New(job As ExportJobAction)
-            MyBase.New(Language.Literals.Export)
+            MyBase.New(ValmeZo.Language.Literals.Export)
             InitializeComponent()
             StartSize = New Size(600, 350)
             EstablecerViewModel(job, False)

@@ -9,10 +9,10 @@ Public Class PanelGitHubToken : Inherits PanelBase
     Private ReadOnly OriginalToken As GitHubToken
 
     Private Sub New(token As GitHubToken)
-        MyBase.New(Language.Literals.GithubAccount)
+        MyBase.New(ValmeZo.Language.Literals.GithubAccount)
         InitializeComponent()
         OriginalToken = token
-        GitHubToken = CronoClone(token)
+        GitHubToken = token.CronoClone
         StartSize = New Size(MinWidth, MinHeight)
         MostrarBtnCancelar = True
         AcceptIconVisible = False
@@ -26,7 +26,7 @@ Public Class PanelGitHubToken : Inherits PanelBase
         ' non-empty one must have been checked with an Ok status.
         If GitHubToken.Token.IsNotNullOrEmpty Then
             If githubControl.TokenInfo Is Nothing OrElse githubControl.TokenInfo.Status <> ExecutionStatus.Ok Then
-                UserInteraction.Box(Language.Literals.InvalidToken)
+                UserInteraction.Box(ValmeZo.Language.Literals.InvalidToken)
                 Return False
             End If
         End If
@@ -41,7 +41,7 @@ Public Class PanelGitHubToken : Inherits PanelBase
     End Function
 
     Public Shared Function ShowGlobalConfig() As Boolean
-        Dim token As IGitHubToken = IfIsNull(Config.Common.GitHubToken, Function() New GitHubToken)
+        Dim token As IGitHubToken = Config.Common.GitHubToken.IfIsNull(Function() New GitHubToken)
         If Show(CType(token, GitHubToken)) Then
             ' An accepted empty token clears the setting instead of storing a blank one.
             Config.Common.GitHubToken = If(token.Token.IsNullOrEmpty, Nothing, token)

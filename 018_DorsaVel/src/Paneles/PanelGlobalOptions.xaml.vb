@@ -32,8 +32,8 @@ Partial Public Class PanelGlobalOptions : Inherits PanelBase : Implements IPanel
             ' Nothing when empty; otherwise count plus the singular or plural name, for example 3
             ' named directories.
             If NamedDirectories.IsNullOrEmpty Then Return Nothing
-            Dim name As String = Language.Literals.NamedDirectories
-            If NamedDirectories.Count = 1 Then name = Language.Literals.NamedDirectory
+            Dim name As String = ValmeZo.Language.Literals.NamedDirectories
+            If NamedDirectories.Count = 1 Then name = ValmeZo.Language.Literals.NamedDirectory
             Return $"{NamedDirectories.Count} {name.ToLower}"
         End Get
     End Property
@@ -42,8 +42,8 @@ Partial Public Class PanelGlobalOptions : Inherits PanelBase : Implements IPanel
         Get
             ' Nothing when empty; a single connection uses the singular name.
             If ComputerConnections.IsNullOrEmpty Then Return Nothing
-            Dim name As String = Language.Literals.ComputerConnections
-            If ComputerConnections.Count = 1 Then name = Language.Literals.ComputerConnection
+            Dim name As String = ValmeZo.Language.Literals.ComputerConnections
+            If ComputerConnections.Count = 1 Then name = ValmeZo.Language.Literals.ComputerConnection
             Return $"{ComputerConnections.Count} {name.ToLower}"
         End Get
     End Property
@@ -129,7 +129,7 @@ Partial Public Class PanelGlobalOptions : Inherits PanelBase : Implements IPanel
     Private _DefaultView As PanelGlobalOptionsViews
     Private ReadOnly Modules As IEnumerable(Of PanelModuleBase)
     Private Sub New(view As PanelGlobalOptionsViews)
-        MyBase.New(Language.Literals.GeneralOptions)
+        MyBase.New(ValmeZo.Language.Literals.GeneralOptions)
         ' The lists are cloned so edits reach Config.Common only when GuardarCambios runs.
         Servers = New ObservableCollection(Of DocumentServer)(EmptyIfNull(Config.Common.Servers).CronoClone)
         NetworkCredentials = EmptyIfNull(Config.Common.NetworkCredentials).CronoClone.ToList

@@ -14,9 +14,9 @@ Public Class PanelSelectDatabaseServer
 	Public Property SelectedServer As String
 
 	Private Sub New(server As String)
-		MyBase.New(Language.Literals.Server)
+		MyBase.New(ValmeZo.Language.Literals.Server)
 
-		UpdateText = Language.Literals.Update
+		UpdateText = ValmeZo.Language.Literals.Update
 		UpdateImage = Recursos.BitmapImage("/Resources/img/32x32/refresh.png")
 
 		SelectedServer = server
@@ -69,7 +69,7 @@ Public Class PanelSelectDatabaseServer
 	Public Async Sub UpdateServersList()
 		IsUpdatingServerList = True
 		UpdateImage = ImagenesAnimadas.LoadingAnimado
-		UpdateText = Language.Literals.UpdatingElipsis
+		UpdateText = ValmeZo.Language.Literals.UpdatingElipsis
 
 		Dim servers As IEnumerable(Of String) = Nothing
 
@@ -81,7 +81,7 @@ Public Class PanelSelectDatabaseServer
 		AvailableServers = servers
 		LastServerList = servers
 		UpdateImage = Recursos.BitmapImage("/Resources/img/32x32/refresh.png")
-		UpdateText = Language.Literals.Update
+		UpdateText = ValmeZo.Language.Literals.Update
 		IsUpdatingServerList = False
 
 		' These properties raise no change events of their own, so bindings see the new values

@@ -186,9 +186,9 @@ Public Class FileHashViewModel
 End Class
 
 Public Enum FileHashStatus
-    <Description(GetType(Language.Literals), NameOf(Language.Literals.Correct))> Valid
-    <Description(GetType(Language.Literals), NameOf(Language.Literals.TheFileDoesNotExists))> NotExists
-    <Description(GetType(Language.Literals), NameOf(Language.Literals.TheFileDoesNotHaveTheExpectedVersion))> BadVersion
-    <Description(GetType(Language.Literals), NameOf(Language.Literals.TheFileIsNotAsExpected))> BadHash
+    <Description(GetType(ValmeZo.Language.Literals), NameOf(ValmeZo.Language.Literals.Correct))> Valid
+    <Description(GetType(ValmeZo.Language.Literals), NameOf(ValmeZo.Language.Literals.TheFileDoesNotExists))> NotExists
+    <Description(GetType(ValmeZo.Language.Literals), NameOf(ValmeZo.Language.Literals.TheFileDoesNotHaveTheExpectedVersion))> BadVersion
+    <Description(GetType(ValmeZo.Language.Literals), NameOf(ValmeZo.Language.Literals.TheFileIsNotAsExpected))> BadHash
 End Enum
 End Namespace

@@ -240,7 +240,7 @@ Partial Public Class PanelSeleccionCatalogo
 
         ' Directories are rejected as well as an empty selection.
         If CatalogDefinitionSeleccionado Is Nothing OrElse CatalogDefinitionSeleccionado.IsDirectory Then
-            UserInteraction.Box(Language.Literals.SelectACatalogWithWhichToBuildYourReport)
+            UserInteraction.Box(ValmeZo.Language.Literals.SelectACatalogWithWhichToBuildYourReport)
             Return False
         End If
 
@@ -287,7 +287,7 @@ Partial Public Class PanelSeleccionCatalogo
             ' an error.
             If objetoACargar Is Nothing Then
 
-                UserInteraction.Box(Language.Literals.NoCatalogFoundOnTheSpecifiedRoute)
+                UserInteraction.Box(ValmeZo.Language.Literals.NoCatalogFoundOnTheSpecifiedRoute)
                 Return False
 
             Else
@@ -301,11 +301,11 @@ Partial Public Class PanelSeleccionCatalogo
                     Catalog.RemoveUnauthorizedBusinessItems()
 
                 ElseIf TypeOf objetoACargar Is ICube Then
-                    UserInteraction.Box(Language.Literals.ReportsFromCubesAreNotYetAvailable)
+                    UserInteraction.Box(ValmeZo.Language.Literals.ReportsFromCubesAreNotYetAvailable)
                     Return False
                 Else
 
-                    UserInteraction.Box(String.Format(Language.Literals.TheObjectTypeParameterBetweenQuotesNotValidSource, objetoACargar.GetType.FullName))
+                    UserInteraction.Box(String.Format(ValmeZo.Language.Literals.TheObjectTypeParameterBetweenQuotesNotValidSource, objetoACargar.GetType.FullName))
                     Return False
 
                 End If
@@ -315,7 +315,7 @@ Partial Public Class PanelSeleccionCatalogo
             Return True
 
         Catch ex As Exception
-            UserInteraction.Box(Language.Literals.ItWasNotPossibleToUseThisCatalog, ex)
+            UserInteraction.Box(ValmeZo.Language.Literals.ItWasNotPossibleToUseThisCatalog, ex)
             Return False
         End Try
 

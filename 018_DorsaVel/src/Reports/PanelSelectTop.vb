@@ -46,7 +46,7 @@ Public Class PanelSelectTop
                   ByVal availableColumns As IEnumerable(Of NameWithIcon),
                   ByVal dialect As SqlDialect)
 
-        MyBase.New(Language.Literals.ConfigureTop)
+        MyBase.New(ValmeZo.Language.Literals.ConfigureTop)
         Me.InitializeComponent()
         Me.EditedTopFilter = topFilter
         Me._AvailableColumns = availableColumns
@@ -73,7 +73,7 @@ Public Class PanelSelectTop
 
         ' Grouping columns without ordering columns is rejected.
         If Me.GroupBy.IsNullOrEmpty = False AndAlso Me.OrderBy.IsNullOrEmpty Then
-            UserInteraction.Box(Language.Literals.WhenGroupColumnsExistsNeedTospecifyOrderColumns)
+            UserInteraction.Box(ValmeZo.Language.Literals.WhenGroupColumnsExistsNeedTospecifyOrderColumns)
             Return False
         End If
 

@@ -27,7 +27,7 @@ Class PanelApiVariable
         _Catalog = cat
 
         ExpressionRenreVo = variable.Expression?.RenreVo
-        StartSize = New Windows.Size(400, 100)
+        StartSize = New System.Windows.Size(400, 100)
 
         EstablecerViewModel(variable, False)
     End Sub

@@ -67,9 +67,9 @@ Namespace RestApi
             ' Focus is queued at Render priority instead of set directly, so it runs after the
             ' current drop handling returns.
             Dispatcher.BeginInvoke(
-                Sub()
+                New Action(Sub()
                     txtFormula.Focus()
-                End Sub, Windows.Threading.DispatcherPriority.Render)
+                End Sub), System.Windows.Threading.DispatcherPriority.Render)
         End Sub
 
 #End Region

@@ -31,7 +31,7 @@ Friend Overrides Function CopiaDataSource() As IDataSource
 	Dim credential=Credentials.EmptyIfNull.FirstOrDefault(Function(c)c.Name.EsEquivalente(CredentialsName))
 	' Fails when no stored credential matches CredentialsName, so testing never runs without
 	' credentials.
-	If credential Is Nothing Then Throw New KeyNotFoundException(String.Format(Language.Literals.CredentialsNotFoundParameterBetweenQuotes,CredentialsName))
+	If credential Is Nothing Then Throw New KeyNotFoundException(String.Format(ValmeZo.Language.Literals.CredentialsNotFoundParameterBetweenQuotes,CredentialsName))
 	Dim ds=New DataSourceBigQuery With{.ProjectId=ProjectId,.Region=Region,.CredentialsName=CredentialsName}
 	If credential IsNot Nothing Then
 		ds.SetCredentials(credential)

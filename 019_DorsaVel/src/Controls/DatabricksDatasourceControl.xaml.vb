@@ -47,11 +47,11 @@ End Function
 Public Overrides Function CheckProperties() As Boolean
 	' Stops at the first invalid value, so only one message is shown.
 	If Not DatasourceDatabricks.IsValidHost(Host) Then
-		Box($"{Language.Literals.TheHostIsInvalid} {Language.Literals.EnterValidDatabricksHostnameSuchAsExamples}")
+		Box($"{ValmeZo.Language.Literals.TheHostIsInvalid} {ValmeZo.Language.Literals.EnterValidDatabricksHostnameSuchAsExamples}")
 		Return False
 	End If
 	If Not DatasourceDatabricks.IsValidStagingVolume(StagingVolume) Then
-		Box(Language.Literals.TheStagingVolumeIsInvalid)
+		Box(ValmeZo.Language.Literals.TheStagingVolumeIsInvalid)
 		Return False
 	End If
 	Return True

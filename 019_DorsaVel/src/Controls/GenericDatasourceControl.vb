@@ -62,7 +62,7 @@ Namespace Controls
             Get
                 ' TrimStart removes only leading lowercase "x" characters, so an architecture name
                 ' such as "x64" gives "64".
-                Return String.Format(Language.Literals.CurrentlyRunningAParameterBitArchitecture,
+                Return String.Format(ValmeZo.Language.Literals.CurrentlyRunningAParameterBitArchitecture,
                                      Device.RunningProcessorArchitecture.ToString.TrimStart("x"))
             End Get
         End Property

@@ -62,7 +62,7 @@ Namespace Controls
             If c Is Nothing Then
                 ' This exception leaves CopiaDataSource. Every caller must expect it whenever
                 ' CredentialsName matches nothing.
-                Throw New KeyNotFoundException(String.Format(Language.Literals.CredentialsNotFoundParameterBetweenQuotes, CredentialsName))
+                Throw New KeyNotFoundException(String.Format(ValmeZo.Language.Literals.CredentialsNotFoundParameterBetweenQuotes, CredentialsName))
             End If
 
             Dim d As New DataSourceRedshift With
@@ -92,7 +92,7 @@ Namespace Controls
             ' Only the IAM role is checked here. An invalid role shows a message and blocks the
             ' save by returning False.
             If Not DataSourceRedshift.IsValidIamRole(IamRole) Then
-                UserInteraction.Box(Language.Literals.TheIamRoleIsInvalid)
+                UserInteraction.Box(ValmeZo.Language.Literals.TheIamRoleIsInvalid)
                 Return False
             End If
 

@@ -31,16 +31,16 @@ Public Class MainWindowViewModel
   End Property
   Private _StatusBarText As String
 
-  Public Property StatusBarImage As Windows.Media.ImageSource
+  Public Property StatusBarImage As System.Windows.Media.ImageSource
     Get
       Return _StatusBarImage
     End Get
-    Set(value As Windows.Media.ImageSource)
+    Set(value As System.Windows.Media.ImageSource)
       _StatusBarImage = value
       RaisePropertyChanged(NameOf(StatusBarImage))
     End Set
   End Property
-  Private _StatusBarImage As Windows.Media.ImageSource
+  Private _StatusBarImage As System.Windows.Media.ImageSource
 
   Public Property IsUpdating As Boolean
     Get
@@ -308,7 +308,7 @@ Public Class MainWindowViewModel
       ' Nothing when there is no dedication commit, so the elapsed text stays blank.
       Dim ts As TimeSpan? = LastDedicationCommit?.Datetime.TimeSpanElapsed
       If ts IsNot Nothing Then
-        Return String.Format(Language.Literals.ParameterAgo, ts.Value.ToElpasedTimeString)
+        Return String.Format(ValmeZo.Language.Literals.ParameterAgo, ts.Value.ToElpasedTimeString)
       End If
       Return Nothing
     End Get
@@ -395,7 +395,7 @@ Public Class MainWindowViewModel
   Public ReadOnly Property ClearLabelFiltersCommand As Comando = New Comando(AddressOf ClearLabelFilters, Function() ExcludedLabels.IsNotNullOrEmpty OrElse SelectedLabel IsNot Nothing)
   Public ReadOnly Property ClearTaskDescriptionCommand As Comando = New Comando(Sub() TaskDescription = Nothing, Function() TaskDescription.IsNotNullOrEmpty)
   Public ReadOnly Property ImputeDedicationCommand As Comando = New Comando(AddressOf ImputeDedication, Function() TaskDescription.IsNotNullOrEmpty AndAlso SelectedImputationRepository IsNot Nothing)
-  Public ReadOnly Property OpenIssuesUrlCommand As Comando = New Comando(Sub(repo As CronodoroRepo) Start(repo.IssuesUrl))
+  Public ReadOnly Property OpenIssuesUrlCommand As Comando = New Comando(Sub(repo As CronodoroRepo) ValmeZo.ExtensionesDeFileInfo.Start(repo.IssuesUrl))
   Public ReadOnly Property OnCommitDoubleClickCommand As Comando = New Comando(AddressOf OnCommitDoubleClick)
   Public ReadOnly Property OnIssueDoubleClickCommand As Comando = New Comando(AddressOf OnIssueDoubleClick)
   Public ReadOnly Property OnRepositoryDoubleClickCommand As Comando = New Comando(AddressOf OnRepositoryDoubleClick)
@@ -417,7 +417,7 @@ Public Class MainWindowViewModel
   Private Sub ImputeDedication()
     Dim commitUrl As String = SelectedImputationRepository.CommitDedication(TaskDescription)
     If OpenImputationAfterCreate Then
-      Start(SelectedImputationRepository.GetCommitUrl(commitUrl))
+      ValmeZo.ExtensionesDeFileInfo.Start(SelectedImputationRepository.GetCommitUrl(commitUrl))
     End If
     ' Fetching first lets the new commit appear in the refreshed lists and in the last dedication
     ' commit.
@@ -444,7 +444,7 @@ Public Class MainWindowViewModel
     Dim repos As List(Of CronodoroRepo) = SelectedRepositories.ToList
     For i As Integer = 0 To repos.Count - 1
       Dim repo As CronodoroRepo = repos(i)
-      SetStatusbarText($"{i + 1}/{repos.Count} {Language.Literals.Updating} {repo.FullName}")
+      SetStatusbarText($"{i + 1}/{repos.Count} {ValmeZo.Language.Literals.Updating} {repo.FullName}")
       repo.Update(True)
     Next
   End Sub
@@ -494,7 +494,7 @@ Public Class MainWindowViewModel
         TaskDescription = $"{SelectedIssues.Single.Title} #{SelectedIssues.Single.IssueNumber}"
       Else
         Dim issueNumbers As IEnumerable(Of String) = SelectedIssues.Select(Function(issue) $"#{issue.IssueNumber}")
-        TaskDescription = $"{Language.Literals.Issues} {issueNumbers.JoinSpace}"
+        TaskDescription = $"{ValmeZo.Language.Literals.Issues} {issueNumbers.JoinSpace}"
       End If
     Else
       SelectedImputationRepository = Nothing
@@ -537,19 +537,19 @@ Public Class MainWindowViewModel
   End Sub
 
   Private Sub OnCommitDoubleClick(commit As CronodoroCommit)
-    Start(commit.Url)
+    ValmeZo.ExtensionesDeFileInfo.Start(commit.Url)
   End Sub
 
   Private Sub OnIssueDoubleClick(issue As IssueViewModel)
-    Start(issue.Url)
+    ValmeZo.ExtensionesDeFileInfo.Start(issue.Url)
   End Sub
 
   Private Sub OnRepositoryDoubleClick(repo As CronodoroRepo)
-    Start(repo.Url.ToUri)
+    ValmeZo.ExtensionesDeFileInfo.Start(repo.Url.ToUri)
   End Sub
 
   Private Sub OnLogDoubleClick(commit As CronodoroCommit)
-    Start(commit.Url)
+    ValmeZo.ExtensionesDeFileInfo.Start(commit.Url)
   End Sub
 
 End Class

@@ -122,6 +122,15 @@ Partial Public Class PanelDatabaseConfiguration
 
 #End Region
 
+    Private Sub New(db As CronodoroDb)
+        MyBase.New(ValmeZo.Language.Literals.Database)
+        InitializeComponent()
+        Me.Db = db
+        ExchangeListHelper = New ExchangeListsHelper(Of OctokitRepositoryViewModel)(Me, NotDownloadedList, DownloadedList)
+        EstablecerViewModel(db, False)
+        UpdateToken(Config.Common.GitHubToken)
+    End Sub
+
     Public ReadOnly Property ToDownloadCommand As New Comando(Sub() ExchangeListHelper.AddSelectedItemsToTarget())
     Public ReadOnly Property ToDeleteCommand As New Comando(Sub() ExchangeListHelper.RemoveSelectedItemsFromTarget())
 

@@ -11,7 +11,7 @@ Partial Public Class PanelExportTarget
         MyBase.New(Common.Language.Literals.BbddTarget)
         InitializeComponent()
         _Target = target
-        StartSize = New Windows.Size(MinWidth, MinHeight)
+        StartSize = New System.Windows.Size(MinWidth, MinHeight)
         MostrarBtnCancelar = True
         AcceptIconVisible = False
         DataContext = New Clon(Me)

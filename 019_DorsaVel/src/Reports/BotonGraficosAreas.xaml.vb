@@ -5,12 +5,12 @@ Namespace Reports
         Inherits BotonesPanelType
 
         ''' <summary>
-        ''' Checked only for FamilyPaneles_Areas. It is read during the base constructor, so avoid
+        ''' Checked only for Area. It is read during the base constructor, so avoid
         ''' instance state.
         ''' </summary>
         Protected Overrides ReadOnly Property SuperTypes As IEnumerable(Of Common.PanelSuperType)
             Get
-                Return {PanelSuperType.FamilyPaneles_Areas}
+                Return {PanelSuperType.Area}
             End Get
         End Property
 

@@ -5,12 +5,12 @@ Namespace Reports
         Inherits BotonesPanelType
 
         ''' <summary>
-        ''' Checked only for FamilyPaneles_Barras. It is read during the base constructor, so avoid
+        ''' Checked only for Bar. It is read during the base constructor, so avoid
         ''' instance state.
         ''' </summary>
         Protected Overrides ReadOnly Property SuperTypes As IEnumerable(Of Common.PanelSuperType)
             Get
-                Return {PanelSuperType.FamilyPaneles_Barras}
+                Return {PanelSuperType.Bar}
             End Get
         End Property
         Public Sub New()

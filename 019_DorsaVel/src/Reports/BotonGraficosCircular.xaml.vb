@@ -5,12 +5,12 @@ Namespace Reports
         Inherits BotonesPanelType
 
         ''' <summary>
-        ''' Checked only for FamilyPaneles_Circulares. It is read during the base constructor, so
+        ''' Checked only for Pie. It is read during the base constructor, so
         ''' avoid instance state.
         ''' </summary>
         Protected Overrides ReadOnly Property SuperTypes As IEnumerable(Of Common.PanelSuperType)
             Get
-                Return {PanelSuperType.FamilyPaneles_Circulares}
+                Return {PanelSuperType.Pie}
             End Get
         End Property
         Public Sub New()

@@ -5,12 +5,12 @@ Namespace Reports
         Inherits BotonesPanelType
 
         ''' <summary>
-        ''' Checked only for FamilyPaneles_Dispersion. It is read during the base constructor, so
+        ''' Checked only for PointsXY. It is read during the base constructor, so
         ''' avoid instance state.
         ''' </summary>
         Protected Overrides ReadOnly Property SuperTypes As IEnumerable(Of Common.PanelSuperType)
             Get
-                Return {PanelSuperType.FamilyPaneles_Dispersion}
+                Return {PanelSuperType.PointsXY}
             End Get
         End Property
 

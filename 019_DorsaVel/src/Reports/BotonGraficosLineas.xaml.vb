@@ -5,12 +5,12 @@ Namespace Reports
         Inherits BotonesPanelType
 
         ''' <summary>
-        ''' Checked only for FamilyPaneles_Lineas. It is read during the base constructor, so avoid
+        ''' Checked only for Line. It is read during the base constructor, so avoid
         ''' instance state in here.
         ''' </summary>
         Protected Overrides ReadOnly Property SuperTypes As IEnumerable(Of Common.PanelSuperType)
             Get
-                Return {PanelSuperType.FamilyPaneles_Lineas}
+                Return {PanelSuperType.Line}
             End Get
         End Property
         Public Sub New()

@@ -4,12 +4,12 @@ Namespace Reports
     Partial Public Class BotonTablas
         Inherits BotonesPanelType
         ''' <summary>
-        ''' Checked only for FamilyPaneles_Tablas. It is read during the base constructor, so avoid
+        ''' Checked only for Table. It is read during the base constructor, so avoid
         ''' instance state.
         ''' </summary>
         Protected Overrides ReadOnly Property SuperTypes As IEnumerable(Of Common.PanelSuperType)
             Get
-                Return {PanelSuperType.FamilyPaneles_Tablas}
+                Return {PanelSuperType.Table}
             End Get
         End Property
         Public Sub New()

@@ -1,0 +1,214 @@
+Imports System.IO
+Imports System.Net.Http
+Imports LocalServices
+Imports ValmeZo
+Imports Sydadex.Sql
+
+''' <summary>
+''' ValmeZo's jobs that talk to outside servers, run against the local replacements of stubs/LocalServices,
+''' reached through the address settings. The servers start once per run, before the settings are first
+''' read (Uris keeps them for the process: the tests that use those check they point at this machine).
+''' </summary>
+Public Class ServicesTests
+
+    Private Shared ReadOnly Server As HttpServer = StartWeb()
+    Private Shared ReadOnly Smtp As New SmtpServer
+
+    Shared Sub New()
+        Smtp.Start()
+    End Sub
+
+    Private Shared Function StartWeb() As HttpServer
+        Dim s As New HttpServer
+        s.Start()
+        Dim base = s.BaseUri.ToString
+        For Each setting In {("GITHUB_API_URL", base), ("GITHUB_OAUTH_URL", base & "login/oauth/"),
+                             ("OPENAI_API_URL", base & "openai/v1"), ("ANTHROPIC_API_URL", base & "anthropic/v1"),
+                             ("AI_INSTRUCTIONS_URL", base & "files/instructions.md"), ("TYPEFORM_API_URL", base & "typeform/"),
+                             ("NORTEREN_API_URL", base & "norteren/"), ("NORTEREN_STORAGE_URL", base & "norteren-storage/"),
+                             ("COGNITO_IDP_URL", base & "cognito/idp"), ("COGNITO_AUTH_URL", base & "cognito/auth/")}
+            Environment.SetEnvironmentVariable(setting.Item1, setting.Item2)
+        Next
+        Return s
+    End Function
+
+    Private Shared Function LastRequest(pathStart As String) As LocalRequest
+        Return Server.Requests.Last(Function(r) r.FullPath.StartsWith(pathStart))
+    End Function
+
+#Region "Mail"
+    <Fact>
+    Public Sub MailAccountTest_SendsTheTestMessageToTheAccountUser()
+        Dim account As New MailConfiguration With {.Host = "127.0.0.1", .Port = Smtp.Port, .Username = "ops@example.test", .Password = "secret"}
+
+        Dim result = account.TestSmtpAccount()
+
+        Assert.Equal(Language.Literals.AllAccountDataCorrectlyEvaluated, result.Message)
+        Dim sent = Smtp.Messages.Last(Function(m) m.AuthenticatedUser = "ops@example.test")
+        Assert.Equal("Test email", sent.Subject)
+        Assert.Equal({"ops@example.test"}, sent.To)
+        Assert.Equal("Test email body", sent.Body.Trim)
+    End Sub
+
+    <Fact>
+    Public Sub DistributionListMail_ArrivesWithItsAttachment()
+        ' Under tests the action builds its mails but does not send them (CurrentDomain.IsTesting): the mail it
+        ' builds goes through the account's client, as the action sends it.
+        Dim report = Path.Combine(Directory.CreateTempSubdirectory("mail-").FullName, "report.csv")
+        File.WriteAllText(report, "a;b" & vbCrLf & "1;2")
+        Dim action As New SendMailDistributionListAction With {
+            .From = "etl@example.test".ToExpression(Of String), .Subject = "Informe".ToExpression(Of String),
+            .[To] = "ana@example.test".ToExpression(Of String), .Body = "Adjunto el informe".ToExpression(Of String),
+            .Attachment = report.ToExpression(Of String)}
+        Dim row = New DataTable().Rows.Add()
+        Dim account As New MailConfiguration With {.Host = "127.0.0.1", .Port = Smtp.Port}
+
+        account.SmtpClient.Send(action.CreateMail(row, New EngineContext))
+
+        Dim sent = Smtp.Messages.Last(Function(m) m.Subject = "Informe")
+        Assert.Equal({"ana@example.test"}, sent.Recipients)
+        Assert.Equal("etl@example.test", sent.From)
+        Assert.Equal("Adjunto el informe", sent.Body.Trim)
+        Dim attachment = sent.Attachments.Single
+        Assert.Equal("report.csv", attachment.Key)
+        Assert.Equal("a;b" & vbCrLf & "1;2", Text.Encoding.UTF8.GetString(attachment.Value))
+    End Sub
+#End Region
+
+#Region "AI assistant"
+    <Theory>
+    <InlineData(AiProvider.OpenAI, "gpt-4.1", "openai/v1/responses")>
+    <InlineData(AiProvider.Anthropic, "claude-sonnet-4-6", "anthropic/v1/messages")>
+    Public Sub ChatAssistant_SendsTheThreadAndKeepsTheReply(provider As AiProvider, model As String, route As String)
+        Dim assistant As New ChatAssistant With {.Provider = provider, .ApiKey = "key-" & model}
+        Dim thread = assistant.CreateThread()
+
+        assistant.SendUserMessage(thread, "¿cuántas ventas?").GetAwaiter.GetResult()
+
+        Dim request = LastRequest(route)
+        Dim body = request.Json
+        Assert.Equal(model, CStr(body("model")))
+        If provider = AiProvider.OpenAI Then
+            Assert.Equal("Bearer key-" & model, request.Headers("Authorization"))
+            Assert.Equal("user", CStr(body("input")(0)("role")))
+        Else
+            Assert.Equal("key-" & model, request.Headers("x-api-key"))
+            Assert.Equal(4096, CInt(body("max_tokens")))
+        End If
+        Assert.Equal(2, thread.History.Count)
+        Assert.Equal(ChatAuthor.Assistant, thread.History.Last.Author)
+        Assert.Equal("¿cuántas ventas?", thread.History.Last.RawText)
+    End Sub
+
+    <Fact>
+    Public Sub AssistantThread_RunsAndReadsTheAssistantAnswer()
+        Assert.Equal("127.0.0.1", Uris.OpenAIUri.Host)
+        Dim assistant As New AIAssistant
+        Dim thread = assistant.CreateThread().GetAwaiter.GetResult()
+
+        Dim run = assistant.GetResponse(New PromptRequest With {.ThreadId = thread.Id, .Prompt = "hola", .ProcessResponse = False}).GetAwaiter.GetResult()
+
+        Assert.Equal("completed", run.Status)
+        Assert.Equal("hola", run.RawMessage)
+        Assert.Equal("assistants=v2", LastRequest("openai/v1/threads").Headers("openai-beta"))
+    End Sub
+#End Region
+
+#Region "GitHub, Typeform, cloud service, sign-in"
+    <Fact>
+    Public Sub Gist_ReadsTheGistByItsCode()
+        Assert.Equal("127.0.0.1", Uris.GistApi.Host)
+        Using http As New HttpClient
+            http.DefaultRequestHeaders.Authorization = New Headers.AuthenticationHeaderValue("Bearer", "t")
+            Dim created = http.PostAsync(New Uri(Server.BaseUri, "gists"), New StringContent(
+                "{""description"":""job log"",""public"":false,""files"":{""log.txt"":{""content"":""ok""}}}")).GetAwaiter.GetResult
+            Dim id = Text.Json.JsonDocument.Parse(created.Content.ReadAsStringAsync.GetAwaiter.GetResult).RootElement.GetProperty("id").GetString
+
+            Dim gist As New Gist(id)
+
+            Assert.Equal(id, gist.Id)
+            Assert.Equal("job log", gist.Description)
+            Assert.Equal("log.txt", gist.Files.Single.Filename)
+            Assert.Same(gist.Files.Single, gist.GetFile("log.txt"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub GithubDesktopLogin_GetsTheTokenForTheCodeOfTheCallback()
+        Assert.Equal("127.0.0.1", GithubOAuthClient.GithubLoginOAuthUri.Host)
+        Dim client As New GithubOAuthClient("client-1", "secret-1")
+        Dim login = DesktopOAuthFlow.Authenticate(client)
+
+        ' The test is the browser: the sign-in page sends it back to the local callback with a code.
+        Using browser As New HttpClient
+            browser.GetAsync(client.LoginUri).GetAwaiter.GetResult()
+        End Using
+        Dim token = login.GetAwaiter.GetResult()
+
+        Assert.Contains(token, Server.GitHub.Tokens)
+        Dim exchange = LastRequest("login/oauth/access_token").Form
+        Assert.Equal("client-1", exchange("client_id"))
+        Assert.Equal("secret-1", exchange("client_secret"))
+    End Sub
+
+    <Fact>
+    Public Sub BulkTypeForm_ReadsWorkspacesFormsFieldsAndResponses()
+        Server.Typeform.AddAccount("tf-token", "ana", "ana@example.test")
+        Dim workspace = Server.Typeform.AddWorkspace("Encuestas")
+        Dim form = Server.Typeform.AddForm(workspace, "Satisfacción", "Nombre", "Opinión")
+        Server.Typeform.AddResponse(form, New Dictionary(Of String, String) From {{"Nombre", "Luis"}, {"Opinión", "Bien"}})
+
+        Dim ds = New BulkTypeFormAction With {.Token = "tf-token"}.FullDataset()
+
+        Assert.Equal("typeform", ds.DataSetName)
+        Assert.Equal(1, ds.Tables("Workspaces").Rows.Count)
+        Assert.Equal(1, ds.Tables("Forms").Rows.Count)
+        Assert.Equal(2, ds.Tables("Fields").Rows.Count)
+        Assert.Equal(4, ds.Tables.Count)
+        Assert.Equal(1, ds.Tables(3).Rows.Count)
+        Assert.False(New Typeform("another-token").IsValidToken)
+    End Sub
+
+    <Fact>
+    Public Sub NorterenProjectToken_IsValidOnlyWhenTheServiceKnowsIt()
+        Assert.Equal("127.0.0.1", Uris.ApiNorterenUri.Host)
+        Server.Documents("norteren").Put("project/validate-token/tok-1", "{""Name"":""Ventas""}")
+
+        Dim known = NorterenClient.ValidateProjectToken("tok-1")
+        Dim unknown = NorterenClient.ValidateProjectToken("tok-2")
+
+        Assert.Equal(Sydadex.Sql.MessageStyle.Success, known.Style)
+        Assert.Contains("Ventas", known.Message)
+        Assert.IsType(Of InvalidNorterenTokenException)(unknown.Exception)
+    End Sub
+
+    <Fact>
+    Public Sub NorterenStorage_PutsTheJsonWithTheWorkerKey()
+        Assert.Equal("127.0.0.1", Uris.NorterenStorageWorker.Host)
+        NorterenStorage.Save("projects/p1/home.json", "{""a"":1}")
+
+        Assert.Equal("{""a"":1}", Server.Documents("norteren-storage").Get("projects/p1/home.json"))
+        Assert.StartsWith("Bearer ", LastRequest("norteren-storage/").Headers("Authorization"))
+    End Sub
+
+    <Fact>
+    Public Sub CognitoLogin_GivesATokenThePoolValidatesAndRefreshes()
+        Dim pool As New CognitoUserPool("norteren", "eu-west-1_TEST")
+        Dim client As New DesktopCognitoApplicationClient(pool) With {.ClientId = "desk", .LoginCallback = New Uri("http://localhost:34020/")}
+        Dim code As String
+        Using browser As New HttpClient(New HttpClientHandler With {.AllowAutoRedirect = False})
+            Dim answer = browser.GetAsync(client.LoginUri).GetAwaiter.GetResult()
+            code = System.Web.HttpUtility.ParseQueryString(answer.Headers.Location.Query)("code")
+        End Using
+
+        Dim token = client.GetTokenFromCodeAsync(code).GetAwaiter.GetResult()
+        Dim refreshed = client.Refresh(token.RefreshToken)
+
+        Assert.True(pool.IsValid(token.AccessToken))
+        Assert.Equal(Server.Cognito.Email, pool.GetMail(token.AccessToken))
+        Assert.True(client.IsValid(refreshed))
+        Assert.False(pool.IsValid(token.AccessToken & "x"))
+    End Sub
+#End Region
+
+End Class
