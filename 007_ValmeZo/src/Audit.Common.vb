@@ -102,7 +102,7 @@ Public MustInherit Class Audit
 
         Session = New AuditSession With
         {
-            .SessionGuid = Maths.CreateGuid(12).Guid(),
+            .SessionGuid = Maths.CreateGuid(12),
             .CreationDate = Date.Now,
             .DeviceGuid = Device.DeviceGuid,
             .UserName = CurrentDomain.WindowsUserName,

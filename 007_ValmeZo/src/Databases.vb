@@ -165,7 +165,7 @@ Public MustInherit Class InformationSchemaCronoView
        Public MustOverride ReadOnly Property DefaultColumns As System.Collections.Generic.Dictionary(Of String, String)
        Protected Sub New()
        End Sub
-       Public ReadOnly Property ColumnNames As IEnumerable(Of String)
+       Public ReadOnly Property ColumnNames As IEnumerable(Of String) Implements ICronoView.ColumnNames
            Get
                Return DefaultColumns.Keys
            End Get

@@ -1,5 +1,6 @@
 Imports System.IO
 Imports ValmeZo.Language
+Imports ValmeZo.Language.Literals
 Imports Sydadex.Sql
 
 Public Class DeployContext

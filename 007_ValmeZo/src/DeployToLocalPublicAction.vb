@@ -22,7 +22,7 @@ Public Class DeployToLocalPublicAction : Inherits DeployAction
 
         ' These checks run before anything is written. A missing release item or update location
         ' leaves the public directory untouched.
-        If CronoDirectories.SquirrelBaks Is Nothing Then Throw New NotExpectedException()
+        If SydadexDirectories.SquirrelBaks Is Nothing Then Throw New NotExpectedException()
         Dim releaseItem As ReleaseItem = Audit.GetLastReleaseItemFromDatabase(ReleaseName)
         If releaseItem Is Nothing Then Throw New NullReferenceException("releaseItem")
         If releaseItem.UpdateLocation Is Nothing Then Throw New NullReferenceException("UpdateLocation")

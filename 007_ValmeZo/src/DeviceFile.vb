@@ -18,7 +18,7 @@ Public Class DeviceFile
     Public Property Guid As String
 
     Public Sub New()
-        Guid = Maths.CreateGuid(12).Guid
+        Guid = Maths.CreateGuid(12)
     End Sub
 
     Public Sub Save()

@@ -257,11 +257,11 @@ Public MustInherit Class EngineAction : Implements IShortDescription, IWithSourc
     End Function
     Private Function LogContent(engine As EngineContext, includeConsoleOutput As Boolean) As String
         Dim sb As New Text.StringBuilder
-        sb.AppendLineUnderlined(Language.SummaryColon)
+        sb.AppendLineUnderlined(Language.Literals.SummaryColon)
         sb.Append(ActionDescription)
         sb.AppendLine()
         If includeConsoleOutput Then
-            sb.AppendLineUnderlined(Language.ConsoleOutputColon)
+            sb.AppendLineUnderlined(Language.Literals.ConsoleOutputColon)
             For Each msg In AllLogMessages
                 For Each line In msg.Text.Lines
                     ' Under testing, "**" replaces the timestamp so output is repeatable.
@@ -272,7 +272,7 @@ Public MustInherit Class EngineAction : Implements IShortDescription, IWithSourc
         End If
         If Exception IsNot Nothing Then
             sb.AppendLine()
-            sb.AppendLineUnderlined(Language.ErrorColon)
+            sb.AppendLineUnderlined(Language.Literals.ErrorColon)
             sb.AppendLine(Exception.FullStackTrace)
         End If
 

@@ -19,7 +19,7 @@ Partial Public Class EngineContext
 
     Public Property EtlOptions As IEtlOptions Implements ISharedContext.EtlOptions
 
-    Public Property ParseOptions As New ParseOptions Implements ISharedContext.ParseOptions
+    Public Property ParseOptions As New ParseOptions
 
     'se utiliza para saber si el usuario decidió importar todo a singular o 
     'dejar las hojas de excel y las tablas con su nombre original
@@ -235,7 +235,7 @@ Partial Public Class EngineContext
             Return ExpressionStack.Dictionary
         End Get
     End Property
-    Public Property PendingBulks As List(Of PendingBulk)
+    Public Property PendingBulks As List(Of PendingBulk) Implements ISharedContext.PendingBulks
     Public Property VirtualStatements As List(Of IVirtualStatement) Implements ISharedContext.VirtualStatements
     Function Clone() As EngineContext
         ' Unlike the copying constructor, this leaves out the expression stack, ProjectConfig and

@@ -1,6 +1,7 @@
 Imports Sydadex.Sql
 Imports ValmeZo.Net
 Imports ValmeZo.Language
+Imports ValmeZo.Language.Literals
 Imports System.Net.Http
 ''' <summary>
 ''' Base for one run of RenreVo text. It tracks timings, status and the generated requests, and
@@ -35,14 +36,14 @@ Public MustInherit Class ExecutionAction
         Me._Sentences = sentences
     End Sub
     Shared Event IsBusyChanged(isBusy As Boolean)
-    Private _Name As String = Language.SqlSentence
+    Private _Name As String = Language.Literals.SqlSentence
     Public Property Name As String
         Get
             Return Me._Name
         End Get
         Set(value As String)
             ' Nothing is ignored, so Name keeps its last value or the default
-            ' Language.SqlSentence.
+            ' Language.Literals.SqlSentence.
             If value IsNot Nothing Then
                 Me._Name = value
             End If

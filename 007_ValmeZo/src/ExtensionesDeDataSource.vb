@@ -168,7 +168,7 @@ Public Module ExtensionesDeDataSource
       ' Matching uses String.Equals, which is ordinal and case-sensitive, and the first match
       ' wins. A found entry that is itself a DatasourceNamed is returned as is.
       Dim found As IDataSource = EmptyIfNull(connections).FirstOrDefault(Function(ds1 As IDataSource) ds1.Name.Equals(name))
-      If found Is Nothing Then Throw New CronoException(String.Format(DataBaseConnectionNotExistsParameter, name))
+      If found Is Nothing Then Throw New CronoException(String.Format(Language.Literals.DataBaseConnectionNotExistsParameter, name))
       Return found
     Else
       Return dataSource
@@ -296,7 +296,7 @@ Public Module ExtensionesDeDataSource
   <Extension()>
   Public Function ExecuteScalar(Of T)(ds As IDataSource, renreVo As String) As T
     Dim stm As IQueryStatement = renreVo.ToQueryStatement
-    stm.Description = ScalarQuery
+    stm.Description = Language.Literals.ScalarQuery
     Dim result As Object = (ds.ExecuteQuery(stm)).FirstCellOrDefault
     ' The typed Nothing only selects the CreateFrom overload. An empty result reaches CreateFrom
     ' as whatever FirstCellOrDefault returns.
@@ -437,7 +437,7 @@ Public Module ExtensionesDeDataSource
     ' For a Nothing source, the first TestConnection already returns a failure result, and the
     ' last condition keeps the loop from running.
     While Not connectionRes.Style = MessageStyle.Correcto And errorCounter < retries And origen IsNot Nothing
-      logger.WriteLine(String.Format(ItHasNotBeenPossibleEstablishConnectionItWillBeTriedAgainInParameterS, delayInSeconds))
+      logger.WriteLine(String.Format(Language.Literals.ItHasNotBeenPossibleEstablishConnectionItWillBeTriedAgainInParameterS, delayInSeconds))
       Thread.Sleep(delayInSeconds * 1000)
       connectionRes = origen.TestConnection
       logger.WriteLine(connectionRes.Message)
@@ -449,10 +449,10 @@ Public Module ExtensionesDeDataSource
   ''' <param name="ds">conexión que se va a comprobar.</param>
   <Extension()>
   Public Sub CheckConnection(ds As IDataSource)
-    ' A Nothing source throws NullReferenceException with ConnectionNotSpecified as its message. A
+    ' A Nothing source throws NullReferenceException with Language.Literals.ConnectionNotSpecified as its message. A
     ' failed result that carries no exception ends in NotImplementedException.
     Dim result As ExecutionResult = If(ds Is Nothing, Nothing, ds.TestConnection())
-    If ds Is Nothing Then Throw New NullReferenceException(ConnectionNotSpecified)
+    If ds Is Nothing Then Throw New NullReferenceException(Language.Literals.ConnectionNotSpecified)
     If Not result.IsCorrect() Then
       If result.Exception IsNot Nothing Then
         Throw result.Exception
@@ -472,7 +472,7 @@ Public Module ExtensionesDeDataSource
   ''' <param name="ds">conexión que se va a comprobar.</param>
   <Extension()>
   Public Function TestConnection(ds As IDataSource) As ExecutionResult
-    If ds Is Nothing Then Return New ExecutionResult(TestConnectionUnassignedDataSourceMessage, MessageStyle.Failure)
+    If ds Is Nothing Then Return New ExecutionResult(Language.Literals.TestConnectionUnassignedDataSourceMessage, MessageStyle.Failure)
 
     If (TypeOf ds Is DatasourceNamed) Then
       ' A name not found in Config.Common.Connections throws CronoException out of
@@ -488,7 +488,7 @@ Public Module ExtensionesDeDataSource
         Using con As System.Data.Common.DbConnection = ds.CreateDbConnection
           ' No hace falta más
         End Using
-        Return New ExecutionResult(CronoServerConnectionHasBeenEstablished, MessageStyle.Correcto)
+        Return New ExecutionResult(Language.Literals.CronoServerConnectionHasBeenEstablished, MessageStyle.Correcto)
       Catch ex As Exception
         Return New ExecutionResult(ex)
       End Try
@@ -498,7 +498,7 @@ Public Module ExtensionesDeDataSource
       ' Any other source runs a trivial query through the full query path, so translation and
       ' execution errors also count as a connection failure.
       ds.ExecuteQuery("SELECT 1;")
-      Return New ExecutionResult(CronoServerConnectionHasBeenEstablished, MessageStyle.Correcto)
+      Return New ExecutionResult(Language.Literals.CronoServerConnectionHasBeenEstablished, MessageStyle.Correcto)
     Catch ex As Exception
       Return New ExecutionResult(ex)
     End Try
@@ -540,7 +540,7 @@ Public Module ExtensionesDeDataSource
     Dim sql As String = $"CREATE DATABASE {newDatabaseName.EncorchetaSiToca}"
     ds.CloneWithoutDefaultDatabase.ExecuteNonQuery(sql, engine)
     ' The confirmation message is written only when an engine is supplied.
-    If engine IsNot Nothing Then engine.WriteText(String.Format(DatabaseParameterCreated, newDatabaseName.Encorcheta))
+    If engine IsNot Nothing Then engine.WriteText(String.Format(Language.Literals.DatabaseParameterCreated, newDatabaseName.Encorcheta))
   End Sub
 
   <Extension()>
@@ -736,7 +736,7 @@ Public Module ExtensionesDeDataSource
   ''' <param name="ds">Conexión</param>
   <Extension()>
   Public Function CreateDataProvider(ds As IDataSource, Optional engine As EngineContext = Nothing) As DataProvider
-    NotExpectedException.AssertIsNotNull(ds, ConnectionNotSpecified)
+    NotExpectedException.AssertIsNotNull(ds, Language.Literals.ConnectionNotSpecified)
     Dim actual As IDataSource = ds.ActualDatasource(engine)
     Return DataProvider.Create(actual)
   End Function
@@ -765,7 +765,7 @@ Public Module ExtensionesDeDataSource
     Dim sqlSelect As String = ds.SelectSql(item, filter)
     If sqlSelect Is Nothing Then Return result
 
-    Dim description As String = String.Format(ReadMetadataColonParameter, item.ToString)
+    Dim description As String = String.Format(Language.Literals.ReadMetadataColonParameter, item.ToString)
     Try
       Dim query As IQueryStatement = sqlSelect.ToQueryStatement(description)
       Dim table As DataTable = ds.ExecuteQuery(query)
@@ -773,7 +773,7 @@ Public Module ExtensionesDeDataSource
     Catch ex As Exception
       ' Every failure is rethrown as CronoException with the original exception as its inner
       ' exception.
-      Throw New CronoException(AProblemOccurredWhileQueryingTheDatabaseStructure, ex, True)
+      Throw New CronoException(Language.Literals.AProblemOccurredWhileQueryingTheDatabaseStructure, ex, True)
     End Try
     Return result
   End Function

@@ -5,6 +5,7 @@ Public Module ExtensionesDeDate
     ''' Hyphens stand in for the colons of the time part, so the result is usable as a file name,
     ''' e.g. 14:07:09 becomes 14-07-09.
     ''' </summary>
+    <Extension>
     Public Function ToValidFilename([date] As Date) As String
         Return [date].ToString("yyyy-MM-ddTHH-mm-ss")
     End Function
@@ -231,7 +232,7 @@ Public Module ExtensionesDeDate
         Dim iso = thursdayOfWeek.Year
         ' The number of Thursdays from 1 January of that year up to this week's Thursday is the
         ' week number. A Thursday on 1 January is week 1.
-        Return ExtensionesDeDouble.Range(370, 0).Select(Function(n) New With {n, .day = New Date(iso, 1, 1).AddDays(n)}) _
+        Return Range(370, 0).Select(Function(n) New With {n, .day = New Date(iso, 1, 1).AddDays(n)}) _
             .Where(Function(a) a.day <= thursdayOfWeek And a.day.DayOfWeek = DayOfWeek.Thursday).Count
     End Function
 

@@ -117,7 +117,7 @@ Public Module ExtensionesDeException
         If ex Is Nothing Then Return
 
         ' The current time in the file name gives each logged exception its own file.
-        Dim fileFullName = CronoDirectories.ExceptionsDirectory.Combine($"exception {Date.Now.ToValidFilename}.txt")
+        Dim fileFullName = SydadexDirectories.ExceptionsDirectory.Combine($"exception {Date.Now.ToValidFilename}.txt")
         Dim log As New LogYamlFile(ex.FullMessage)
         log.AddDeviceInformation()
         log.AddYamlValue("LogFile", fileFullName.FullName)

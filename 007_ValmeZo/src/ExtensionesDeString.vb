@@ -2326,7 +2326,7 @@ Public Module ExtensionesDeString
   End Function
 
   <Runtime.CompilerServices.Extension>
-  Public Function Tabulado(cadena As String, tabulacion As String) As String
+  Public Function Tabulado(cadena As String, Optional tabulacion As String = vbTab) As String
     Return _
       String.Join(vbCrLf, cadena.TrimmedEndLines.Select(Function(line) $"{tabulacion}{line}"))
   End Function

@@ -223,7 +223,7 @@ Public Module ExtensionesDeXDocument
 	<Extension()> _
 	Public Function AddScript(ByVal element As XElement, ByVal code As String) As XScript
 		' Null or empty code adds nothing and returns Nothing.
-		If IsNullOrEmpty(code) Then Return Nothing
+		If String.IsNullOrEmpty(code) Then Return Nothing
 		Dim script As New XScript(code.TrimAllWhitespace.AddInitialAndFinalCrLf)
 		element.Add(script)
 		Return script
@@ -249,7 +249,7 @@ Public Module ExtensionesDeXDocument
 	<Extension()> _
 	Public Function AddElement(ByVal element As XElement, ByVal name As String) As XElement
 		Dim parent As XElement = element
-		If Not IsNullOrEmpty(name) Then
+		If Not String.IsNullOrEmpty(name) Then
 			Dim ns = element.Name.Namespace
 			' Each space-separated level becomes a child nested in the previous one, in the
 			' parent's namespace. "div.a span" builds a div with class "a" containing a span
@@ -289,7 +289,7 @@ Public Module ExtensionesDeXDocument
 	Public Function AttributeName(ByVal name As [Enum]) As String
 		' The enum's Description text is used when present, otherwise the member name.
 		Dim res As String = name.DescriptionAttribute
-		If IsNullOrEmpty(res) Then
+		If String.IsNullOrEmpty(res) Then
 			res = name.ToString
 		End If
 		Return res
@@ -403,7 +403,7 @@ Public Module ExtensionesDeXDocument
 
 	<Extension()> _
 	Public Function AddId(ByVal element As XElement, ByVal id As String) As XElement
-		If Not IsNullOrEmpty(id) And element IsNot Nothing Then
+		If Not String.IsNullOrEmpty(id) And element IsNot Nothing Then
 			element.AddAttribute("id", id)
 		End If
 		Return element
@@ -411,7 +411,7 @@ Public Module ExtensionesDeXDocument
 
 	<Extension()> _
 	Public Function AddClass(ByVal element As XElement, ByVal value As String) As XElement
-		If Not IsNullOrEmpty(value) And element IsNot Nothing Then
+		If Not String.IsNullOrEmpty(value) And element IsNot Nothing Then
 			Dim attribute As XAttribute = element.Attribute("class")
 			If attribute Is Nothing Then
 				element.AddAttribute("class", value)
@@ -441,7 +441,7 @@ Public Module ExtensionesDeXDocument
 			' and earlier ones are skipped, then reverses back to the original order. Example:
 			' existing "color:red;width:1px" plus "color:blue" gives "width:1px;color:blue;".
 			For Each rule In stylesLines.Reverse
-				If IsNullOrEmpty(rule) Then Continue For
+				If String.IsNullOrEmpty(rule) Then Continue For
 
 				' Property names are compared exactly as written, so "color" and " color"
 				' count as different properties.
@@ -583,7 +583,7 @@ Public Module ExtensionesDeXDocument
 		Dim current As XElement = element.Get(currentLevel)
 		' An empty path ends the walk and returns the current element. A segment that matches
 		' nothing throws instead of returning null.
-		If IsNullOrEmpty(currentLevel) Then
+		If String.IsNullOrEmpty(currentLevel) Then
 			Return element
 		ElseIf current IsNot Nothing Then
 			Return current.Get(subPath)

@@ -104,7 +104,7 @@ Public Class LogYamlFile
         ' Saved before the commit so the audit commit sees the written file.
         Me.Save(file)
 
-        CronoAudit.TryCommitCronoAudit(file)
+        SydadexAudit.TryCommitSydadexAudit(file)
 
     End Sub
 

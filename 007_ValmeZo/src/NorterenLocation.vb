@@ -1,5 +1,6 @@
 Imports Sydadex.Sql
 Imports ValmeZo.Language
+Imports ValmeZo.Language.Literals
 
 ''' <summary>
 ''' Base for Norteren locations. An address splits into Owner, Project and Path, and FullPath

@@ -139,7 +139,7 @@ Public MustInherit Class SydadexDirectories
 
             ' Only CLI tools declare a release name, so other apps fail here.
             If toolReleaseName Is Nothing Then
-                Throw New NotExpectedException(TheApplicationDoesNotDeclareItsReleaseNameColonItIsNotACliApplication)
+                Throw New NotExpectedException(Language.Literals.TheApplicationDoesNotDeclareItsReleaseNameColonItIsNotACliApplication)
             End If
 
             ' E.g. release name "sync" gives "<configuration>/sync-cli".

@@ -1,6 +1,6 @@
 Imports System.Windows
 Imports ValmeZo
-Imports ValmeZo.Language
+Imports ValmeZo.Language.Literals
 Imports Sydadex.Sql
 Imports DorsaVel
 Imports DorsaVel.Paneles

@@ -1,4 +1,4 @@
-Imports System.Globalization
+﻿Imports System.Globalization
 Public Class Column
     Inherits ScriptNode
     Implements ICronoColumn, IColumn
@@ -32,7 +32,7 @@ Public Class Column
     Friend ReadOnly Property ISAutoincrement As Boolean
         Get
             ' False when there is no definition or no data type.
-            Return Me.ColumnDefinition?.DataType?.IsAutoincrement = True
+            Return If(Me.ColumnDefinition?.DataType?.IsAutoincrement, False)
         End Get
     End Property
 
@@ -40,7 +40,7 @@ Public Class Column
         Get
             ' True only when a NOT NULL constraint exists and reports false. With no
             ' definition or no constraint, the result is False.
-            Return Me.ColumnDefinition?.NullNotNullConstraint?.IsNotNull = False
+            Return If(Me.ColumnDefinition?.NullNotNullConstraint?.IsNotNull = False, False)
         End Get
     End Property
 
@@ -481,7 +481,14 @@ Public Class Column
             End If
 
         Else
-            sql = Me.Expression.SQL(dialect)
+            ' A measure answered by one atomic query is read from it by its alias, as the dimensions are; a
+            ' column whose indicators are spread over several atomic queries keeps its own expression.
+            Dim propias = l.Where(Function(e) e.ColumnasIndicador.Contains(Me)).ToList
+            If propias.Count = 1 Then
+                sql = $"{propias.Single.Name}.{aliasEscape}"
+            Else
+                sql = Me.Expression.SQL(dialect)
+            End If
         End If
         Return sql
 

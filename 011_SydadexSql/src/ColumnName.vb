@@ -2,7 +2,7 @@
 
 Class ColumnName
     Inherits ParameterNode
-    Friend TieneMarcaBK As Boolean
+    ' TieneMarcaBK: IdentifierValue's (its constructor reads the "#" mark); a field of the same name here hid it (always False).
     ''' <summary>
     ''' The remote table the column is read from, set when the query has remote joins.
     ''' </summary>
@@ -85,7 +85,8 @@ Class ColumnName
         If Me.TieneMarcaBK AndAlso config.OutputType = CodeType.RenreVo Then Return "#" & FullName
         ' The dialect's BK keyword goes before the name, separated by a space.
         If Me.TieneMarcaBK AndAlso config.Dialect.UniqueBkKeywordInName <> "" Then l.Add(config.Dialect.UniqueBkKeywordInName)
-        l.Add(FullName)
+        ' FullName holds SQL Server brackets; each part is quoted again the dialect's way.
+        l.Add(FullName.EncorchetaConsiderandoPuntos(config.ActualDialect))
         Return l.JoinSpace()
     End Function
     Friend Overrides Function Equals(ByVal columnName2 As ParameterNode) As Boolean

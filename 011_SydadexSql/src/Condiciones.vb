@@ -44,9 +44,10 @@ Friend Class IfStatement
       Dim builder As New System.Text.StringBuilder
 
 
-      ' With an ELSE branch, each branch goes on its own indented line under IF and ELSE.
+      ' With an ELSE branch, each branch goes on its own indented line under IF and ELSE. A
+      ' semicolon may not end the first branch: ELSE must follow its statement.
       builder.AppendLine($"IF {conditionCode}".EnUnaLinea)
-      builder.AppendLine(stm.Tabulado)
+      builder.AppendLine(stm.TrimCrLf.TrimEnd(";"c).Tabulado)
       builder.AppendLine("ELSE")
       builder.AppendLine(elseStm.Tabulado)
       Return builder.ToString

@@ -168,11 +168,11 @@ Public Module ExtensionesDeDataRow
 
     End Function
 
-    ''' <summary>The cell of the column as T; Nothing (the default of T) for DBNull.</summary>
+    ''' <summary>The cell of the column as T; the default given (Nothing by default) for DBNull.</summary>
     <Extension>
-    Public Function GetItem(Of T)(dr As DataRow, columnName As String) As T
+    Public Function GetItem(Of T)(dr As DataRow, columnName As String, Optional defaultValue As T = Nothing) As T
         Dim v = dr(columnName)
-        If v Is DBNull.Value Then Return Nothing
+        If v Is DBNull.Value Then Return defaultValue
         Return CType(GetType(T).CreateFrom(v), T)
     End Function
 

@@ -131,11 +131,11 @@ Friend Class EtlStatement
             Next
         End If
         If Not Me.ConsultasYaMaterializadas Then
-            ' When this statement owns its source, only its own materialization is emitted.
+            ' When this statement owns its source, only its own materialization is emitted, if any.
             ' Otherwise the source materializes first, and this statement follows only if it is
             ' itself materialized.
             If Me.Source.Padre Is Me Then
-                resultado.AddRange(Me.SentenciasMaterializacion(config))
+                If Me.Materialize Then resultado.AddRange(Me.SentenciasMaterializacion(config))
             Else
                 resultado.AddRange(Me.Source.SentenciasMaterializacion(config))
                 If Me.Materialize Then

@@ -61,8 +61,9 @@ Class ExpressionUnary
         Get
             Dim v = TryCast(Content, ExpressionValue)
             ' The node unwraps to the inner expression only without using or filter clauses,
-            ' because the inner expression does not carry them.
-            If v IsNot Nothing And (Me.UsingClause Is Nothing And
+            ' because the inner expression does not carry them. The values built on
+            ' ExpressionValue (IIF, IF, ...) hold no inner expression and stay as they are.
+            If v?.Expression IsNot Nothing And (Me.UsingClause Is Nothing And
                 Me.FilterClause Is Nothing) Then
                 Return v.Expression.ExpressionInterior
             Else

@@ -109,23 +109,6 @@ Public Module ExtensionesDeAssembly
     End Function
 
     <Extension()>
-    Public Function HasAttribute(Of T As Attribute)(assembly As Assembly) As Boolean
-        Return assembly.GetAttribute(Of T)() IsNot Nothing
-    End Function
-
-    <Extension()>
-    Public Function GetAttribute(Of T As Attribute)(assembly As Assembly) As T
-        ' Any exception while reading the attribute counts as absent, so HasAttribute returns
-        ' False instead of throwing. This includes several instances of an attribute that allows
-        ' multiples.
-        Try
-            Return assembly.CustomAttribute(Of T)()
-        Catch ex As Exception
-            Return Nothing
-        End Try
-    End Function
-
-    <Extension()>
     Public Function IsCronoAware(assembly As Assembly) As Boolean
         Return assembly.HasAttribute(Of AssemblyCronoAwareAttribute)()
     End Function

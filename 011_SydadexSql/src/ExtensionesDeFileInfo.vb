@@ -678,7 +678,9 @@ Public Module ExtensionesDeFileInfo
     End Function
 
     <Extension> Private Sub WriteText(ByVal fi As FileInfo, ByVal header As ExpressionDictionary, ByVal content As String)
-        fi.WriteText(header.CronoXmlHeader, content)
+        ' WriteText(header As String) adds the --- lines itself, so only the assignments are passed
+        ' (CronoXmlHeader(Of T) would add a second pair and leave the header empty when read).
+        fi.WriteText(New SdlSerializer(header).SerializeProperties, content)
         fi.Refresh()
     End Sub
 

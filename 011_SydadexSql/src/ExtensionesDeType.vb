@@ -1101,4 +1101,36 @@ Public Module ExtensionesDeType
         Return p.PropertyType.ConcreteType.InvokeConstructor
     End Function
 
+    ' HasAttribute/GetAttribute of an Assembly stand here (moved from ExtensionesDeAssembly) beside the Type and
+    ' MemberInfo ones: an unqualified GetAttribute(Of T)(x) found in two modules was ambiguous.
+    <System.Runtime.CompilerServices.Extension()>
+    Public Function HasAttribute(Of T As Attribute)(assembly As Assembly) As Boolean
+        Return assembly.GetAttribute(Of T)() IsNot Nothing
+    End Function
+
+    <System.Runtime.CompilerServices.Extension()>
+    Public Function GetAttribute(Of T As Attribute)(assembly As Assembly) As T
+        ' Any exception while reading the attribute counts as absent, so HasAttribute returns
+        ' False instead of throwing. This includes several instances of an attribute that allows
+        ' multiples.
+        Try
+            Return assembly.CustomAttribute(Of T)()
+        Catch ex As Exception
+            Return Nothing
+        End Try
+    End Function
+
+    ' Create(Of T)(value) and the caller form stand here (moved from ExtensionesDeObject_Sql) beside Create(type, arg):
+    ' an unqualified Create found in two modules was ambiguous.
+    ''' <summary>Create(type, arg) written inside a class (Visual Basic binds it to Me.Create): ExtensionesDeType.Create.</summary>
+    <System.Runtime.CompilerServices.Extension()>
+    Public Function Create(Of TCaller)(caller As TCaller, type As Type, arg As Object) As Object
+        Return ExtensionesDeType.Create(type, arg)
+    End Function
+
+    <System.Runtime.CompilerServices.Extension()>
+    Public Function Create(Of T)(value As Object) As T
+        Return ExtensionesDeType.CreateFrom(GetType(T), value, Nothing)
+    End Function
+
 End Module

@@ -167,7 +167,7 @@ Class GenericObjectValue
                 If v Is Nothing Then
                     'Empty value
                 Else
-                    Dim expr = v.CreateFrom(Of IExpression)()
+                    Dim expr = CType(GetType(IExpression).CreateFrom(v), IExpression)
                     ret.Attributes.Add(a.Name, expr)
                 End If
             End If

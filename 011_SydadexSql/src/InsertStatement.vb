@@ -31,9 +31,9 @@ Class InsertStatement
         If Me.WithList.Nodes.Count <> 0 Then
             output.AppendLine(Me.WithList.Code(config).TrimCrLf)
         End If
-        ' The column list follows the table with no space, as in INSERT [dbo].[t](a, b) values(1,
-        ' 2);
-        output.Append($"INSERT {Tabla.Code(config)}({Campos.Code(config)})" +
+        ' The column list follows the table with no space, as in INSERT INTO [dbo].[t](a, b)
+        ' values(1, 2); INTO is written because ANSI dialects require it.
+        output.Append($"INSERT INTO {Tabla.Code(config)}({Campos.Code(config)})" +
                       $"{Values.Code(config)};")
         Return output.ToString
     End Function

@@ -275,6 +275,12 @@ Public Interface IExpression
     Function RenreVo() As String
 End Interface
 
+''' <summary>
+''' High serialization priority: a type that is both this and IExpression (IExpression(Of T)) is
+''' written and read as an expression-or-value (ExpressionOfSerializer, CreateExpressionOrValue),
+''' not by ExpressionSerializer, whose value constructor builds an IExpression(Of Object) again.
+''' </summary>
+<SerializationPriority(SerializationPriorities.High)>
 Public Interface IExpressionOfValue
     Property ObjectValue As Object
     Property Expression As IExpression

@@ -213,7 +213,8 @@ Partial Friend Class RenreVoParser
 	End Function
 
 	Protected Overrides Function CreateRule_Expressionorrows(Tokens As IEnumerable(Of Token), config As Config) As Object
-		Return Tokens.SingleItem(Of IExpression)
+		' The rules that read <ExpressionOrRows> (IN, expression_list, braces) take an ExpressionList.
+		Return Tokens.SingleItem(Of ExpressionList)
 	End Function
 
 	Protected Overrides Function CreateRule_Expressionorrows2(Tokens As IEnumerable(Of Token), config As Config) As Object

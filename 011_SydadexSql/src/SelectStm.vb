@@ -1,4 +1,4 @@
-Imports Sydadex.Sql.Errores
+﻿Imports Sydadex.Sql.Errores
 Imports Sydadex.Sql.ExtensionesDeCrono
 
 Partial Public Class SelectStm
@@ -312,6 +312,22 @@ Partial Public Class SelectStm
         Return _AtomicQueries
     End Function
 
+    ''' <summary>
+    ''' The diagrams the select is answered over, the one covering most tables first: the diagram of each atomic
+    ''' query; without indicators (no atomic query), the diagram from each needed table over the needed tables
+    ''' (SentenciaDeDimensiones takes the first unless the second covers as many tables).
+    ''' </summary>
+    Friend Function AtomicDiagrams() As IEnumerable(Of Diagram)
+        Dim diagramas As IEnumerable(Of Diagram)
+        If AtomicQueries.Any Then
+            diagramas = AtomicQueries.Select(Function(a) a.Diagram).Where(Function(d) d IsNot Nothing)
+        Else
+            Dim tablas = TablasNecesarias()
+            diagramas = tablas.Distinct.Select(Function(t) t.CreateDiagram(tablas))
+        End If
+        Return diagramas.OrderByDescending(Function(d) d.AllTables.Count).ToList
+    End Function
+
     Friend ReadOnly Property DimensionColumns As List(Of Column)
         Get
             Return NotCalculatedColumns.Where(Function(c) c.EsDimension).ToList
@@ -513,7 +529,7 @@ Partial Public Class SelectStm
                             Select(Function(c) New KeyValuePair(Of Column, String)(c, c.ClausulaWhereImplicita(config))).
                             Where(Function(a) Not String.IsNullOrEmpty(a.Value))
         Dim clausulasWhere As List(Of String) = columnasWhere.Select(Function(a) a.Value).ToList
-        clausulasWhere.AddRange(tablas.Where(Function(t) t.WhereClause IsNot Nothing).Select(Function(t) t.WhereClause.ApplyVariables(config.SqlVariables)))
+        clausulasWhere.AddRange(tablas.Where(Function(t) t.WhereClause IsNot Nothing).Select(Function(t) t.WhereClause.ApplyVariables(config.SqlVariables).ToSQL(config.ActualDialect)))
         If WhereStm() IsNot Nothing Then clausulasWhere.AddRange(WhereStm().SqlsWhere(config))
         dimensionSelect.ClausulasWhere = New ClausulaWhere(clausulasWhere)
 

@@ -109,6 +109,12 @@ Public Module ExtensionesDeObject_Sql
         Return obj
     End Function
 
+    ''' <summary>Cast(Of T)(x) written inside a class (Visual Basic binds it to Me.Cast): the caller is left aside.</summary>
+    <Extension()>
+    Function Cast(Of T)(caller As Object, obj As Object) As T
+        Return obj
+    End Function
+
     <Extension()>
     Function [CType](Of T)(obj As Object) As T
         Return obj
@@ -152,11 +158,6 @@ Public Module ExtensionesDeObject_Sql
     <Extension()>
     Function IfIsNull(Of TCaller, T)(caller As TCaller, obj As T, getDefault As Func(Of T)) As T
         Return If(obj Is Nothing, getDefault(), obj)
-    End Function
-
-    <Extension()>
-    Function Create(Of T)(value As Object) As T
-        Return ExtensionesDeType.CreateFrom(GetType(T), value, Nothing)
     End Function
 
 #Region "Propiedades"

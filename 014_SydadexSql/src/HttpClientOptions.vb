@@ -12,6 +12,18 @@ Public Class HttpClientOptions
 
     Property AdditionHeaders As Dictionary(Of String, String)
 
+    ''' <summary>
+    ''' The same headers under the name most callers give them.
+    ''' </summary>
+    Property AdditionalHeaders As Dictionary(Of String, String)
+        Get
+            Return AdditionHeaders
+        End Get
+        Set(value As Dictionary(Of String, String))
+            AdditionHeaders = value
+        End Set
+    End Property
+
     Property DownloadProgress As DownloadProgress
 
     Property UserAgent As String = "Crono"

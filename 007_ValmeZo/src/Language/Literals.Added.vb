@@ -514,5 +514,53 @@ Partial Public Class Literals
         End Get
     End Property
 
+    Public Shared ReadOnly Property NullDataVariablesExceptionMessage() As String
+        Get
+            Return ResourceManager.GetString("NullDataVariablesExceptionMessage", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property QueryResultEmptyMustBeSingleRowExceptionMessage() As String
+        Get
+            Return ResourceManager.GetString("QueryResultEmptyMustBeSingleRowExceptionMessage", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property QueryResultMoreThanOneRowMustBeSingleRowExceptionMessage() As String
+        Get
+            Return ResourceManager.GetString("QueryResultMoreThanOneRowMustBeSingleRowExceptionMessage", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property XmlFileNotSpecified() As String
+        Get
+            Return ResourceManager.GetString("XmlFileNotSpecified", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property SummaryColon() As String
+        Get
+            Return ResourceManager.GetString("SummaryColon", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property TestConnectionUnassignedDataSourceMessage() As String
+        Get
+            Return ResourceManager.GetString("TestConnectionUnassignedDataSourceMessage", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property CronoServerConnectionHasBeenEstablished() As String
+        Get
+            Return ResourceManager.GetString("CronoServerConnectionHasBeenEstablished", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property TheApplicationDoesNotDeclareItsReleaseNameColonItIsNotACliApplication() As String
+        Get
+            Return ResourceManager.GetString("TheApplicationDoesNotDeclareItsReleaseNameColonItIsNotACliApplication", resourceCulture)
+        End Get
+    End Property
+
 End Class
 End Namespace

@@ -9,8 +9,15 @@ Public MustInherit Class GenericCronoView
 
     Public MustOverride Function RenreVo() As String
 
-    Public Function RenreVo(context As ISharedContext) As String Implements ICronoView.RenreVo
+    Public Function RenreVo(request As TranspileContext) As String Implements ICronoView.RenreVo
         Return RenreVo()
     End Function
+
+    ''' <summary>The view keeps no list of its columns: they are those of its query.</summary>
+    Public Overridable ReadOnly Property ColumnNames As IEnumerable(Of String) Implements ICronoView.ColumnNames
+        Get
+            Return Nothing
+        End Get
+    End Property
 
 End Class

@@ -76,9 +76,9 @@ Namespace Sydadex.Etl.View
         Public ReadOnly Property CurrentActionStatus As ExecutionStatus
             Get
 
-                ' When no action is running, the status reads as Cancel. The Execute button's
+                ' When no action is running, the status reads as Waiting. The Execute button's
                 ' caption is bound to this status.
-                Return If(CurrentExecutingAction Is Nothing, ExecutionStatus.Cancel, CurrentExecutingAction.Status)
+                Return If(CurrentExecutingAction Is Nothing, ExecutionStatus.Waiting, CurrentExecutingAction.Status)
             End Get
         End Property
 

@@ -120,7 +120,7 @@ Namespace Sydadex.Etl.View
         Private Sub Execute()
             If CurrentExecutingAction Is Nothing Then
                 ExecuteAsync()
-            ElseIf CurrentExecutingAction.Status = ExecutionStatus.InProgress Then
+            ElseIf CurrentExecutingAction.Status = ExecutionStatus.Executing Then
                 CurrentExecutingAction.Cancel()
             Else
                 CurrentExecutingAction = Nothing

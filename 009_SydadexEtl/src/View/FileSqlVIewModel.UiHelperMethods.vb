@@ -87,7 +87,7 @@ Partial Public Class FileSQLViewModel
 				Return ValmeZo.Language.Literals.Cancelling
 			Case ExecutionStatus.Error
 				Return String.Format("{0} ({1})", ValmeZo.Language.Literals.AnErrorOccurredDuringQueryExecution, envName)
-			Case ExecutionStatus.Complete
+			Case ExecutionStatus.Correct
 				Dim warning = Me.Warning
 				If warning IsNot Nothing Then
 					Return String.Format("{0} ({1})", warning.Text, envName)
@@ -104,7 +104,7 @@ Partial Public Class FileSQLViewModel
 	Private Function GetStatusIcon() As ImageSource
 		If Status = ExecutionStatus.Waiting Then
 			Return Nothing
-		ElseIf Status = ExecutionStatus.Complete Then
+		ElseIf Status = ExecutionStatus.Correct Then
 			If Warning Is Nothing Then
 				Return ImagenesEtl.Check
 			Else

@@ -1,5 +1,5 @@
 Imports ValmeZo
-Imports ValmeZo.Language
+Imports ValmeZo.Language.Literals
 Imports Sydadex.Etl.Models
 Imports Sydadex.Sql
 Imports DorsaVel

@@ -61,7 +61,7 @@ Public Class ListViewApiAssistants
         ItemCommands = {EditCommand, DuplicateCommand, DeleteCommand}
     End Sub
 
-    Public ReadOnly Property DuplicateCommand As New Comando(Language.Duplicate, AddressOf DuplicateItem)
+    Public ReadOnly Property DuplicateCommand As New Comando(ValmeZo.Language.Literals.Duplicate, AddressOf DuplicateItem)
 
     ''' <summary>
     ''' The clone gets a name that is free among the existing Items, starting from its own name.

@@ -52,7 +52,7 @@ Public Class ListViewApiSearchParameter
     ''' Nothing item or a "No" answer leaves the list unchanged.
     ''' </summary>
     Public Overrides Sub Delete(item As ApiSearchParameter)
-        If item IsNot Nothing AndAlso UserInteraction.Question(String.Format(Language.AskDeleteParameterBetweenQuotes, item.Name)) Then
+        If item IsNot Nothing AndAlso UserInteraction.Question(String.Format(ValmeZo.Language.Literals.AskDeleteParameterBetweenQuotes, item.Name)) Then
             Items.Remove(item)
         End If
     End Sub

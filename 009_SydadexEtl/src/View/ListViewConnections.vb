@@ -26,7 +26,7 @@ Public Class ListViewConnections
 
     Public Overrides ReadOnly Property Caption As String
         Get
-            Return Language.ConnectionsColon
+            Return ValmeZo.Language.Literals.ConnectionsColon
         End Get
     End Property
 
@@ -44,8 +44,8 @@ Public Class ListViewConnections
 
     End Sub
     Public Sub New()
-        NewItemCommand.Name = Language.NewConnection
-        EditCommand.Name = Language.EditConnection
+        NewItemCommand.Name = ValmeZo.Language.Literals.NewConnection
+        EditCommand.Name = ValmeZo.Language.Literals.EditConnection
     End Sub
 
     Protected Overrides Function CreateNewItem() As DataSourceViewModel
@@ -84,7 +84,7 @@ Public Class ListViewConnections
     ''' Unlike the other lists, removal after confirmation goes through the base Delete.
     ''' </summary>
     Public Overrides Sub Delete(item As DataSourceViewModel)
-        If item IsNot Nothing AndAlso UserInteraction.Question(String.Format(Language.AskWantDeleteConnectionParameterBetweenQuotes, item.Name)) Then
+        If item IsNot Nothing AndAlso UserInteraction.Question(String.Format(ValmeZo.Language.Literals.AskWantDeleteConnectionParameterBetweenQuotes, item.Name)) Then
             MyBase.Delete(item)
         End If
     End Sub

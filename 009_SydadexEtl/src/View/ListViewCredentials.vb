@@ -50,7 +50,7 @@ Public Class ListViewCredentials
     ''' confirmation.
     ''' </summary>
     Public Overrides Sub Delete(item As IVendorCredentials)
-        If item IsNot Nothing AndAlso UserInteraction.Question(String.Format(Language.AskDeleteParameterBetweenQuotes, item.Name)) Then
+        If item IsNot Nothing AndAlso UserInteraction.Question(String.Format(ValmeZo.Language.Literals.AskDeleteParameterBetweenQuotes, item.Name)) Then
             Items.Remove(item)
         End If
     End Sub

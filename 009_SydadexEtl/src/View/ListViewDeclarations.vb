@@ -49,14 +49,14 @@ Public Class ListViewDeclarations
         ItemCommands = {ViewFileCommand, ShowWarningCommand, ShowErrorCommand, DeleteCommand}
     End Sub
 
-    Public ReadOnly Property ViewFileCommand As New Comando(Language.Show, AddressOf ViewFile) With {
+    Public ReadOnly Property ViewFileCommand As New Comando(ValmeZo.Language.Literals.Show, AddressOf ViewFile) With {
         .Icono = Recursos.BitmapImage("/Resources/img/16x16/view.png")
         }
 
     ''' <summary>
     ''' With BindVisibility, the button is shown only for items whose HasErrors is true.
     ''' </summary>
-    Public ReadOnly Property ShowErrorCommand As New Comando(Language.ShowError, Sub(item As DeclarationViewModel) UserInteraction.Box(item.Exception), Function(item As DeclarationViewModel) item IsNot Nothing AndAlso item.HasErrors) With {
+    Public ReadOnly Property ShowErrorCommand As New Comando(ValmeZo.Language.Literals.ShowError, Sub(item As DeclarationViewModel) UserInteraction.Box(item.Exception), Function(item As DeclarationViewModel) item IsNot Nothing AndAlso item.HasErrors) With {
        .Icono = Recursos.BitmapImage("/Resources/img/16x16/error.png"),
         .BindVisibility = True
         }
@@ -64,7 +64,7 @@ Public Class ListViewDeclarations
     ''' <summary>
     ''' This button is shown only when the file holds more than declarations.
     ''' </summary>
-    Public ReadOnly Property ShowWarningCommand As New Comando(Language.ShowWarnings, Sub(item As DeclarationViewModel) UserInteraction.Box(Language.TheFileDoesNotOnlyContainsDeclarations), Function(item As DeclarationViewModel) item IsNot Nothing AndAlso Not item.HasOnlyDeclarations) With {
+    Public ReadOnly Property ShowWarningCommand As New Comando(ValmeZo.Language.Literals.ShowWarnings, Sub(item As DeclarationViewModel) UserInteraction.Box(ValmeZo.Language.Literals.TheFileDoesNotOnlyContainsDeclarations), Function(item As DeclarationViewModel) item IsNot Nothing AndAlso Not item.HasOnlyDeclarations) With {
        .Icono = Recursos.BitmapImage("/Resources/img/16x16/warning.png"),
         .BindVisibility = True
         }
@@ -96,7 +96,7 @@ Public Class ListViewDeclarations
                 .Extensions = {FileExtensions.sql},
                 .InitialDirectory = Project.Carpeta,
                 .IsMultiselect = True,
-                .Title = Language.Declarations
+                .Title = ValmeZo.Language.Literals.Declarations
                 })
 
         ' A cancelled dialog gives an empty sequence, so nothing is added. Every selected file is
@@ -116,7 +116,7 @@ Public Class ListViewDeclarations
     ''' The prompt names the file by its relative path, and only the list entry is removed.
     ''' </summary>
     Public Overrides Sub Delete(item As DeclarationViewModel)
-        If item IsNot Nothing AndAlso UserInteraction.Question(String.Format(Language.AakWantRemoveParameterBetweenQuotesFromTheList, item.RelativePath)) Then
+        If item IsNot Nothing AndAlso UserInteraction.Question(String.Format(ValmeZo.Language.Literals.AakWantRemoveParameterBetweenQuotesFromTheList, item.RelativePath)) Then
             Items.Remove(item)
         End If
     End Sub

@@ -77,11 +77,11 @@ Friend Class NodoDbTabla
     Else
       Accion = New DropTableIfExistsAction(Table)
     End If
-    ' The refresh runs only on an Ok status and only when the parent is a NodoDbEsquema. Under any
+    ' The refresh runs only on a Correct status and only when the parent is a NodoDbEsquema. Under any
     ' other parent, the tree keeps showing the dropped object until it is refreshed some other
     ' way.
     Dim Handler = Me.Proyecto.ExecutionHandler(DataSource, Sub(status)
-                                                             If status = ExecutionStatus.Ok Then
+                                                             If status = ExecutionStatus.Correct Then
                                                                If TypeOf NodoPadre Is NodoDbEsquema Then
                                                                  NodoPadre.Cast(Of NodoDbEsquema)().Actualizar()
                                                                End If
@@ -117,7 +117,7 @@ Friend Class NodeForeignKeyFolder
     ' alone.
     Project.ExecutionHandler(DataSource).DropTableConstraints(Table.Identifier, Table.GetConstraints.Where(Function(c) c.IsForeignKey), True)
     ' Refreshes right after the drop call whatever its outcome. The single-item drops refresh only
-    ' on an Ok status.
+    ' on a Correct status.
     Actualizar()
   End Sub
 
@@ -144,7 +144,7 @@ Friend Class NodeEtlForeignKey
 
   Public Sub DropForeignKey()
     Dim Handler = Project.ExecutionHandler(DataSource, Sub(status)
-                                                         If status = ExecutionStatus.Ok Then
+                                                         If status = ExecutionStatus.Correct Then
                                                            ' The parent can be Nothing, for example once the
                                                            ' node is detached, so the refresh is skipped then.
                                                            If NodoPadre IsNot Nothing Then
@@ -211,7 +211,7 @@ Friend Class NodeTableConstraint
 
   Private Sub DropConstraint()
     Dim Handler = Me.Project.ExecutionHandler(Me.DataSource, Sub(status)
-                                                               If status = ExecutionStatus.Ok Then
+                                                               If status = ExecutionStatus.Correct Then
                                                                  If Me.NodoPadre IsNot Nothing Then
                                                                    Me.NodoPadre.Actualizar()
                                                                  End If
@@ -270,7 +270,7 @@ Friend Class NodeTableIndex
 
   Private Sub DropIndex()
     Dim Handler = Me.Project.ExecutionHandler(Me.DataSource, Sub(status)
-                                                               If status = ExecutionStatus.Ok Then
+                                                               If status = ExecutionStatus.Correct Then
                                                                  If Me.NodoPadre IsNot Nothing Then
                                                                    Me.NodoPadre.Actualizar()
                                                                  End If

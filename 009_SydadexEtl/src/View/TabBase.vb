@@ -61,7 +61,13 @@ Namespace Sydadex.Etl.View
         ''' </summary>
         Public Sub Cerrar()
             If Not SePuedeCerrar Then Return
-            TryCast(Parent, ItemsControl)?.Items.Remove(Me)
+            ' The code view's tab control tells its listeners (TabRemoving) before the tab goes.
+            Dim tabs = TryCast(Parent, DorsaVel.Controls.TabControlExtendido)
+            If tabs IsNot Nothing Then
+                If Not tabs.RemoveTabItem(Me) Then Return
+            Else
+                TryCast(Parent, ItemsControl)?.Items.Remove(Me)
+            End If
             TryCast(DataContext, TabViewModelBase)?.ClearResources()
         End Sub
 

@@ -391,7 +391,7 @@ Friend Class AtomicQuery
         Dim diagrama = Diagram()
         If diagrama IsNot Nothing Then sentencia.ClausulaFrom = New ClausulaFrom(diagrama.Table, diagrama.AllJoins, cfg)
         Dim filtros = dimensiones.Select(Function(c) c.ClausulaWhereImplicita(cfg)).Where(Function(s) Not String.IsNullOrEmpty(s)).ToList
-        filtros.AddRange(Tablas.Where(Function(t) t.WhereClause IsNot Nothing).Select(Function(t) t.WhereClause.ApplyVariables(cfg.SqlVariables)))
+        filtros.AddRange(Tablas.Where(Function(t) t.WhereClause IsNot Nothing).Select(Function(t) t.WhereClause.ApplyVariables(cfg.SqlVariables).ToSQL(cfg.ActualDialect)))
         If filtros.Count > 0 Then sentencia.ClausulasWhere = New ClausulaWhere(filtros)
         Dim grupos = dimensiones.Where(Function(c) c.IncluirEnGroupBy).Select(Function(c) c.Expression.Code(cfg).SQL).ToList
         If grupos.Count > 0 Then sentencia.ClausulaGroupBy = New ClausulaGroupBy(grupos)

@@ -262,13 +262,6 @@ Public MustInherit Class Value
 End Class
 
 ''' <summary>
-''' Base of the literal data values that can be read as data (lists).
-''' </summary>
-Public MustInherit Class DataValue
-    Inherits br
-End Class
-
-''' <summary>
 ''' Base of the nodes that hold a list of parameters, variables or statements as a value.
 ''' </summary>
 Public MustInherit Class bp

@@ -210,7 +210,7 @@ Friend Class TableConstraint
     Friend Overrides Function Code(config As Config) As SqlString
         If Text IsNot Nothing Then
             If TextName.IsNullOrEmpty Then Return Text
-            Return $"CONSTRAINT {TextName.EncorchetaSiToca} {Text}"
+            Return $"CONSTRAINT {TextName.EncorchetaSiToca(config)} {Text}"
         End If
         If Name Is Nothing Then Return Constraint.Code(config)
         Return $"{ConstraintType.DescriptionAttribute} {Name.Code(config)} {Constraint.Code(config)}"

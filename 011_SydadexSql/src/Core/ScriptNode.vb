@@ -1,4 +1,4 @@
-Imports System.Reflection
+﻿Imports System.Reflection
 
 ''' <summary>
 ''' Base of every node of the syntax tree the parser builds. Padre, Location and LastLocation
@@ -95,10 +95,11 @@ Public MustInherit Class ScriptNode
     End Property
 
     ''' <summary>
-    ''' The column the node is part of.
+    ''' The column the node is part of (a column is its own).
     ''' </summary>
     Friend ReadOnly Property ColumnSource As Column
         Get
+            If TypeOf Me Is Column Then Return DirectCast(Me, Column)
             Return AscendienteTipo(Of Column)()
         End Get
     End Property
@@ -267,10 +268,12 @@ Public MustInherit Class ScriptNode
     End Function
 
     ''' <summary>
-    ''' The select the node belongs to.
+    ''' The select the node belongs to: a select itself, else its nearest select ancestor (SelectStm.WithPrefix
+    ''' reads its own position in the union through it; the select above a select is SuperSelect).
     ''' </summary>
     Public ReadOnly Property SelectStm As SelectStm
         Get
+            If TypeOf Me Is SelectStm Then Return CType(CObj(Me), SelectStm)
             Return AscendienteTipo(Of SelectStm)()
         End Get
     End Property

@@ -141,6 +141,12 @@ Friend Class DeclareObjectStm
         Return "!" & GenericObject.Code(config)
     End Function
 
+    ''' <summary>A declared object gives no SQL statement.</summary>
+    Friend Overrides Function Codes(config As Config) As IEnumerable(Of SqlString)
+        If config.IsSql Then Return {}
+        Return MyBase.Codes(config)
+    End Function
+
     Public Function Value() As Object
         Return GenericObject.Value
     End Function
@@ -197,7 +203,7 @@ Friend Class DeleteStatement
 
     Friend Overrides Function SqlCode(config As Config) As SqlString
         Dim sb As New Text.StringBuilder($"DELETE FROM {Table.Code(config)}")
-        If WhereClause IsNot Nothing Then sb.Append(vbCrLf & WhereClause.Code(config).SQL)
+        If WhereClause IsNot Nothing Then sb.Append(vbCrLf & "WHERE " & WhereClause.Code(config).SQL)
         Return sb.ToString
     End Function
 End Class
@@ -266,7 +272,7 @@ Friend Class BetweenPredicate
     Friend ReadOnly HighKind As Object
     Friend ReadOnly High As Expression
 
-    Sub New(left As Expression, useNot As Boolean, lowKind As Object, low As Expression, highKind As Object, high As Expression)
+    Sub New(left As Expression, useNot As Boolean, low As Expression, lowKind As Object, high As Expression, highKind As Object)
         MyBase.New(useNot)
         Me.LeftExpression = left
         Me.LowKind = lowKind

@@ -165,3 +165,13 @@ End Class
 <AttributeUsage(AttributeTargets.Class, Inherited:=False)>
 Public Class DefaultClassAttribute : Inherits Attribute
 End Class
+
+''' <summary>The property's value is written as a plain string (a folder as its path), not as an SDL literal or object.</summary>
+<AttributeUsage(AttributeTargets.Property)>
+Public Class SerializeAsString : Inherits Attribute
+End Class
+
+''' <summary>No property of the type is written while it has its default value (DontSerializeDefaultValue on all of them).</summary>
+<AttributeUsage(AttributeTargets.Class Or AttributeTargets.Interface)>
+Public Class DontSerializeDefaultProperties : Inherits Attribute
+End Class

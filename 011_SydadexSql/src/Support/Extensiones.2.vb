@@ -145,6 +145,33 @@ Partial Public Module ExtensionesDeString
 
 #End Region
 
+#Region "Números y códigos"
+
+    ''' <summary>Nothing for 0, the number otherwise.</summary>
+    <Extension> Public Function NullIfZero(num As Integer) As Integer?
+        If num = 0 Then Return Nothing
+        Return num
+    End Function
+
+    ''' <summary>Only hexadecimal digits (and at least one).</summary>
+    <Extension> Public Function IsHexNumber(s As String) As Boolean
+        Return Not String.IsNullOrEmpty(s) AndAlso s.All(Function(c) Uri.IsHexDigit(c))
+    End Function
+
+    ''' <summary>The bytes a hexadecimal text holds, in URL-safe Base64 (ExtensionesDeStream.EncodeBase64).</summary>
+    Public Function HexToBase64(hex As String) As String
+        Return ExtensionesDeStream.EncodeBase64(hex.HexToByteArray)
+    End Function
+
+    ''' <summary>The reverse of HexToBase64: lowercase hexadecimal.</summary>
+    Public Function Base64ToHex(base64 As String) As String
+        Dim b64 = base64.Replace("-"c, "+"c).Replace("_"c, "/"c)
+        b64 &= New String("="c, (4 - b64.Length Mod 4) Mod 4)
+        Return Convert.ToHexString(Convert.FromBase64String(b64)).ToLowerInvariant
+    End Function
+
+#End Region
+
 #Region "Texto"
 
     <Extension> Public Function Md5Hash(s As String) As String
@@ -196,6 +223,11 @@ Partial Public Module ExtensionesDeEnumerable
     <Extension> Public Function ContainsAny(Of T)(items As IEnumerable(Of T), others As IEnumerable(Of T)) As Boolean
         Dim l = items.EmptyIfNull.ToList
         Return others.EmptyIfNull.Any(Function(o) l.Contains(o))
+    End Function
+
+    ''' <summary>The same items, whatever their order and repetitions.</summary>
+    <Extension> Public Function ContainsTheSame(Of T)(items As IEnumerable(Of T), others As IEnumerable(Of T)) As Boolean
+        Return New HashSet(Of T)(items.EmptyIfNull).SetEquals(others.EmptyIfNull)
     End Function
 
     ''' <summary>The items in a list of their common type (List(Of Integer) for integers), List(Of Object) when they differ.</summary>

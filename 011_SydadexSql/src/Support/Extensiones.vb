@@ -159,8 +159,8 @@ Partial Public Module ExtensionesDeEnumerable
         Return items.EmptyIfNull.SelectMany(Function(i) i.EmptyIfNull)
     End Function
 
-    ''' <summary>count consecutive integers from start: (3).Range(1) gives 1, 2, 3.</summary>
-    <Extension> Public Function Range(count As Integer, start As Integer) As IEnumerable(Of Integer)
+    ''' <summary>count consecutive integers from start (0 by default): (3).Range(1) gives 1, 2, 3.</summary>
+    <Extension> Public Function Range(count As Integer, Optional start As Integer = 0) As IEnumerable(Of Integer)
         Return Enumerable.Range(start, count)
     End Function
 
@@ -232,8 +232,15 @@ Public Module ExtensionesDePropertyInfo
         Return p.PropertyType.DefaultValue
     End Function
 
-    ''' <summary>The value as it is written: an encrypted property's text goes as ENCRYPTED TEXT.</summary>
+    ''' <summary>The value as it is written: a SerializeAsString property's value as its text (a file or folder as its full path).</summary>
     <Extension> Public Function ConvertValueForSerializeAsString(p As PropertyInfo, value As Object) As Object
+        If value Is Nothing OrElse Not p.HasAttribute(Of SerializeAsString) Then Return value
+        If TypeOf value Is IO.FileSystemInfo Then Return DirectCast(value, IO.FileSystemInfo).FullName
+        Return value.ToString
+    End Function
+
+    ''' <summary>An encrypted property's text goes as ENCRYPTED TEXT (Data=...).</summary>
+    <Extension> Public Function ConvertValueForSerializeEncrypted(p As PropertyInfo, value As Object) As Object
         If value IsNot Nothing AndAlso p.HasAttribute(Of SerializeEncryptedAttrribute) AndAlso TypeOf value Is String Then
             Return New EncryptedText With {.Text = CStr(value)}
         End If
@@ -427,8 +434,8 @@ Public Module ExtensionesDeStringBuilder
 
     ''' <summary>Appends "(", the text indented one tab, and ")" on lines of their own.</summary>
     <Extension> Public Sub AppendTabulatedLinesInParentheses(sb As Text.StringBuilder, text As String)
-        sb.AppendLine("(")
-        sb.AppendLine(text.Tabulado)
+        sb.Append("(" & vbCrLf)
+        sb.Append(text.Tabulado & vbCrLf)
         sb.Append(")")
     End Sub
 

@@ -29,8 +29,9 @@ Public Module ExtensionesDeExpression
         Return TypeOf expr Is Expression AndAlso DirectCast(expr, Expression).IsNull
     End Function
 
+    ''' <summary>A literal value other than NULL (CreateFrom settles NULL by its own rule).</summary>
     <Extension> Public Function IsConstant(expr As IExpression) As Boolean
-        Return TypeOf Content(expr) Is ConstantValue
+        Return TypeOf Content(expr) Is ConstantValue AndAlso Not TypeOf Content(expr) Is NullValue
     End Function
 
     ''' <summary>The value of a constant expression; Nothing for any other.</summary>

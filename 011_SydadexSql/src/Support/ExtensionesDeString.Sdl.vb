@@ -64,7 +64,7 @@ Partial Public Module ExtensionesDeString
         ElseIf TypeOf node Is br AndAlso Not TypeOf node Is Expression Then
             ' A bare value (literal, list...): its value when any object will do; otherwise the
             ' value as an expression, which the serializers of T know how to read.
-            If GetType(T) Is GetType(Object) Then Return DirectCast(node, br).Value()
+            If GetType(T) Is GetType(Object) Then Return DirectCast(node, br).NodeValue(config)
             node = New ExpressionUnary(DirectCast(node, br), "")
         End If
         Return CType(GetType(T).CreateFrom(node, config.BaseDirectory), T)
@@ -181,6 +181,8 @@ Partial Public Module ExtensionesDeString
     ''' <summary>The SDL type named by the text (its name or an obsolete one); Nothing when no type has it.</summary>
     <Extension> Public Function DeserializationSdlType(name As String) As Type
         If String.IsNullOrWhiteSpace(name) Then Return Nothing
+        ' DICTIONARY (...) literals (DictionarySerializer) read into the Dictionary class, which has no SDL attribute.
+        If name.EsEquivalente("DICTIONARY") Then Return GetType(Dictionary)
         Dim candidates = CurrentDomain.AllSdlTypes.Where(Function(t) t.HasNotInheritedAttribute(Of SDL) AndAlso t.IsSdlNamed(name)).ToList
         If candidates.Count = 0 Then Return Nothing
         ' The most basic of them: the one the others inherit from or implement.

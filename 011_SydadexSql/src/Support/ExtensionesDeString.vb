@@ -418,8 +418,8 @@ Partial Public Module ExtensionesDeString
         Return s
     End Function
 
-    ''' <summary>Splits a CSV line on the separator, except inside double quotes; the cells keep their quotes.</summary>
-    <Extension> Public Function SplitConsiderandoComillas(s As String, separator As String) As String()
+    ''' <summary>Splits a CSV line on the separator, except inside quotes (double quotes unless others are given); the cells keep their quotes.</summary>
+    <Extension> Public Function SplitConsiderandoComillas(s As String, separator As String, Optional quotes As String = """") As String()
         If s Is Nothing Then Return {}
         Dim cells As New List(Of String)
         Dim sb As New StringBuilder
@@ -427,7 +427,7 @@ Partial Public Module ExtensionesDeString
         Dim i = 0
         Do While i < s.Length
             Dim c = s(i)
-            If c = """"c Then
+            If quotes.Contains(c) Then
                 inQuotes = Not inQuotes
                 sb.Append(c)
             ElseIf Not inQuotes AndAlso String.CompareOrdinal(s, i, separator, 0, separator.Length) = 0 Then
@@ -554,6 +554,16 @@ Partial Public Module ExtensionesDeString
 
     <Extension> Public Function ToEnum(Of T)(s As String) As T
         Return CType(s.ToEnum(GetType(T), Nothing), T)
+    End Function
+
+    ''' <summary>The enum member the text names, or the default when it is empty or names none.</summary>
+    <Extension> Public Function ToEnum(Of T)(s As String, defaultValue As T) As T
+        If String.IsNullOrWhiteSpace(s) Then Return defaultValue
+        Dim text = s.Trim
+        For Each v As [Enum] In [Enum].GetValues(GetType(T))
+            If v.ToString.EsIgualA(text) OrElse v.DescriptionAttribute.EsIgualA(text) Then Return CType(CObj(v), T)
+        Next
+        Return defaultValue
     End Function
 
     ''' <summary>"0x1F" (or "1F") as a number.</summary>

@@ -134,6 +134,17 @@ Public Class SdlSerializer
 
     Private Function PropertyLines() As List(Of PropertyLine)
         Dim lines As New List(Of PropertyLine)
+        If TypeOf Item Is IDictionary Then
+            ' A dictionary (an ExpressionDictionary header) has its entries as properties.
+            Dim dic = DirectCast(Item, IDictionary)
+            For Each key In dic.Keys
+                Dim value = dic(key)
+                If value Is Nothing Then Continue For
+                Dim text = SydadexConvert.SydadexSerialize(key.ToString, value)
+                If text IsNot Nothing Then lines.Add(New PropertyLine With {.Text = text, .IsObject = value.GetType.UseSdlSerializer})
+            Next
+            Return lines
+        End If
         Dim defaultInstance As Object = Nothing
         Dim defaultRead = False
         For Each p In ItemType.GetSerializableProperties
@@ -143,7 +154,7 @@ Public Class SdlSerializer
                 If TypeOf value Is String AndAlso CStr(value).Length = 0 Then Continue For
                 If TypeOf value Is IEnumerable AndAlso Not TypeOf value Is String AndAlso Not CType(value, IEnumerable).Cast(Of Object).Any Then Continue For
             End If
-            If p.HasAttribute(Of DontSerializeDefaultValue) Then
+            If p.HasAttribute(Of DontSerializeDefaultValue) OrElse ItemType.HasAttribute(Of DontSerializeDefaultProperties) Then
                 If Not defaultRead Then
                     defaultInstance = Item.GetType.DefaultInstance
                     defaultRead = True
@@ -151,7 +162,7 @@ Public Class SdlSerializer
                 Dim defaultValue = p.DefaultValueOf(defaultInstance)
                 If SydadexConvert.IsEqual(value, defaultValue) Then Continue For
             End If
-            value = p.ConvertValueForSerializeAsString(value)
+            value = p.ConvertValueForSerializeEncrypted(p.ConvertValueForSerializeAsString(value))
             Dim text = SydadexConvert.SydadexSerialize(p.Name, value)
             If text Is Nothing Then Continue For
             lines.Add(New PropertyLine With {

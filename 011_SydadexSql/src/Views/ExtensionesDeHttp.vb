@@ -50,6 +50,11 @@ Public Module ExtensionesDeHttp
         Return task.ConfigureAwait(False).GetAwaiter.GetResult
     End Function
 
+    <Extension>
+    Public Sub SyncResult(task As Task)
+        task.ConfigureAwait(False).GetAwaiter.GetResult()
+    End Sub
+
 End Module
 
 ''' <summary>

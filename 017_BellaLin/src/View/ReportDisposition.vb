@@ -439,7 +439,7 @@ Public Class ReportDisposition
 
         Dim links As New List(Of DevExpress.Xpf.Printing.TemplatedLink)
 
-        For Each pv In SelectedSheetView.PanelViews()
+        For Each pv As PanelView In SelectedSheetView.PanelViews()
             links.Add(CType(Exportacion.CrearDocumentoExportar(pv.CurrentView, Nothing), DevExpress.Xpf.Printing.TemplatedLink))
         Next
 
@@ -464,7 +464,7 @@ Public Class ReportDisposition
         Using spreadsheet = New DevExpress.Xpf.Spreadsheet.SpreadsheetControl
             spreadsheet.CreateNewDocument()
 
-            For Each pv In SelectedSheetView.PanelViews()
+            For Each pv As PanelView In SelectedSheetView.PanelViews()
                 Using psp = New DevExpress.Xpf.Spreadsheet.SpreadsheetControl
                     Dim ficheroTemporal = Exportacion.Exportar(CType(pv, PanelView).CurrentView, ExportTypes.Xlsx, CType(pv, FrameworkElement).Name, False)
 

@@ -150,7 +150,7 @@ Partial Public Class SheetView
     End Function
 
     Public Sub NotifyReportUpdateRequested()
-        For Each pv In PanelViews()
+        For Each pv As PanelView In PanelViews()
             DirectCast(DirectCast(pv, FrameworkElement).DataContext, PanelViewModel).NotifyReportUpdateRequested()
         Next
     End Sub
@@ -279,7 +279,7 @@ Partial Public Class SheetView
         Me.DockLayout.UnlinkAllLinkedManagersEachOther
         RemoveHandler Sheet.IsVisibleChanged, AddressOf OnIsVisibleChanged
         RemoveHandler ValmeZo.ExtensionesDeCatalogos.CatalogSelectedLanguageChanged, AddressOf OnCatalogLanguageChanged
-        For Each pv In PanelViews()
+        For Each pv As PanelView In PanelViews()
             pv.ClearResources()
         Next
     End Sub

@@ -98,11 +98,7 @@ Public Class Comando
 
     Public Sub Execute(parameter As Object) Implements ICommand.Execute
         If Not CanExecute(parameter) Then Return
-        Try
-            _Action?.Invoke(parameter)
-        Catch ex As Exception
-            UserInteraction.Box(ex)
-        End Try
+        _Action?.Invoke(parameter)
     End Sub
 
     Public Sub Execute()

@@ -258,13 +258,46 @@ Namespace Controls
             RaiseEvent NodoPadreChanged(Me, EventArgs.Empty)
         End Sub
 
+        ''' <summary>
+        ''' Nodes given as nodes are shown as they are; a model object becomes the root node of the
+        ''' node class made for its type (the one whose constructor takes it).
+        ''' </summary>
         Private Shared Sub OnNodesChanged(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
             Dim tv = DirectCast(d, TreeViewExtendido)
             tv.Items.Clear()
-            For Each n In If(TryCast(e.NewValue, IEnumerable), Array.Empty(Of Object))
-                tv.Items.Add(n)
-            Next
+            If e.NewValue Is Nothing Then Return
+            If TypeOf e.NewValue Is IEnumerable AndAlso TypeOf e.NewValue IsNot String Then
+                For Each n In DirectCast(e.NewValue, IEnumerable)
+                    tv.Items.Add(If(TryCast(n, Nodo), NodoPara(n)))
+                Next
+            Else
+                tv.NodoPadre = If(TryCast(e.NewValue, Nodo), NodoPara(e.NewValue))
+            End If
         End Sub
+
+        ''' <summary>
+        ''' A node of the model: made by the node class (of the loaded assemblies) with the most specific
+        ''' one-parameter constructor that takes it.
+        ''' </summary>
+        Private Shared Function NodoPara(model As Object) As Nodo
+            Dim best As Reflection.ConstructorInfo = Nothing
+            For Each a In AppDomain.CurrentDomain.GetAssemblies()
+                Dim types As Type()
+                Try
+                    types = a.GetTypes()
+                Catch ex As Reflection.ReflectionTypeLoadException
+                    types = ex.Types.Where(Function(t) t IsNot Nothing).ToArray
+                End Try
+                For Each t In types.Where(Function(x) Not x.IsAbstract AndAlso GetType(Nodo).IsAssignableFrom(x))
+                    For Each c In t.GetConstructors()
+                        Dim ps = c.GetParameters()
+                        If ps.Length <> 1 OrElse Not ps(0).ParameterType.IsInstanceOfType(model) Then Continue For
+                        If best Is Nothing OrElse best.GetParameters()(0).ParameterType.IsAssignableFrom(ps(0).ParameterType) Then best = c
+                    Next
+                Next
+            Next
+            Return TryCast(best?.Invoke({model}), Nodo)
+        End Function
 
         ''' <summary>
         ''' The nodes of the tree, depth first.

@@ -185,16 +185,31 @@ Namespace Paneles
             End If
         End Sub
 
+        ''' <summary>
+        ''' The ribbon children go to the ribbon; the others are the content (stacked when several).
+        ''' </summary>
         Private Sub OnItemsChanged()
             RibbonPages.Clear()
+            Dim contenido As New List(Of Object)
             For Each i In Items
                 If TypeOf i Is RibbonPage OrElse TypeOf i Is RibbonControl OrElse TypeOf i Is RibbonPageGroup Then
                     AddRibbon(i)
                 Else
-                    Content = i
+                    contenido.Add(i)
                 End If
             Next
+            Pila?.Children.Clear()
+            If contenido.Count = 1 Then
+                Content = contenido(0)
+            ElseIf contenido.Count > 1 Then
+                If Pila Is Nothing Then Pila = New StackPanel
+                Content = Pila
+                For Each c In contenido.OfType(Of UIElement)
+                    Pila.Children.Add(c)
+                Next
+            End If
         End Sub
+        Private Pila As StackPanel
 
         ''' <summary>
         ''' The window that shows the panel.

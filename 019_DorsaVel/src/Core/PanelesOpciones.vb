@@ -13,11 +13,11 @@ Namespace Paneles
         Private ReadOnly Lista As New ListBox
         Public ReadOnly Property Items As ObservableCollection(Of T)
 
-        Public Sub New(titulo As String, items As IEnumerable(Of T), crear As Func(Of T), edicion As Func(Of T, T), Optional texto As Func(Of T, String) = Nothing)
+        Public Sub New(titulo As String, items As IEnumerable(Of T), creacion As Func(Of T), edicion As Func(Of T, T), Optional texto As Func(Of T, String) = Nothing)
             MyBase.New(titulo)
             Me.Items = New ObservableCollection(Of T)(items.EmptyIfNull)
             Dim botones As New StackPanel With {.Orientation = Orientation.Horizontal, .Margin = New Thickness(0, 0, 0, 4)}
-            Dim nuevo As New Button With {.Content = Literals._New, .Margin = New Thickness(2), .Command = New Comando(Sub() Crear(crear))}
+            Dim nuevo As New Button With {.Content = Literals._New, .Margin = New Thickness(2), .Command = New Comando(Sub() Crear(creacion))}
             Dim editarBtn As New Button With {.Content = Literals.Edit, .Margin = New Thickness(2), .Command = New Comando(Sub() Editar(edicion), Function() Lista.SelectedItem IsNot Nothing)}
             Dim borrar As New Button With {.Content = Literals.Delete, .Margin = New Thickness(2), .Command = New Comando(Sub() Me.Items.Remove(CType(Lista.SelectedItem, T)), Function() Lista.SelectedItem IsNot Nothing)}
             botones.Children.Add(nuevo)
@@ -42,8 +42,8 @@ Namespace Paneles
             AcceptIconVisible = False
         End Sub
 
-        Private Sub Crear(crear As Func(Of T))
-            Dim i = crear()
+        Private Sub Crear(creacion As Func(Of T))
+            Dim i = creacion()
             If i Is Nothing Then Return
             Items.Add(i)
             Lista.SelectedItem = i
@@ -170,7 +170,7 @@ Namespace Paneles
     ''' </summary>
     Public Class PanelProxy
         Public Shared Function Show(proxy As INetworkProxy) As Boolean
-            Return PanelEditObject.ShowDialog(proxy, New PanelEditObjectOptions With {.Title = Literals.ProxyColon.TrimEnd(:c)})
+            Return PanelEditObject.ShowDialog(proxy, New PanelEditObjectOptions With {.Title = Literals.ProxyColon.TrimEnd(":"c)})
         End Function
     End Class
 

@@ -233,3 +233,333 @@ Namespace Controls
     End Class
 
 End Namespace
+
+''' <summary>
+''' The text box of a name, read only unless Escribible.
+''' </summary>
+Public Class TextBoxName
+    Inherits TextBox
+
+    Public Shared ReadOnly EscribibleProperty As DependencyProperty = DependencyProperty.Register(NameOf(Escribible), GetType(Boolean), GetType(TextBoxName),
+        New FrameworkPropertyMetadata(True, Sub(d, e) DirectCast(d, TextBoxName).IsReadOnly = Not CBool(e.NewValue)))
+
+    Public Sub New()
+        MinWidth = 200
+    End Sub
+
+    Public Property Escribible As Boolean
+        Get
+            Return GetValue(EscribibleProperty)
+        End Get
+        Set(value As Boolean)
+            SetValue(EscribibleProperty, value)
+        End Set
+    End Property
+
+End Class
+
+''' <summary>
+''' The data type of a value, typed or chosen among the SQL types.
+''' </summary>
+Public Class ControlDatatype
+    Inherits ComboBox
+
+    Public Sub New()
+        IsEditable = True
+        MinWidth = 150
+        ItemsSource = [Enum].GetNames(GetType(SqlDbType))
+    End Sub
+
+End Class
+
+''' <summary>
+''' The text of an expression, and a button that edits it in <see cref="RestApi.PanelExpressionEditor"/>
+''' with the fields of the catalog.
+''' </summary>
+Public Class ExpressionEditor
+    Inherits DockPanel
+
+    Public Shared ReadOnly ExpressionRenreVoProperty As DependencyProperty = DependencyProperty.Register(NameOf(ExpressionRenreVo), GetType(String), GetType(ExpressionEditor), New FrameworkPropertyMetadata(Nothing, FrameworkPropertyMetadataOptions.BindsTwoWayByDefault))
+    Public Shared ReadOnly CatalogProviderProperty As DependencyProperty = DependencyProperty.Register(NameOf(CatalogProvider), GetType(ICommonCatalog), GetType(ExpressionEditor))
+
+    Public Sub New()
+        Dim boton As New Button With {.Content = "...", .MinWidth = 24, .VerticalAlignment = VerticalAlignment.Top}
+        AddHandler boton.Click, Sub() ExpressionRenreVo = RestApi.PanelExpressionEditor.Show(ExpressionRenreVo, CatalogProvider)
+        SetDock(boton, Dock.Right)
+        Children.Add(boton)
+        Dim texto As New TextBox With {.AcceptsReturn = True, .TextWrapping = TextWrapping.Wrap, .VerticalScrollBarVisibility = ScrollBarVisibility.Auto}
+        texto.SetBinding(TextBox.TextProperty, New Binding(NameOf(ExpressionRenreVo)) With {.Source = Me, .Mode = BindingMode.TwoWay, .UpdateSourceTrigger = UpdateSourceTrigger.PropertyChanged})
+        Children.Add(texto)
+    End Sub
+
+    Public Property ExpressionRenreVo As String
+        Get
+            Return GetValue(ExpressionRenreVoProperty)
+        End Get
+        Set(value As String)
+            SetValue(ExpressionRenreVoProperty, value)
+        End Set
+    End Property
+
+    Public Property CatalogProvider As ICommonCatalog
+        Get
+            Return GetValue(CatalogProviderProperty)
+        End Get
+        Set(value As ICommonCatalog)
+            SetValue(CatalogProviderProperty, value)
+        End Set
+    End Property
+
+End Class
+
+Namespace Controls
+
+    ''' <summary>
+    ''' A tool bar of the panels.
+    ''' </summary>
+    Public Class SydadexToolBar
+        Inherits ToolBar
+    End Class
+
+    ''' <summary>
+    ''' A button that edits a formula (ReceptorTexto) in <see cref="RestApi.PanelExpressionEditor"/>
+    ''' with the fields of the catalog.
+    ''' </summary>
+    Public Class SydadexButtonFormulaEditor
+        Inherits Button
+
+        Public Shared ReadOnly ReceptorTextoProperty As DependencyProperty = DependencyProperty.Register(NameOf(ReceptorTexto), GetType(String), GetType(SydadexButtonFormulaEditor), New FrameworkPropertyMetadata(Nothing, FrameworkPropertyMetadataOptions.BindsTwoWayByDefault))
+        Public Shared ReadOnly CatalogProperty As DependencyProperty = DependencyProperty.Register(NameOf(Catalog), GetType(ICommonCatalog), GetType(SydadexButtonFormulaEditor))
+
+        Public Sub New()
+            Content = "ƒx"
+        End Sub
+
+        Public Property ReceptorTexto As String
+            Get
+                Return GetValue(ReceptorTextoProperty)
+            End Get
+            Set(value As String)
+                SetValue(ReceptorTextoProperty, value)
+            End Set
+        End Property
+
+        Public Property Catalog As ICommonCatalog
+            Get
+                Return GetValue(CatalogProperty)
+            End Get
+            Set(value As ICommonCatalog)
+                SetValue(CatalogProperty, value)
+            End Set
+        End Property
+
+        ''' <summary>
+        ''' The formula may use functions (not only fields).
+        ''' </summary>
+        Public Property AceptaFunciones As Boolean
+
+        Protected Overrides Sub OnClick()
+            MyBase.OnClick()
+            ReceptorTexto = RestApi.PanelExpressionEditor.Show(ReceptorTexto, Catalog)
+        End Sub
+
+    End Class
+
+End Namespace
+
+Namespace Converters
+
+    ''' <summary>
+    ''' The values of an enum ({EnumValues {x:Type T}}).
+    ''' </summary>
+    Public Class EnumValues
+        Inherits MarkupExtension
+
+        Public Sub New()
+        End Sub
+
+        Public Sub New(enumType As Type)
+            Me.EnumType = enumType
+        End Sub
+
+        Public Property EnumType As Type
+
+        Public Overrides Function ProvideValue(serviceProvider As IServiceProvider) As Object
+            Return If(EnumType Is Nothing, Nothing, [Enum].GetValues(EnumType))
+        End Function
+
+    End Class
+
+End Namespace
+
+Namespace Controls
+
+    ''' <summary>
+    ''' The rows a query returns, run on the engine context or else on the connection
+    ''' (<see cref="Actualizar"/>), at most MaxRows when it is set.
+    ''' </summary>
+    Public Class ControlVerValoresTabla
+        Inherits DataGrid
+
+        Public Shared ReadOnly RenreVoProperty As DependencyProperty = DependencyProperty.Register(NameOf(RenreVo), GetType(String), GetType(ControlVerValoresTabla))
+        Public Shared ReadOnly ConnectionProperty As DependencyProperty = DependencyProperty.Register(NameOf(Connection), GetType(IDataSource), GetType(ControlVerValoresTabla))
+        Public Shared ReadOnly EngineContextProperty As DependencyProperty = DependencyProperty.Register(NameOf(EngineContext), GetType(EngineContext), GetType(ControlVerValoresTabla))
+        Public Shared ReadOnly MaxRowsProperty As DependencyProperty = DependencyProperty.Register(NameOf(MaxRows), GetType(Integer), GetType(ControlVerValoresTabla))
+
+        Public Sub New()
+            IsReadOnly = True
+            AutoGenerateColumns = True
+            SelectionMode = DataGridSelectionMode.Single
+        End Sub
+
+        Public Property RenreVo As String
+            Get
+                Return GetValue(RenreVoProperty)
+            End Get
+            Set(value As String)
+                SetValue(RenreVoProperty, value)
+            End Set
+        End Property
+
+        Public Property Connection As IDataSource
+            Get
+                Return GetValue(ConnectionProperty)
+            End Get
+            Set(value As IDataSource)
+                SetValue(ConnectionProperty, value)
+            End Set
+        End Property
+
+        Public Property EngineContext As EngineContext
+            Get
+                Return GetValue(EngineContextProperty)
+            End Get
+            Set(value As EngineContext)
+                SetValue(EngineContextProperty, value)
+            End Set
+        End Property
+
+        Public Property MaxRows As Integer
+            Get
+                Return GetValue(MaxRowsProperty)
+            End Get
+            Set(value As Integer)
+                SetValue(MaxRowsProperty, value)
+            End Set
+        End Property
+
+        ''' <summary>
+        ''' Runs the query again and shows its rows.
+        ''' </summary>
+        Public Sub Actualizar()
+            If String.IsNullOrEmpty(RenreVo) Then
+                ItemsSource = Nothing
+                Return
+            End If
+            Dim sql = RenreVo
+            Dim engine = EngineContext
+            Dim conn = Connection
+            Dim dt = SydadexApplication.ExecuteLongFunction(Function() If(engine IsNot Nothing, sql.ExecuteQuery(engine), conn.ExecuteQuery(sql)))
+            If MaxRows > 0 AndAlso dt.Rows.Count > MaxRows Then
+                For i = dt.Rows.Count - 1 To MaxRows Step -1
+                    dt.Rows.RemoveAt(i)
+                Next
+            End If
+            ItemsSource = dt.DefaultView
+        End Sub
+
+    End Class
+
+End Namespace
+
+Namespace Controls
+
+    ''' <summary>
+    ''' The profile of a field of a table (or subquery): each value and how many rows have it.
+    ''' </summary>
+    Public Class ControlFieldValues
+        Inherits ControlVerValoresTabla
+
+        Public Shared ReadOnly TableProperty As DependencyProperty = DependencyProperty.Register(NameOf(Table), GetType(String), GetType(ControlFieldValues), New FrameworkPropertyMetadata(Nothing, AddressOf OnChanged))
+        Public Shared ReadOnly SubqueryProperty As DependencyProperty = DependencyProperty.Register(NameOf(Subquery), GetType(String), GetType(ControlFieldValues), New FrameworkPropertyMetadata(Nothing, AddressOf OnChanged))
+        Public Shared ReadOnly FieldProperty As DependencyProperty = DependencyProperty.Register(NameOf(Field), GetType(String), GetType(ControlFieldValues), New FrameworkPropertyMetadata(Nothing, AddressOf OnChanged))
+        Public Shared ReadOnly ContextProperty As DependencyProperty = DependencyProperty.Register(NameOf(Context), GetType(EngineContext), GetType(ControlFieldValues), New FrameworkPropertyMetadata(Nothing, AddressOf OnChanged))
+
+        Public Sub New()
+            AddHandler Loaded, Sub() Actualizar()
+        End Sub
+
+        Public Property Table As String
+            Get
+                Return GetValue(TableProperty)
+            End Get
+            Set(value As String)
+                SetValue(TableProperty, value)
+            End Set
+        End Property
+
+        Public Property Subquery As String
+            Get
+                Return GetValue(SubqueryProperty)
+            End Get
+            Set(value As String)
+                SetValue(SubqueryProperty, value)
+            End Set
+        End Property
+
+        Public Property Field As String
+            Get
+                Return GetValue(FieldProperty)
+            End Get
+            Set(value As String)
+                SetValue(FieldProperty, value)
+            End Set
+        End Property
+
+        Public Property Context As EngineContext
+            Get
+                Return GetValue(ContextProperty)
+            End Get
+            Set(value As EngineContext)
+                SetValue(ContextProperty, value)
+            End Set
+        End Property
+
+        Private Shared Sub OnChanged(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
+            Dim c = DirectCast(d, ControlFieldValues)
+            c.EngineContext = c.Context
+            If String.IsNullOrEmpty(c.Field) OrElse (String.IsNullOrEmpty(c.Table) AndAlso String.IsNullOrEmpty(c.Subquery)) Then
+                c.RenreVo = Nothing
+            Else
+                Dim origen = If(String.IsNullOrEmpty(c.Subquery), c.Table, $"({c.Subquery}) T")
+                c.RenreVo = $"SELECT {c.Field}, COUNT(*) FROM {origen} GROUP BY {c.Field} ORDER BY 2 DESC"
+            End If
+        End Sub
+
+    End Class
+
+End Namespace
+
+''' <summary>
+''' The text box of a location (its localizator).
+''' </summary>
+Public Class TextBoxLocalizator
+    Inherits TextBox
+
+    Public Shared ReadOnly LocalizatorProperty As DependencyProperty = DependencyProperty.Register(NameOf(Localizator), GetType(String), GetType(TextBoxLocalizator),
+        New FrameworkPropertyMetadata(Nothing, FrameworkPropertyMetadataOptions.BindsTwoWayByDefault, Sub(d, e) DirectCast(d, TextBoxLocalizator).Text = CStr(e.NewValue)))
+
+    Public Sub New()
+        AddHandler TextChanged, Sub() If Localizator <> Text Then Localizator = Text
+    End Sub
+
+    Public Property Localizator As String
+        Get
+            Return GetValue(LocalizatorProperty)
+        End Get
+        Set(value As String)
+            SetValue(LocalizatorProperty, value)
+        End Set
+    End Property
+
+End Class

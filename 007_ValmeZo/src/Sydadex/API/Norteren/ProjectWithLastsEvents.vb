@@ -14,7 +14,7 @@ Namespace Global.Sydadex.API.Norteren
         End Property
         Public ReadOnly Property Status As ExecutionStatus
             Get
-                If IsNullOrEmpty(LastEvents) Then Return ExecutionStatus.Waiting
+                If Global.Sydadex.Sql.ExtensionesDeEnumerable.IsNullOrEmpty(LastEvents) Then Return ExecutionStatus.Waiting
                 ' A single event decides the status even while it is still executing.
                 If LastEvents.Count = 1 Then Return LastEvents.Single.Status
                 If LastEvents.All(Function(e) e.Status = ExecutionStatus.Executing) Then Return ExecutionStatus.Executing

@@ -1,0 +1,154 @@
+Imports System.IO
+Imports Sydadex.Sql
+Imports Npgsql
+
+''' <summary>
+''' Scripts through the RenreVo parser as the program reads them (ParseScript, a file's
+''' Instructions, ParseSingleSelect): the statements the hooks build, their RenreVo written back,
+''' and their SQL in each dialect.
+''' </summary>
+Public Class RenreVoParserTests
+
+    Private Const Script As String = "select c.Name, sum(o.Total) as Total
+from Customers c
+inner join Orders o on o.CustomerId = c.Id
+left join Regions r on r.Id = c.RegionId
+where o.Total > 100 and c.Active = 1
+group by c.Name
+order by Total desc
+create table dbo.Items (Id int not null primary key, Name varchar(50) null, Price decimal(10, 2))
+insert into dbo.Items (Id, Name, Price) values (1, 'Pen', 2.5)
+update dbo.Items set Price = 3 where Id = 1
+delete from dbo.Items where Id = 2 -- a comment
+declare @n int = 0
+set @n = @n + 1
+if @n > 0 print 'positive' else print 'zero'
+while @n < 10 set @n = @n + 1
+/* an ETL statement */ merge upsert dbo.Target from select Id as #Id, Name from dbo.Source
+!Connection(Server = 'localhost', Port = 5432)"
+
+    ''' <summary>The text with LF line ends (the code writes both CRLF and the platform's).</summary>
+    Private Shared Function Lf(text As String) As String
+        Return text.Replace(vbCrLf, vbLf)
+    End Function
+
+    Private Shared ReadOnly Statements As String() = {"UnionStatement", "CreateTable", "InsertStatement", "UpdateStatement", "DeleteStatement",
+        "DeclareVariable", "SetVariable", "IfStatement", "WhileStm", "MergeEtlStm", "DeclareObjectStm"}
+
+    <Fact>
+    Public Sub Script_IsParsedIntoItsStatements()
+        Dim program = Script.ParseScript
+        Assert.Equal(Statements, program.Items.Select(Function(i) i.GetType.Name))
+    End Sub
+
+    <Fact>
+    Public Sub File_IsParsedIntoItsStatements_WithTheirPlace()
+        Dim file As New FileInfo(Path.Combine(Path.GetTempPath, $"renrevo-{Guid.NewGuid:N}.sql"))
+        ' As an editor saves it: UTF-8 with BOM, CRLF line ends.
+        IO.File.WriteAllText(file.FullName, Script.Replace(vbLf, vbCrLf), New Text.UTF8Encoding(True))
+        Try
+            Dim items = file.Instructions(New Config).Cast(Of ScriptNode).ToList
+            Assert.Equal(Statements, items.Select(Function(i) i.GetType.Name))
+            Assert.Equal(file.FullName, items(1).Location.File.FullName)
+            Assert.Equal({1, 8, 9, 10, 11, 12, 13, 14, 15, 16, 17}, items.Select(Function(i) i.Location.LineNumber))
+        Finally
+            file.Delete()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub RenreVo_IsReadBackToTheSameText()
+        Dim renreVo = Lf(Script.ParseScript.RenreVo)
+        Assert.Equal(renreVo, Lf(renreVo.ParseScript.RenreVo))
+        ' The WHERE of a DELETE, and no semicolon between the first branch of an IF and its ELSE.
+        Assert.Contains("DELETE FROM dbo.Items" & vbLf & "WHERE Id=2", renreVo)
+        Assert.Contains("PRINT 'positive'" & vbLf & "ELSE", renreVo)
+        Assert.Contains("Id AS #Id", renreVo)
+        Assert.EndsWith("!Connection (Server='localhost', Port=5432)", renreVo)
+    End Sub
+
+    <Fact>
+    Public Sub Script_IsTranspiledToEachDialect()
+        Dim sql = [Enum].GetValues(Of SqlDialect).ToDictionary(Function(d) d, Function(d) Lf(String.Join(vbLf, Script.Transpile(d))))
+        ' The declared object gives no SQL: ten statements, in script order.
+        Assert.Equal(10, Script.Transpile(SqlDialect.SQLServer).Count)
+
+        Assert.Contains("sum(o.[Total]) AS [Total]", sql(SqlDialect.SQLServer))
+        Assert.Contains("CONSTRAINT [PRIMARY KEY dbo.Items] PRIMARY KEY (Id)", sql(SqlDialect.SQLServer))
+        Assert.Contains("MERGE dbo.Target AS Target" & vbLf & "USING query ON query.Id=Target.Id", sql(SqlDialect.SQLServer))
+        Assert.Contains("WHILE @n<10 BEGIN", sql(SqlDialect.SQLServer))
+
+        Assert.Contains("sum(o.""Total"") AS ""Total""", sql(SqlDialect.Postgres))
+        Assert.Contains("CONSTRAINT ""PRIMARY KEY dbo.Items""", sql(SqlDialect.Postgres))
+        Assert.Contains("INSERT INTO dbo.Items(Id,Name,Price) values(1,'Pen',2.5);", sql(SqlDialect.Postgres))
+
+        Assert.Contains("sum(o.`Total`) AS `Total`", sql(SqlDialect.MySql))
+        Assert.Contains("FROM ((Customers c" & vbLf & "INNER JOIN Orders o ON (o.CustomerId=c.Id))", sql(SqlDialect.Access))
+    End Sub
+
+    <Fact>
+    Public Sub PostgresSql_OfACreateInsertSelectScript_ReturnsTheRows()
+        Dim table = $"RenreVoItems{Guid.NewGuid:N}"
+        Dim script = $"create table {table} (Id int not null primary key, Name varchar(50) null, Price decimal(10, 2))
+insert into {table} (Id, Name, Price) values (1, 'Pen', 2.5)
+insert into {table} (Id, Name, Price) values (2, 'Book', 12)
+insert into {table} (Id, Name, Price) values (3, 'Clip', 0.5)
+select Name, Price from {table} where Price > 1 and Name in ('Pen', 'Book')"
+        Dim rows As New List(Of String)
+        Using connection As New NpgsqlConnection(Environment.GetEnvironmentVariable("BACKEND_PG"))
+            connection.Open()
+            Try
+                For Each statement In script.Transpile(SqlDialect.Postgres)
+                    Using command As New NpgsqlCommand(statement, connection), reader = command.ExecuteReader()
+                        While reader.Read()
+                            rows.Add($"{reader.GetString(0)} {reader.GetDecimal(1)}")
+                        End While
+                    End Using
+                Next
+            Finally
+                Using drop As New NpgsqlCommand($"DROP TABLE IF EXISTS {table}", connection)
+                    drop.ExecuteNonQuery()
+                End Using
+            End Try
+        End Using
+        Assert.Equal({"Book 12.00", "Pen 2.50"}, rows.OrderBy(Function(r) r))
+    End Sub
+
+    <Fact>
+    Public Sub SingleSelect_OverACatalog_TakesItsJoins()
+        Dim shop As New Catalog With {.Name = "Shop", .Items = New List(Of IBusinessItem)}
+        shop.Tables = New List(Of ITable) From {
+            New Table With {.TableAlias = "s", .TableName = "dbo.Sales", .Catalog = shop},
+            New Table With {.TableAlias = "c", .TableName = "dbo.Customers", .Catalog = shop}}
+        shop.Joins = New List(Of IJoin) From {
+            New Execution.Join With {.TableAlias1 = "s", .TableAlias2 = "c", .JoinType = JoinType.InnerJoin, .Predicate = "s.CustomerId = c.Id".ToExpression, .Catalog = shop}}
+        shop.Initialize()
+
+        Dim query = "SELECT c.Region, SUM(s.Amount) AS Sold FROM DATABASE Shop GROUP BY c.Region".ParseSingleSelect(shop)
+
+        Assert.Equal({"Region", "Sold"}, query.Columns.Select(Function(c) c.Alias))
+        Assert.Contains("FROM DATABASE [Shop]", query.RenreVo)
+        ' The FROM is made of the catalog's tables and the join between them.
+        Assert.Equal("SELECT" & vbLf & vbTab & "c.Region AS Region," & vbLf & vbTab & "SUM(s.Amount) AS Sold" & vbLf &
+                     "FROM dbo.Sales s" & vbLf & "INNER JOIN dbo.Customers c ON (s.CustomerId=c.Id)" & vbLf & "GROUP BY c.Region",
+                     Lf(query.Transpile(New SharedContext(shop)).Single).Trim)
+    End Sub
+
+    <Fact>
+    Public Sub SyntaxError_IsReportedWithItsLine()
+        Dim ex = Assert.Throws(Of SyntaxErrorException)(Sub() Call ("select a" & vbLf & "from t" & vbLf & "where = 3").ParseScript)
+        ' The message names the token the parser stopped at, and its line.
+        Assert.Equal("Line 3: Incorrect syntax near '='", ex.Message)
+        Assert.Equal(3, ex.ErrorLocation.LineNumber)
+    End Sub
+
+    <Fact>
+    Public Sub InLists_ConvertStyles_AndBetween_AreReadAsTheirRulesBuildThem()
+        Dim sql = ("select convert(char(6), x, 2) as c2 from t where a in ('x', 'y') and b not in (1, 2) and d between 1 and 5").TranspileSingle
+        Assert.Contains("CONVERT(char(6),x,2) AS c2", sql)
+        Assert.Contains("a IN ('x','y')", sql)
+        Assert.Contains("b NOT IN (1,2)", sql)
+        Assert.Contains("d BETWEEN 1 AND 5", sql)
+    End Sub
+
+End Class
