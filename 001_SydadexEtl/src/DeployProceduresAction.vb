@@ -61,7 +61,7 @@ Public Class DeployProceduresAction
     End Function
 
     Public Overrides Function ToString() As String
-        Return String.Format(Language.Literals.DeployParameter, Language.Literals.Procedures.ToLower)
+        Return String.Format(ValmeZo.Language.Literals.DeployParameter, ValmeZo.Language.Literals.Procedures.ToLower)
     End Function
 
 End Class

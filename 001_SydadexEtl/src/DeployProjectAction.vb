@@ -20,7 +20,7 @@ Public Class DeployProjectAction
                 Dim instrucs = pyto.GetStatements(file.ReadAllText, file.ToFileLocation)
                 statements.AddRange(instrucs)
             Catch ex As Exception
-                Throw New CronoException(Language.Literals.AnErrorOccurredWhileReadingTheFile &
+                Throw New CronoException(ValmeZo.Language.Literals.AnErrorOccurredWhileReadingTheFile &
                                          $" ({file.FullName})", ex, False)
             End Try
         Next
@@ -54,7 +54,7 @@ Public Class DeployProjectAction
     End Function
 
     Public Overrides Function ToString() As String
-        Return Language.Literals.DeployProject
+        Return ValmeZo.Language.Literals.DeployProject
     End Function
 
 End Class

@@ -19,7 +19,7 @@ Public Class DropMultipleRoutinesAction
     End Sub
 
     Public Overrides Function ToString() As String
-        Return String.Format(Language.Literals.DeleteParameterProcedures, RoutineList.Count)
+        Return String.Format(ValmeZo.Language.Literals.DeleteParameterProcedures, RoutineList.Count)
     End Function
 
     ''' <summary>

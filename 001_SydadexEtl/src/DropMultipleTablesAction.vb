@@ -15,7 +15,7 @@ Public Class DropMultipleTablesAction
     End Sub
 
     Public Overrides Function ToString() As String
-        Return String.Format(Language.Literals.DeleteParameterTables, TableList.Count)
+        Return String.Format(ValmeZo.Language.Literals.DeleteParameterTables, TableList.Count)
     End Function
 
     Protected Overrides Iterator Function CreateActions() As IEnumerable(Of EngineAction)

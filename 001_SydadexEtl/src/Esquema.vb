@@ -20,7 +20,7 @@ Public Class Esquema : Inherits StatementInfo
     End Property
 
     Public Overrides Function GetInstructionType() As String
-        Return Language.Literals.Scheme
+        Return ValmeZo.Language.Literals.Scheme
     End Function
 
 End Class

@@ -15,7 +15,7 @@ Public Module ExtensionesDeFileInfo
 	End Function
 	<Runtime.CompilerServices.Extension>
 	Public Function EsEtlFile(file As FileInfo) As Boolean
-		Return file.Is(FileExtensions.Crono)
+		Return file.Is(FileExtensions.etlproj)
 	End Function
 	<Runtime.CompilerServices.Extension>
 	Public Sub CreateIfNotExists(fi As FileInfo, template As FileInfo)

@@ -21,6 +21,6 @@ Public Class FunctionStatementInfo
     End Property
 
     Public Overrides Function GetInstructionType() As String
-        Return Language.Literals._Function
+        Return ValmeZo.Language.Literals._Function
     End Function
 End Class

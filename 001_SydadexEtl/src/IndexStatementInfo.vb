@@ -20,6 +20,6 @@ Public Class IndexStatementInfo
     End Property
 
     Public Overrides Function GetInstructionType() As String
-        Return Language.Literals.Index
+        Return ValmeZo.Language.Literals.Index
     End Function
 End Class

@@ -10,6 +10,6 @@ Public Class LoadStatementInfo
     End Sub
 
     Public Overrides Function GetInstructionType() As String
-        Return Language.Literals.Load
+        Return ValmeZo.Language.Literals.Load
     End Function
 End Class

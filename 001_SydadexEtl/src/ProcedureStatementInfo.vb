@@ -27,6 +27,19 @@ Public Class ProcedureStatementInfo
         End Get
     End Property
 
+    ''' <summary>Named after the table its body loads (009 then shows that table's commands).</summary>
+    Public ReadOnly Property Autonamed As Boolean
+        Get
+            Return ProcedureInstruction.Autonamed.ByDefaultFalse
+        End Get
+    End Property
+
+    Public ReadOnly Property BodyTableName As String
+        Get
+            Return ProcedureInstruction.BodyTableName
+        End Get
+    End Property
+
     ''' <summary>
     ''' The names of the procedures this one executes, in the order of its body.
     ''' </summary>
@@ -58,6 +71,6 @@ Public Class ProcedureStatementInfo
     End Sub
 
     Public Overrides Function GetInstructionType() As String
-        Return Language.Literals.Procedure
+        Return ValmeZo.Language.Literals.Procedure
     End Function
 End Class

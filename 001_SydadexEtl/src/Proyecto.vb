@@ -333,7 +333,7 @@ Public Class Proyecto
             p.EtlConfig = p.ConfigFile.JsonDeserialize(Of EtlConfig)()
         End If
         If p.EnvironmentFile.ExistsNow Then
-            p.Environment = JsonDeserializeEtlEnvironment(p.EnvironmentFile.ToFileLocation)
+            p.Environment = p.EnvironmentFile.ToFileLocation.JsonDeserializeEtlEnvironment
         End If
     End Sub
 
@@ -718,7 +718,7 @@ Public Class Proyecto
             Catch ex As Exception
                 ' The location is added to the message, and the original exception is kept as the
                 ' inner one.
-                Throw New SydadexException(String.Format(Language.Literals.UnexpectedProblemReadingDeclarationsFileParameterBetweenParentheses, declarationLocation.Localizator), ex, False)
+                Throw New SydadexException(String.Format(ValmeZo.Language.Literals.UnexpectedProblemReadingDeclarationsFileParameterBetweenParentheses, declarationLocation.Localizator), ex, False)
             End Try
 
         Next
@@ -755,7 +755,7 @@ Public Class Proyecto
         ' A missing declaration file is logged and skipped. Read failures instead stop the engine
         ' from being built.
         If Not location.Exists() Then
-            engine.Logger.WriteError(String.Format(Language.Literals.TheDeclarationFileParameterBetweenQuotesDoesNotExist, location))
+            engine.Logger.WriteError(String.Format(ValmeZo.Language.Literals.TheDeclarationFileParameterBetweenQuotesDoesNotExist, location))
             Exit Sub
         End If
 
@@ -889,7 +889,7 @@ Public Class Proyecto
 
     Private Iterator Function AllDeclarationLocations() As IEnumerable(Of FileLocation)
         Dim projectLocation As FileLocation = SaveLocation
-        For Each relativePath In DeclarationLocations.EmptyIfNull
+        For Each relativePath As String In DeclarationLocations.EmptyIfNull
             ' Declaration paths are resolved against the project file location.
             Yield projectLocation.Combine(relativePath)
         Next

@@ -23,6 +23,6 @@ Public Class SelectStatementInfo
     End Function
 
     Public Overrides Function GetInstructionType() As String
-        Return Language.Literals.Query
+        Return ValmeZo.Language.Literals.Query
     End Function
 End Class

@@ -103,7 +103,7 @@ Public Class SydadexFile : Implements IFile
         Get
             ' A missing file takes precedence over a stored parse exception.
             If Not Me.FileInfo.ExistsNow Then
-                Return Language.Literals.TheFileDoesNotExists
+                Return ValmeZo.Language.Literals.TheFileDoesNotExists
             End If
             If Excepcion IsNot Nothing Then
                 Return Excepcion.Message

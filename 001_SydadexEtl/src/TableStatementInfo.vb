@@ -17,6 +17,13 @@ Public Class TableStatementInfo
     End Sub
 
     ''' <summary>
+    ''' The CREATE TABLE a load states (IEtlStatement.CreateTable): the statement is that CREATE TABLE.
+    ''' </summary>
+    Public Sub New(file As SydadexFile, create As ICreateTable)
+        MyBase.New(file, CType(create, IStatement))
+    End Sub
+
+    ''' <summary>
     ''' A load names the table it creates as its target.
     ''' </summary>
     Public Overrides ReadOnly Property MainIdentifier As IIdentifier

@@ -16,6 +16,6 @@ Public Class ViewStatementInfo
     End Property
 
     Public Overrides Function GetInstructionType() As String
-        Return Language.Literals.View
+        Return ValmeZo.Language.Literals.View
     End Function
 End Class

@@ -19,6 +19,6 @@ Public Class VirtualViewStatementInfo
     End Property
 
     Public Overrides Function GetInstructionType() As String
-        Return Language.Literals.VirtualView
+        Return ValmeZo.Language.Literals.VirtualView
     End Function
 End Class

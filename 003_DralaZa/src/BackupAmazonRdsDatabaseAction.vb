@@ -1,6 +1,7 @@
 Imports ValmeZo
 Imports Sydadex.Sql
 Imports ValmeZo.Language
+Imports DralaZa.Literals
 
 <SDL("BACKUP AMAZON RDS DATABASE")>
 <Category("Sistema")>

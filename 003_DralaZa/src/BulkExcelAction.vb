@@ -1,6 +1,7 @@
 Imports Sydadex.Sql
 Imports ValmeZo
 Imports ValmeZo.Language
+Imports DralaZa.Literals
 
 ''' <summary>
 ''' Carga datos de Excell en SQL Server

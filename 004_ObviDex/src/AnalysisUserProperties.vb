@@ -46,8 +46,8 @@ Public Class AnalysisUserProperties
     <NoSerialize>
     Default Public Overloads Property IdiomaPreferidoDelCatalogo(cat As ICommonCatalog) As Common.Languages
         Get
-            ' A Nothing catalog reads as Undefined, and assigning to one is ignored.
-            If cat Is Nothing Then Return Languages.Undefined
+            ' A Nothing catalog reads as Unknown, and assigning to one is ignored.
+            If cat Is Nothing Then Return Languages.Unknown
             Return RecentCatalog.GetCatalogPreferredLanguage(cat)
         End Get
         Set(value As Common.Languages)

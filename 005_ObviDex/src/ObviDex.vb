@@ -42,7 +42,7 @@ Public Module ExtensionesDeReport
         newsheet.Guid = Maths.CreateGuid(8)
         newsheet.Report = report
         ' Keeps the copied name unique among this report's sheets.
-        newsheet.Nombre = report.Sheets.NextAvaliableName(Function(s) s.Nombre, newsheet.Nombre)
+        newsheet.Name = report.Sheets.NextAvaliableName(Function(s) s.Name, newsheet.Name)
         ' Deserialized panels still need their back link pointed at the new sheet.
         For Each panel In newsheet.Layout.DataPanels
             panel.Sheet = newsheet

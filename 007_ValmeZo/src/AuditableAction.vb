@@ -127,7 +127,7 @@ Public Class AuditableAction
 
     Public Overrides Function LogAction() As EngineAction
         ' Logging is delegated to the wrapped action unless it is set to NoLog.
-        If Action IsNot Nothing AndAlso Action.Status <> LogStates.NoLog Then
+        If Action IsNot Nothing AndAlso Action.ShouldSaveLog Then
             Return Action
         Else
             Return Me
@@ -166,7 +166,7 @@ Public Class AuditableAction
         Dim Token = engine.NorterenToken
         If Definition.SaveToNorteren AndAlso Token IsNot Nothing Then
             Dim Client As New NorterenClient(Token)
-            Dim sent As New NorterenEvent With {
+            Dim sent As New Sydadex.API.Norteren.NorterenEvent With {
                 .Id = NorterenEventId,
                 .NorterenId = engine.NorterenId,
                 .Name = Name,
@@ -181,7 +181,7 @@ Public Class AuditableAction
             ' single part, both are the same value.
             Dim site = engine.NorterenId.SplitSlashes.First
             Dim calendar = engine.NorterenId.SplitSlashes.Last
-            Dim original As NorterenEvent
+            Dim original As Sydadex.API.Norteren.NorterenEvent
             ' The first call inserts the event and keeps its Id. The final action's call then
             ' updates that same event instead of creating a second one.
             If sent.Id Is Nothing Then
@@ -200,7 +200,7 @@ Public Class AuditableAction
         Catch ex As Exception
             Logger.WriteError(String.Format(Language.Literals.UnexpectedErrorDuringPostToNorterenParameterBetweenParentheses, ex.Message))
             Dim errorKey As String = String.Format(Language.Literals.ExceptionInParameter, "PostEventToNorteren")
-            Statics.SystemMail.TrySendMessageCrono(errorKey, ex.Message, ex)
+            Statics.SystemMail.TrySendMessageSydadex(errorKey, ex.Message, ex)
             Throw
         End Try
     End Sub

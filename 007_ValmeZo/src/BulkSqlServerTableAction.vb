@@ -109,7 +109,7 @@ Public Class BulkSqlServerTableAction
     Public Property CommandTimeout As Integer = 30 Implements IBulkAction.CommandTimeout
     Public Property SkipEmptyTables As Boolean = False Implements IBulkAction.SkipEmptyTables
     Public Property CreateIfNotExists As Boolean = True Implements IBulkAction.CreateIfNotExists
-    Public Property Parameters As IEnumerable(Of ISydadexConsulta) Implements IBulkAction.Parameters
+    Public Property Parameters As IEnumerable(Of IQueryStatement) Implements IBulkAction.Parameters
     Public Shadows Property SourceConnection As IDataSource Implements IBulkAction.SourceConnection
 
     Public Overrides Function ToString() As String

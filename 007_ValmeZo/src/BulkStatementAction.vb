@@ -43,7 +43,7 @@ Public Class BulkStatementAction
     Public Property CommandTimeout As Integer = DefaultCommantTimeout Implements IBulkAction.CommandTimeout
     Public Property CreateIfNotExists As Boolean Implements IBulkAction.CreateIfNotExists
     Public Property SkipEmptyTables As Boolean Implements IBulkAction.SkipEmptyTables
-    Public Property Parameters As IEnumerable(Of ISydadexConsulta)
+    Public Property Parameters As IEnumerable(Of IQueryStatement) Implements IBulkAction.Parameters
     Public Property Dialect As SqlDialect = SqlDialect.ODBC
     Public Property ConnectionString As String
     Public Property TargetTable As IIdentifier

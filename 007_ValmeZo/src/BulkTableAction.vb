@@ -37,7 +37,7 @@ Public Class BulkTableAction
     Public Property CreateIfNotExists As Boolean = True Implements IBulkAction.CreateIfNotExists
     Public Property Collation As String
 
-    Public Property Parameters As IEnumerable(Of IQueryStatement)
+    Public Property Parameters As IEnumerable(Of IQueryStatement) Implements IBulkAction.Parameters
 
     ''' <summary>
     ''' Copies only the clean, timeout, create, skip, parameter and source-connection settings. The

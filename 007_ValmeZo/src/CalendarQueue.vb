@@ -2,7 +2,7 @@ Imports Sydadex.Sql
 
 <Obsolete("ESto es obsoleto y se tiene que eliminar")>
 Public MustInherit Class CalendarQueue
-    Inherits IStatic
+    Implements IStatic
     ''' <summary>
     ''' This may be Nothing. The Try methods then do nothing, but JsonEnqueue and EnsureEnqueue
     ''' dereference it directly.

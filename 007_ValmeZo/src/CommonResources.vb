@@ -56,6 +56,16 @@ Public MustInherit Class CommonResources
 
     End Function
 
+    ''' <summary>
+    ''' Descriptions of the virtual views and their columns: one "## schema.view" section each,
+    ''' "- column: text" items (read by crono$crono_views and crono$crono_view_columns).
+    ''' </summary>
+    Public Shared ReadOnly Property CronoViewsDocs As DescriptionDocument
+        Get
+            Return DescriptionDocument.Parse(Assembly.GetStringResource("CronoViews.md"))
+        End Get
+    End Property
+
     Public Shared ReadOnly Property GitIgnore As String
         Get
 

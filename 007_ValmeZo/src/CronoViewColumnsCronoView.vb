@@ -50,7 +50,7 @@ Public Class CronoViewColumnsCronoView
 
             ' Positions are 1-based and follow ColumnNames order.
             Dim order = 1
-            For Each columnName In columns
+            For Each columnName As String In columns
                 ' Column text comes from the doc section for full_name and is null when that
                 ' section is missing.
                 result.Rows.Add(schemaName, viewName, fullName, order, columnName, viewDoc?.Item(columnName))

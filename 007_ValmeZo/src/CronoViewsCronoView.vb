@@ -49,7 +49,7 @@ Public Class CronoViewsCronoView
             Dim fullName = $"{schemaName}.{viewName}"
             ' True only for views implementing StableCronoView.
             Dim isStable = viewType.Implements(Of StableCronoView)
-            Dim category = Language.GetCronoViewCategory(viewType)
+            Dim category = Sydadex.Sql.Language.GetCronoViewCategory(viewType)
             Dim assembly = viewType.Assembly.AssemblyName
             Dim baseType = viewType.BaseType?.Name
             ' Descriptions are looked up by full_name, so they depend on the name rules above.

@@ -90,7 +90,7 @@ Public Class JobFinalAction : Inherits EngineAction
         Catch ex As Exception
             Me.Logger.WriteError(String.Format(Language.Literals.UnexpectedErrorDuringPostToNorterenParameterBetweenParentheses, ex.Message))
             Dim message = String.Format(Language.Literals.ExceptionInParameter, NameOf(PostEventToNorteren))
-            Statics.SystemMail.TrySendMessageCrono(message, ex.Message, ex)
+            Statics.SystemMail.TrySendMessageSydadex(message, ex.Message, ex)
             ' The error is rethrown after logging and mailing, so Invoke logs it again and
             ' moves on to the next step.
             Throw

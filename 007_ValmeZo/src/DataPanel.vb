@@ -1,5 +1,6 @@
 Imports Sydadex.Sql
 Imports ValmeZo.Language
+Imports ValmeZo.Language.Literals
 Imports Sydadex.Sql.Utils
 
 Public Class DataPanel

@@ -6,6 +6,10 @@ Imports System.Text
 Public Class DataProviderSqlServer
     Inherits DataProvider
 
+    Public Sub New(ds As Sydadex.Sql.IDataSource)
+        MyBase.New(ds)
+    End Sub
+
     Public Overrides Function NewConnection() As DbConnection
         Try
             ' With this off, user errors still raise exceptions instead of only InfoMessage

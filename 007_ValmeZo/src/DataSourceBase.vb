@@ -31,14 +31,14 @@ Public MustInherit Class DataSourceBase
     <NoSerialize>
     Public MustOverride ReadOnly Property ConnectionString As String Implements IDataSource.ConnectionString
 
-    Public Property Dialect As SqlDialect Implements IDataSource.Dialect
+    Public Overridable Property Dialect As SqlDialect Implements IDataSource.Dialect
 
     ''' <summary>
     ''' Picks the DataProvider subclass in DataProvider.Create, so it is excluded from JSON.
     ''' </summary>
     Public MustOverride ReadOnly Property DataProviderType As DataProviderType
 
-    Property Name As String Implements IDataSource.Name
+    Overridable Property Name As String Implements IDataSource.Name
 
 
 End Class

@@ -32,7 +32,7 @@ Public Class DataSourceBigQuery
 
     Public Property Region As String
 
-    Public Property CredentialsName As String
+    Public Property CredentialsName As String Implements IDataSourceWithExternalCredentials.CredentialsName
 
     ''' <summary>
     ''' Set at runtime through SetCredentials and not written to JSON. Only CredentialsName is

@@ -14,7 +14,7 @@ Imports System.Net.Mail
 Public Class DatabaseInfo
     Inherits [Object]
 
-    ReadOnly DataSource As IDataSource
+    Friend ReadOnly DataSource As IDataSource
 
     Public Sub New(ds As IDataSource)
         Me.DataSource = ds

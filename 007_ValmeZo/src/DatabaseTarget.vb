@@ -69,7 +69,7 @@ Public Class DatabaseTarget
         ''' </summary>
         Public Property SkipEmptyTables As Boolean = False Implements IBulkAction.SkipEmptyTables
 
-        Public Property Parameters As IEnumerable(Of ISydadexConsulta) Implements IBulkAction.Parameters
+        Public Property Parameters As IEnumerable(Of IQueryStatement) Implements IBulkAction.Parameters
         Public ReadOnly Property SourceConnection As IDataSource Implements IBulkAction.SourceConnection
         Public Sub New(source As ExportSource, query As ExportQuery, schemaName As String)
             ' Callers must pass a query whose Query.Catalog is already set. AllQueriesWithCatalog

@@ -37,7 +37,7 @@ Public Class DataSourceRedshift
     ''' SetCredentials after loading.
     ''' </summary>
     <JsonPropertyOrder(2)>
-    Public Property CredentialsName As String
+    Public Property CredentialsName As String Implements IDataSourceWithExternalCredentials.CredentialsName
     <JsonIgnore>
     Public Property Credentials As AmazonCredentials
     Public Sub SetCredentials(credentials As IVendorCredentials) Implements IDataSourceWithExternalCredentials.SetCredentials

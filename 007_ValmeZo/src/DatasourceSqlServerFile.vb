@@ -18,6 +18,14 @@ Public Class DatasourceSqlServerFile
     Public Property Download As String
     Public Property DownloadDirectory As String
 
+    ''' <summary>An attached database file is served by SQL Server.</summary>
+    <JsonIgnore>
+    Public Overrides ReadOnly Property DataProviderType As DataProviderType
+        Get
+            Return DataProviderType.SqlServer
+        End Get
+    End Property
+
     <JsonIgnore>
     Public Overrides ReadOnly Property ConnectionString As String
         Get

@@ -52,7 +52,7 @@ Public Class DeployCatalogAction
         Next
 
         For Each table In realTables
-            For Each columnName In table.ColumnsToDelete(Me.DataSource)
+            For Each columnName As String In table.ColumnsToDelete(Me.DataSource)
                 Yield New DeployCatalogDropColumnAction(table, columnName)
             Next
         Next

@@ -125,7 +125,7 @@ Public MustInherit Class DialectSydadexView
 
             Dim columns As New List(Of String)
 
-            For Each columnName In ColumnNames
+            For Each columnName As String In ColumnNames
                 ' Every column is typed as a null string, whatever its type in the dialect SQL.
                 Const typeStr As String = "CAST(NULL AS STRING)"
                 columns.Add($"{typeStr} {columnName}".TrimAllWhitespace)

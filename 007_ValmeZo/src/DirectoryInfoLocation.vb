@@ -11,7 +11,7 @@ Public Class DirectoryInfoLocation
     <SerializeAsString>
     Public Property Directory As DirectoryInfo
 
-    Public ReadOnly Property DirectoryName As String
+    Public ReadOnly Property DirectoryName As String Implements IDirectoryLocation.DirectoryName
         Get
             Return Directory.Name
         End Get

@@ -1,7 +1,7 @@
 Imports Crono
 Imports Sydadex.Sql
 
-Public MustInherit Class EngineAction : Implements IShortDescription, IWithSourceLocation
+Public MustInherit Class EngineAction : Implements IShortDescription, IWithSourceLocation, ITextMessage
 
     ''' <summary>
     ''' Runs the action. Actions that write to a CronoLogger of their own override the second form.
@@ -21,6 +21,8 @@ Public MustInherit Class EngineAction : Implements IShortDescription, IWithSourc
 
     <NoSerialize> Public Property StartExecutionDate As Date
     <NoSerialize> Public Property EndExecutionDate As Date?
+    ''' <summary>Code of the calendar event the action stands for (EventEntity, NorterenEvent).</summary>
+    Public Property EventCode As String
 
     ''' <summary>
     ''' Tiempo de ejecución total de la acción, selecciona diferente formas de calcular la duracion apropiada:
@@ -345,6 +347,7 @@ Public MustInherit Class EngineAction : Implements IShortDescription, IWithSourc
     ''' La cantidad de filas devueltas por esta consulta
     ''' </summary>
     <NoSerialize> Public Property RowCount As Long?
+    Private _LogTable As LogTableInfo
     <NoSerialize> Public Property LogTable As LogTableInfo
         Get
             ' When unset, the log table comes from Parent, so one value set on the root reaches

@@ -4,6 +4,8 @@ Public Class ExecuteCodeAction
     Inherits EngineAction
 
     Private ReadOnly SourceCode As String
+    ''' <summary>The code run, after the replacements.</summary>
+    Public Property RenreVo As String
 
     Public Sub New(code As String)
 
@@ -30,7 +32,7 @@ Public Class ExecuteCodeAction
 
         ' ToList parses the whole text before the first instruction is yielded, so a parse
         ' error stops the run before any instruction executes.
-        Dim instructions As List(Of IInstruccion) = RenreVo.Parse(engine).ToList()
+        Dim instructions As List(Of IInstruccion) = ParseAction.Parse(RenreVo, engine).ToList()
 
         For Each instruction In instructions
             Yield New ExecuteInstructionAction(instruction)

@@ -38,4 +38,23 @@ Public Class ExecuteQueryAction
         Return Result
     End Function
 
+    ''' <summary>The data source the query runs on; the engine's connection when Nothing.</summary>
+    Public Property Connection As IDataSource
+
+    ''' <summary>Runs the query (on Connection when set) and hands over its table.</summary>
+    Public Function [Get](engine As EngineContext) As DataTable
+        Dim previous = engine.Connection
+        If Me.Connection IsNot Nothing Then engine.Connection = Me.Connection
+        Try
+            engine.Execute(Me)
+        Finally
+            engine.Connection = previous
+        End Try
+        Return GetData()
+    End Function
+
+    Friend Shared Function ExecuteQuery(action As ExecuteQueryAction, engine As EngineContext) As DataTable
+        Return action.ExecuteQuery(engine)
+    End Function
+
 End Class

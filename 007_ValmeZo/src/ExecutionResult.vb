@@ -9,6 +9,15 @@ Public Class ExecutionResult
     Public Property Exception As Exception
     Public Property Style As MessageStyle
 
+    Public Sub New()
+    End Sub
+
+    ''' <summary>A failure told by its message alone (the Error style, as the exception forms).</summary>
+    Public Sub New(message As String)
+        Me.Message = message
+        Me.Style = Sydadex.Sql.MessageStyle.Error
+    End Sub
+
     Public Sub New(message As String, ex As Exception)
 
         Me.Message = message

@@ -61,7 +61,7 @@ Public Function GetStatementResponseMessage(dataitem As IJsonDataItem, context A
         Throw New SydadexException(Language.Literals.CannotCreateASingleObjectBecauseTheQueryReturnsMultipleRows)
     End If
     If data.Count = 0 Then
-        Return HttpStatusCode.NotFound.ToTextResponseMessage()
+        Return System.Net.HttpStatusCode.NotFound.ToTextResponseMessage()
     End If
     Return data.Single().ToHttpResponseMessage()
 End Function

@@ -1634,6 +1634,7 @@ Public Module ExtensionesDeDataTable
                   dc.DataType)
     End Function
 
+    <Runtime.CompilerServices.Extension>
     Public Function HasPartialResults(dt As DataTable) As Boolean
         Return dt.GetExtendedProperty(Of Boolean)(TableExtendeProperties.PartialResults, False)
     End Function

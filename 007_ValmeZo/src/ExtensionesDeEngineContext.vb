@@ -16,7 +16,7 @@ Public Module ExtensionesDeEngineContext
   <System.Runtime.CompilerServices.Extension()>
   Public Function ProjectName(ByVal engine As EngineContext) As String
     ' The configured project name is tried first. The console argument is the fallback.
-    Return {Function() engine?.ProjectConfig?.ProjectName,
+    Return New Func(Of String)() {Function() engine?.ProjectConfig?.ProjectName,
             Function() EntryAssembly.ConsoleArguments.Project}.Coalesce()
   End Function
 

@@ -23,9 +23,9 @@ Public Module ExtensionesDeStatusCode
     Public Function ToHttpResponseMessage(status As HttpStatusCode) As HttpResponseMessage
         ' Only 404 and 500 get an HTML page. Every other code gets a plain-text body built
         ' from NumberAndText.
-        If status = HttpStatusCode.NotFound Then
+        If status = System.Net.HttpStatusCode.NotFound Then
             Return CommonResources.Response404.ToHtmlResponseMessage(status)
-        ElseIf status = HttpStatusCode.InternalServerError Then
+        ElseIf status = System.Net.HttpStatusCode.InternalServerError Then
             Return CommonResources.Response500.ToHtmlResponseMessage(status)
         Else
             Return ToTextResponseMessage(status)

@@ -1267,8 +1267,8 @@ Public Module ExtensionesDeString
   <Runtime.CompilerServices.Extension>
   Public Function ToMailAddress(mailAddress As String, Optional displayName As String = Nothing) As MailAddress
     mailAddress = mailAddress.EmptyIfNull.TrimAllWhitespace
-    If mailAddress.IsNullOrWhiteSpace Then Return Nothing
-    If displayName.IsNullOrWhiteSpace Then Return New MailAddress(mailAddress)
+    If String.IsNullOrWhiteSpace(mailAddress) Then Return Nothing
+    If String.IsNullOrWhiteSpace(displayName) Then Return New MailAddress(mailAddress)
     Return New MailAddress(mailAddress, displayName)
   End Function
 
@@ -1418,6 +1418,7 @@ Public Module ExtensionesDeString
     Return text
   End Function
 
+  <Runtime.CompilerServices.Extension>
   Public Function EncryptWithYamlHeader(text As String, password As String) As String
     ' 1. Encriptar el texto en una sola línea continua (esto lo sigue haciendo el método existente)
     Dim continuousEncryptedValue As String = text.Encrypt(password)
@@ -1459,6 +1460,7 @@ Public Module ExtensionesDeString
   End Function
 
   ' Determina si el texto está encriptado mediante la lectura del Header en yaml
+  <Runtime.CompilerServices.Extension>
   Public Function IsEncrypted(textOrYamlHeader As String) As Boolean
     ' The key read here is this function's own name. It must stay equal to the "IsEncrypted" key
     ' that EncryptWithYamlHeader writes; renaming either side stops existing headers from being
@@ -1738,7 +1740,7 @@ Public Module ExtensionesDeString
   ''' </summary>
   <Runtime.CompilerServices.Extension>
   Public Function RegExMatches(txt As String, regEx As String, opt As RegexOptions) As MatchCollection
-    Return Regex.Matches(txt, regEx, opt)
+    Return System.Text.RegularExpressions.Regex.Matches(txt, regEx, opt)
   End Function
 
   ''' <summary>

@@ -475,6 +475,7 @@ Public Module ExtensionesDeType
     ''' <summary>
     ''' Devuelve la definición genérica del primer tipo genérico encontrado.
     ''' </summary>
+    <Runtime.CompilerServices.Extension>
     Public Function GenericTypeDefinition(classType As Type) As Type
         If classType Is Nothing Then Return Nothing
         If classType.IsGenericTypeDefinition Then Return classType

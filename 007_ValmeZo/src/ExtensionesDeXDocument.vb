@@ -642,12 +642,12 @@ Public Module ExtensionesDeXDocument
 	End Function
 
 	<Extension()> _
-	Public Function ToTextResponseMessage(ByVal node As XText, Optional ByVal statusCode As HttpStatusCode = HttpStatusCode.OK) As HttpResponseMessage
+	Public Function ToTextResponseMessage(ByVal node As XText, Optional ByVal statusCode As HttpStatusCode = System.Net.HttpStatusCode.OK) As HttpResponseMessage
 		Return ExtensionesDeString.ToHttpResponseMessage(ExtensionesDeString.ToStringContent(node.Value, MimeType.Text, Encoding.UTF8), statusCode)
 	End Function
 
 	<Extension()> _
-	Public Function ToHtmlResponseMessage(ByVal xdoc As XDocument, Optional ByVal status As HttpStatusCode = HttpStatusCode.OK) As HttpResponseMessage
+	Public Function ToHtmlResponseMessage(ByVal xdoc As XDocument, Optional ByVal status As HttpStatusCode = System.Net.HttpStatusCode.OK) As HttpResponseMessage
 		' Scripts are fixed on the root before serializing. ToStringContent also clears the
 		' doctype internal subset on xdoc.
 		xdoc.Root.FixScripts

@@ -3,7 +3,7 @@
 ''' the path directories.
 ''' </summary>
 Public MustInherit Class Files
-    Inherits Sydadex.Sql.IStatic
+    Implements Sydadex.Sql.IStatic
 
     Public Const ProjectFileName As String = "Sydadex.etlproj"
     Public Const SiteConfigFileName As String = "site.config"

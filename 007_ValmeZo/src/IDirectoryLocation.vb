@@ -1,6 +1,7 @@
 Public Interface IDirectoryLocation
     Inherits ILocation
 
+    ReadOnly Property DirectoryName As String
     Sub Create()
     ''' <summary>
     ''' This returns the concrete FileLocation, while CombineDirectory returns the interface.

@@ -122,5 +122,8 @@ Public Enum Images16
     Google
     AmazonAws
 
+    Schema
+    [Function]
+
 ' ReSharper restore InconsistentNaming
 End Enum

@@ -72,5 +72,8 @@ Public Enum Images32
     AmazonAws
 #End Region
 
+    Annotations5
+    disk6
+
 ' ReSharper restore InconsistentNaming
 End Enum

@@ -4,7 +4,7 @@ Imports System.Collections.Concurrent
 ''' property keeps its own value.
 ''' </summary>
 Public MustInherit Class InstanceMemorizer(Of T)
-    Inherits Sydadex.Sql.IStatic
+    Implements Sydadex.Sql.IStatic
 
     Private Shared SharedDic As New ConcurrentDictionary(Of String, Object)
     Private Shared DicInstances As New ConcurrentDictionary(Of T, ConcurrentDictionary(Of String, Object))

@@ -133,7 +133,7 @@ Public Class JsonCronoView
         Catch ex As CronoWebException
             ' A web error with no response counts as status 500, so listing 500 in
             ' IgnoreHttpStatusCodes also hides requests that got no response.
-            Dim status As Integer = CInt((ex.Response?.StatusCode).IfIsNull(New Nullable(Of HttpStatusCode)(HttpStatusCode.InternalServerError)).Value)
+            Dim status As Integer = CInt((ex.Response?.StatusCode).IfIsNull(New Nullable(Of HttpStatusCode)(System.Net.HttpStatusCode.InternalServerError)).Value)
             ' A null list ignores no status. For example, with {404} a 404 returns Nothing and
             ' that location is skipped.
             If EmptyIfNull(Me.IgnoreHttpStatusCodes).Contains(status) Then

@@ -22,5 +22,8 @@ Public Enum Languages
     <Sql.Description("it", GetType(Language.Literals), "Italian"), Image(Images16.FlagItaly, Images32.FlagItaly)> Italian
     <Sql.Description("no", GetType(Language.Literals), "Norse"), Image(Images16.FlagNorway, Images32.FlagNorway)> Norse
     <Sql.Description("ru", GetType(Language.Literals), "Russian"), Image(Images16.FlagRussia, Images32.FlagRussia)> Russian
+
+    ''' <summary>No language chosen (a catalog without preference).</summary>
+    Unknown
     ' ReSharper restore InconsistentNaming
 End Enum

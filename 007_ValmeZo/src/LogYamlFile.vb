@@ -20,7 +20,7 @@ Public Class LogYamlFile
         Get
 
             ' Stored Message first, then Title, then DefaultMessage.
-            Return {
+            Return New Func(Of String)() {
                     Function() GetString("Message"),
                     Function() Title,
                     Function() DefaultMessage
@@ -49,7 +49,7 @@ Public Class LogYamlFile
     Public Property Author As String
         Get
             ' Stored Author first, then ProjectName, then ComputerName, then DefaultAuthor.
-            Return {
+            Return New Func(Of String)() {
                     Function() GetString("Author"),
                     Function() ProjectName,
                     Function() ComputerName,

@@ -28,7 +28,7 @@ Public Class MailConfiguration
    ''' Only host and port are required; credentials and addresses are not checked here.
    ''' </summary>
    Public Function IsValid() As Boolean
-      Return Not Host.IsNullOrWhiteSpace AndAlso Port <> 0
+      Return Not String.IsNullOrWhiteSpace(Host) AndAlso Port <> 0
    End Function
 
    Public Function SmtpClient() As Mail.SmtpClient
@@ -117,7 +117,7 @@ Public Class MailConfiguration
       Dim dtStart As DateTime = Now
       ' Polls every 100 ms and gives up after about 10 seconds with no bytes.
       While socket.Available = 0
-         If SecondsElapsed(dtStart, Seconds) > 10 Then
+         If dtStart.SecondsElapsed(0) > 10 Then
             Return False
          End If
          Threading.Thread.Sleep(100)

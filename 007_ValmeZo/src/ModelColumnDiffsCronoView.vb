@@ -124,7 +124,7 @@ Inherits ProjectCodeCronoView
       Dim result = statements.ToList
       ' A statement whose load has a query wins, otherwise the first Model instruction is used.
       ' Nothing skips the group.
-      Return If(result.FirstOrDefault(Function(m) ModelColumnsCronoView.ModelLoadOf(m.Statement)?.QueryStatement IsNot Nothing),
+      Return If(result.FirstOrDefault(Function(m) ModelColumnsSydadexView.ModelLoadOf(m.Statement)?.QueryStatement IsNot Nothing),
                 result.FirstOrDefault(Function(m) m.Statement.Type = InstructionType.Model))
    End Function
 
@@ -134,7 +134,7 @@ Inherits ProjectCodeCronoView
    ''' </summary>
    Public Shared Function TableIdOf(goal As ProjectModel) As IIdentifier
       ' The load's target table takes precedence over the model name.
-      Return If(ModelColumnsCronoView.ModelLoadOf(goal.Statement)?.TargetTable, goal.Statement.Model)
+      Return If(ModelColumnsSydadexView.ModelLoadOf(goal.Statement)?.TargetTable, goal.Statement.Model)
    End Function
 
    ''' <summary>
@@ -142,10 +142,10 @@ Inherits ProjectCodeCronoView
    ''' the declared model columns as they end up in the table.
    ''' </summary>
    Public Shared Function GoalColumns(goal As ProjectModel, context As TranspileContext) As List(Of IColumn)
-      Dim load = ModelColumnsCronoView.ModelLoadOf(goal.Statement)
+      Dim load = ModelColumnsSydadexView.ModelLoadOf(goal.Statement)
       Return If(load Is Nothing,
                 goal.Statement.ModelColumns.Select(AddressOf TableColumn).ToList,
-                ModelColumnsCronoView.LoadColumns(load, context, goal.Name))
+                ModelColumnsSydadexView.LoadColumns(load, context, goal.Name))
    End Function
 
    ''' <summary>
@@ -153,7 +153,7 @@ Inherits ProjectCodeCronoView
    ''' which have no counterpart in the model.
    ''' </summary>
    Public Shared Function AuditNames(goal As ProjectModel, engine As EngineContext) As HashSet(Of String)
-      Dim load = ModelColumnsCronoView.ModelLoadOf(goal.Statement)
+      Dim load = ModelColumnsSydadexView.ModelLoadOf(goal.Statement)
       ' Without a load the set is empty, so no column is flagged as audit.
       Return If(load Is Nothing,
                 New HashSet(Of String)(StringComparer.OrdinalIgnoreCase),

@@ -46,7 +46,7 @@ Public Class ModelColumnsSydadexView : Inherits ProjectCodeCronoView : Implement
 
     ' The statements use the same Filter as the columns, so types are resolved only for listed
     ' models.
-    For Each warning In ResolveDataTypes(columns, ModelStatementsSydadexView.Filtered(project.ModelStatements, Filter), context)
+    For Each warning In ResolveDataTypes(columns, ModelStatementsCronoView.Filtered(project.ModelStatements, Filter), context)
       logger?.WriteWarning(String.Format(Language.Literals.TheTypesOfTheModelCouldNotBeDeducedFromParameterBetweenQuotesColonParameter, warning.Item1.Path, warning.Item2.MessageWithCode()))
     Next
 

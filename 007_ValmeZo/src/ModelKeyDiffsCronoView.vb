@@ -87,7 +87,7 @@ Public Class ModelKeyDiffsCronoView
 			Dim goal As ProjectModel = ModelColumnDiffsCronoView.GoalOf(g)
 
 			If goal IsNot Nothing Then
-				rows.AddRange(Diff(goal, ModelKeysCronoView.Keys(g, engine.EtlOptions), connection, engine))
+				rows.AddRange(Diff(goal, ModelKeysSydadexView.Keys(g, engine.EtlOptions), connection, engine))
 			End If
 		Next
 

@@ -56,7 +56,7 @@ Public Class ModelKeysSydadexView
 
         Dim matcher As New FilterPatterns(Filter)
 
-        Dim statements = ModelStatementsSydadexView.Filtered(project.ModelStatements, Filter)
+        Dim statements = ModelStatementsCronoView.Filtered(project.ModelStatements, Filter)
 
         Dim modelKeys = Keys(statements, options)
 

@@ -45,7 +45,7 @@ Public Class ModelsSydadexView
     End Property
 
     Public Overrides Function Table(project As ProjectParseResult) As Data.DataTable
-        Dim statements = ModelStatementsSydadexView.Filtered(project.ModelStatements, Filter)
+        Dim statements = ModelStatementsCronoView.Filtered(project.ModelStatements, Filter)
         Return ToTable(statements)
     End Function
 
@@ -53,7 +53,7 @@ Public Class ModelsSydadexView
         ' Options may be Nothing here, and BusinessKeyColumns then adds no date column.
         Dim options = TryCast(context?.EngineContext, EngineContext)?.EtlOptions
 
-        Dim statements = ModelStatementsSydadexView.Filtered(project.ModelStatements, Filter)
+        Dim statements = ModelStatementsCronoView.Filtered(project.ModelStatements, Filter)
         Return ToTable(statements, options)
     End Function
 

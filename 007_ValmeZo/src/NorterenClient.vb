@@ -45,15 +45,15 @@ Public Class NorterenClient
         Return Put(Of NorterenFollower, NorterenFollower)($"project/{projectId}/users", obj)
     End Function
 
-    Public Function UpdateEvent(owner As String, shortName As String, eventId As String, ev As NorterenEvent) As NorterenEvent
-        Return Put(Of NorterenEvent, NorterenEvent)($"event/{owner}/{shortName}/{eventId}", ev)
+    Public Function UpdateEvent(owner As String, shortName As String, eventId As String, ev As Sydadex.API.Norteren.NorterenEvent) As Sydadex.API.Norteren.NorterenEvent
+        Return Put(Of Sydadex.API.Norteren.NorterenEvent, Sydadex.API.Norteren.NorterenEvent)($"event/{owner}/{shortName}/{eventId}", ev)
     End Function
 
-    Public Function InsertEvent(owner As String, shortName As String, ev As NorterenEvent) As NorterenEvent
-        Return Post(Of NorterenEvent, NorterenEvent)($"event/{owner}/{shortName}", ev)
+    Public Function InsertEvent(owner As String, shortName As String, ev As Sydadex.API.Norteren.NorterenEvent) As Sydadex.API.Norteren.NorterenEvent
+        Return Post(Of Sydadex.API.Norteren.NorterenEvent, Sydadex.API.Norteren.NorterenEvent)($"event/{owner}/{shortName}", ev)
     End Function
 
-    Public Function DeleteEvent(ev As NorterenEvent) As JsonMessage
+    Public Function DeleteEvent(ev As Sydadex.API.Norteren.NorterenEvent) As JsonMessage
         ' The event is addressed by its NorterenId and Id, so ev must not be null.
         Return Delete(Of JsonMessage)($"event/{ev.NorterenId}/{ev.Id}")
     End Function

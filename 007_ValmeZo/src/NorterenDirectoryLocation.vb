@@ -18,7 +18,7 @@ Public Class NorterenDirectoryLocation
         Me.Uri = path.ToUri
     End Sub
 
-    Public Property Uri As System.Uri Implements IDirectoryLocation.Uri
+    Public Property Uri As System.Uri Implements INorterenLocation.Uri
         Get
             Return Me.GetUri
         End Get
@@ -134,7 +134,7 @@ Public Class NorterenDirectoryLocation
     End Property
 
     Private _AuthorizationHeader As String
-    Public Property AuthorizationHeader As String
+    Public Property AuthorizationHeader As String Implements INorterenLocation.AuthorizationHeader
         Get
             ' An explicitly set header wins. Otherwise the current web token's header is read on
             ' every access, and the result is Nothing if there is no current token.

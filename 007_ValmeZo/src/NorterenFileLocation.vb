@@ -104,27 +104,27 @@ Public Class NorterenFileLocation
     Public ReadOnly Property ReadAllBytesEndpoint As Uri
         Get
             ' Endpoint properties are computed on each access rather than stored.
-            Return NorterenProjectEndpoint(Me, "ReadAllBytes")
+            Return ExtensionesDeNorterenLocation.NorterenProjectEndpoint(Me, "ReadAllBytes")
         End Get
     End Property
     Public ReadOnly Property WriteBytesEndpoint As Uri
         Get
-            Return NorterenProjectEndpoint(Me, "WriteBytes")
+            Return ExtensionesDeNorterenLocation.NorterenProjectEndpoint(Me, "WriteBytes")
         End Get
     End Property
     Public ReadOnly Property DeleteEndpoint As Uri
         Get
-            Return NorterenProjectEndpoint(Me, "Delete")
+            Return ExtensionesDeNorterenLocation.NorterenProjectEndpoint(Me, "Delete")
         End Get
     End Property
     Public ReadOnly Property ExistsEndpoint As Uri
         Get
-            Return NorterenProjectEndpoint(Me, "Exists")
+            Return ExtensionesDeNorterenLocation.NorterenProjectEndpoint(Me, "Exists")
         End Get
     End Property
     Public ReadOnly Property GetIsReadOnly As Uri
         Get
-            Return NorterenProjectEndpoint(Me, "IsReadOnly")
+            Return ExtensionesDeNorterenLocation.NorterenProjectEndpoint(Me, "IsReadOnly")
         End Get
     End Property
 End Class

@@ -4,6 +4,8 @@ Public Class ParseAction
     Inherits EngineAction(Of IEnumerable(Of IInstruccion))
 
     Private Property RenreVoToParse As String
+    ''' <summary>The text parsed, after the replacements.</summary>
+    Public Property RenreVo As String
 
     Public Sub New()
     End Sub

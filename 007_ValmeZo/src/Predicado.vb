@@ -1,6 +1,7 @@
 Imports System.Collections.Generic
 Imports System.Linq
 Imports ValmeZo.Language
+Imports ValmeZo.Language.Literals
 Imports Sydadex.Sql
 
 Public Class Predicados

@@ -6,4 +6,5 @@ Public Enum ProceduresViewMode
     <Description(GetType(Language.Literals), "ShowProcedureList")> ProcedureList
     <Description(GetType(Language.Literals), "ShowCallFlowOfTheMainProcedures")> Workflow
     <Description(GetType(Language.Literals), "ShowProjectFiles")> FileList
+    <Description(GetType(Language.Literals), "Connection")> ByConnection
 End Enum

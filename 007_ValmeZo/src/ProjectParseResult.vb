@@ -54,8 +54,8 @@ Partial Public NotInheritable Class ProjectParseResult
         _ModelStatements = New Lazy(Of List(Of ProjectModel))(Function() ModelStatementsCronoView.Sorted(Me.Files.SelectMany(Function(f) f.Models)))
         ' Keys and columns read ModelStatements, so first access to either also builds the sorted
         ' model list.
-        _ModelKeys = New Lazy(Of List(Of ModelKey))(Function() ModelKeysCronoView.Keys(ModelStatements, Nothing))
-        _ModelColumns = New Lazy(Of List(Of ModelColumn))(Function() ModelColumnsCronoView.Columns(ModelStatements))
+        _ModelKeys = New Lazy(Of List(Of ModelKey))(Function() ModelKeysSydadexView.Keys(ModelStatements, Nothing))
+        _ModelColumns = New Lazy(Of List(Of ModelColumn))(Function() ModelColumnsSydadexView.Columns(ModelStatements))
         _Workflows = New Lazy(Of List(Of WorkflowFile))(Function() WorkflowsCronoView.All(Me.Root, Me.Files))
         _DefinedNames = New Lazy(Of HashSet(Of String))(Function() DefinedNamesOf(Me.Files))
     End Sub

@@ -20,7 +20,7 @@ Public Class SelectCountAction
 
     Protected Overrides Sub Invoke(jobEngine As EngineContext, logger As CronoLogger)
 
-        Dim parsed As IInstruccion = SelectCount.ParseSingle(jobEngine)
+        Dim parsed As IInstruccion = ParseAction.ParseSingle(SelectCount, jobEngine)
         Dim query As New ExecuteQueryAction(DirectCast(parsed, SqlStm))
         query.Connection = Me.Connection
         ' The count is read from the first column of the first row and widened to Long.
@@ -33,7 +33,7 @@ Public Class SelectCountAction
         Return SelectCountAction.Execute(engine.Connection, table, engine)
     End Function
 
-    Public Shared Function Execute(conextin As IDataSource, table As String,
+    Public Overloads Shared Function Execute(conextin As IDataSource, table As String,
                                    engine As EngineContext) As Long
 
         Dim ds As New SelectCountAction() With {.Connection = conextin, .TableName = table}

@@ -208,7 +208,7 @@ Public MustInherit Class SydadexDirectories
         Get
             ' Candidates in order of preference: configured backup folder, then local app
             ' data, then temp.
-            Return {Function() Config.Common?.BakDirectory,
+            Return New Func(Of DirectoryInfo)() {Function() Config.Common?.BakDirectory,
                     Function() Sydadex.Sql.Directories.LocalAppDataDirectory?.CombineDirectory("BAKS"),
                     Function() TempDirectory?.CombineDirectory("BAKS")}.Coalesce?.CreateIfNotExists
         End Get

@@ -20,7 +20,7 @@ Public Class SydadexServerDirectoryLocation
     ''' SydadexServerDrive and Path.
     ''' </summary>
     <NoSerialize>
-    Public ReadOnly Property Uri As Uri Implements IDirectoryLocation.Uri, IGeneralPathParentItem(Of IDirectoryLocation).Uri
+    Public ReadOnly Property Uri As Uri Implements IGeneralPathParentItem(Of IDirectoryLocation).Uri
         Get
             Return Me.PathUri
         End Get

@@ -55,7 +55,7 @@ Public Class UriLocation
 
     Public Property Method As HttpMethod = HttpMethod.Get
 
-    Public ReadOnly Property DirectoryName As String
+    Public ReadOnly Property DirectoryName As String Implements IDirectoryLocation.DirectoryName
         Get
             ' The trailing slash is trimmed first, so ".../reports/" takes its name from
             ' ".../reports".

@@ -19,6 +19,10 @@ Public MustInherit Class Uris
 
 	Public Shared ReadOnly Property Norteren As Uri = New Uri("https://norteren.net")
 	Public Shared ReadOnly Property NorterenStorageWorker As Uri = New Uri(If(Environment.GetEnvironmentVariable("NORTEREN_STORAGE_URL"), "https://storage-norteren-net-worker.sydadex-net.workers.dev"))
+	''' <summary>Host of the projects' content: owner/project/method/path (the storage worker).</summary>
+	Public Shared ReadOnly Property NorterenContent As Uri = NorterenStorageWorker
+	''' <summary>Reads a stored secret named by a request header.</summary>
+	Public Shared ReadOnly Property NorterenSecret As Uri = ApiNorterenUri.CombineUrl("secret")
 
 	Public Shared ReadOnly Property DevHelpUri As Uri = New Uri("https://dev.sydadex.org")
 

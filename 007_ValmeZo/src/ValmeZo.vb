@@ -20,7 +20,7 @@ Public class EventEntity
         Me.New()
         Me.Name = action.Text
         Me.EventCode = action.EventCode
-        Me.StartDate = action.Date
+        Me.StartDate = action.StartExecutionDate
         Me.EndDate = action.EndExecutionDate
         Me.IsError = action.IsError
         Me.ErrorMessage = action.ExceptionMessage
@@ -96,7 +96,7 @@ Public class NorterenEvent
         Me.New()
         Me.Name = action.Text
         Me.EventCode = action.EventCode
-        Me.StartDate = action.Date
+        Me.StartDate = action.StartExecutionDate
         Me.EndDate = action.EndExecutionDate
         Me.IsError = action.IsError
         Me.ErrorMessage = action.ExceptionMessage

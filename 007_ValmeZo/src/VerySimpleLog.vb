@@ -1,13 +1,13 @@
 Imports Sydadex.Sql
 
 Public Class VerySimpleLog
-    Inherits SimpleLog
+    Implements SimpleLog
     ''' <summary>
     ''' Lines build up in memory; Send mails all of them and keeps them.
     ''' </summary>
     Dim items As New List(Of String)
 
-    Sub WriteLog(text As String)
+    Sub WriteLog(text As String) Implements SimpleLog.WriteLog
         items.Add(text)
     End Sub
 

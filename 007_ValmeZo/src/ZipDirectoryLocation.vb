@@ -16,7 +16,7 @@ Public Class ZipDirectoryLocation
 ''' </summary>
 Public ReadOnly Property Localizator As String Implements ILocation.Localizator
 
-    Public ReadOnly Property DirectoryName As String
+    Public ReadOnly Property DirectoryName As String Implements IDirectoryLocation.DirectoryName
         Get
             Dim ult = Me.Localizator.TrimSlashes.SplitSlashes.LastOrDefault
             If ult Is Nothing Then Return Nothing

@@ -644,9 +644,9 @@ Public Class Column
 
             If Me.ColumnAlias IsNot Nothing Then
                 Return Me.ColumnAlias.Name
-            ElseIf Me.Expression.IsColumnName Then
+            ElseIf Me.Expression.ColumnIdentifier IsNot Nothing Then
                 ' A plain column reference uses the last part of its identifier, e.g.
-                ' "t.Sales" gives "Sales".
+                ' "t.Sales" gives "Sales". A variable or a parenthesized column is no such reference.
                 Return Me.Expression.ColumnIdentifier.Partes().Last
             ElseIf Me.SelectStm Is Nothing Then
                 Return ""

@@ -80,6 +80,13 @@ Class ColumnName
         End Get
     End Property
     Friend Overrides Function Code(ByVal config As Config) As SqlString
+        ' As a value in an expression (<value> ::= <ColumnName>) the name is an identifier: IdentifierValue
+        ' resolves it (table fields, columns of the select by alias, business objects, variables, renames).
+        ' Written here only as a name, "Sold / Lines" stayed alias text inside the select that defines them.
+        If TypeOf Padre Is ExpressionUnary Then
+            If Me.TieneMarcaBK AndAlso config.OutputType = CodeType.RenreVo Then Return "#" & MyBase.Code(config).SQL
+            Return MyBase.Code(config)
+        End If
         Dim l As New List(Of String)
         ' RenreVo writes the BK mark as a "#" glued to the name (that is how IdentifierValue reads it back).
         If Me.TieneMarcaBK AndAlso config.OutputType = CodeType.RenreVo Then Return "#" & FullName

@@ -1,4 +1,4 @@
-Friend Class EtlStatement
+﻿Friend Class EtlStatement
     Inherits DMLStm
     Implements IConsultaMaterializada
     Implements IEtlStatement
@@ -30,6 +30,11 @@ Friend Class EtlStatement
     Friend Overridable ReadOnly Property AddCreateTable As Boolean
         Get
             Return False
+        End Get
+    End Property
+    Private ReadOnly Property IEtlStatement_AddCreateTable As Boolean Implements IEtlStatement.AddCreateTable
+        Get
+            Return AddCreateTable
         End Get
     End Property
     Public Overridable ReadOnly Property AddBusinessKey As Boolean Implements IEtlStatement.AddBusinessKey
@@ -561,7 +566,7 @@ Friend Class EtlStatement
             _AliasName = value
         End Set
     End Property
-    Public ReadOnly Property CreateTable As ICreateTable
+    Public ReadOnly Property CreateTable As ICreateTable Implements IEtlStatement.CreateTable
         Get
             Return Nothing
         End Get

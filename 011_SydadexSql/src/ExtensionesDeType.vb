@@ -852,14 +852,14 @@ Public Module ExtensionesDeType
 
     <System.Runtime.CompilerServices.Extension>
     Public Function GetCategory(t As Type) As String
-        Dim a As CategoryAttribute = t.GetAttribute(Of CategoryAttribute)
+        Dim a As System.ComponentModel.CategoryAttribute = t.GetAttribute(Of System.ComponentModel.CategoryAttribute)
         If a Is Nothing Then Return Nothing
         Return a.Category
     End Function
 
     <System.Runtime.CompilerServices.Extension>
     Public Function GetDescription(t As Type) As String
-        Dim a As DescriptionAttribute = t.GetAttribute(Of DescriptionAttribute)
+        Dim a As System.ComponentModel.DescriptionAttribute = t.GetAttribute(Of System.ComponentModel.DescriptionAttribute)
         If a Is Nothing Then Return Nothing
         Return a.Description
     End Function

@@ -1,4 +1,4 @@
-Friend Class FunctionName
+﻿Friend Class FunctionName
     Inherits Identifier
 
     Public Sub New(ByVal nombreCompleto As String)
@@ -10,7 +10,9 @@ Friend Class FunctionName
     End Function
 
     Public Overridable Function FunctionCode(functionValue As FunctionValue, config As Config) As SqlString
-        Return $"{Me.Code(config)}({functionValue.FunctionArguments.Code(config)})"
+        ' The OVER clause written after the call (it was dropped: ROW_NUMBER() OVER (...) came out as ROW_NUMBER()).
+        Dim over = functionValue.OverClause
+        Return $"{Me.Code(config)}({functionValue.FunctionArguments.Code(config)})" & If(over Is Nothing, "", " " & over.Code(config).SQL)
     End Function
 
     Friend Overrides Function Code(config As Config) As SqlString

@@ -1,4 +1,4 @@
-Friend Class IdentifierValue
+﻿Friend Class IdentifierValue
     Inherits Identifier
     'No es igual identifier.name que identifiervalue.identifiername!!!!
     Friend Property TieneMarcaBK() As Boolean
@@ -273,7 +273,7 @@ Friend Class IdentifierValue
         ' nesting depth. A depth above 10 raises RecursiveException.
         If Me._infraObjeto Is Nothing AndAlso Me.Objeto IsNot Nothing Then
             Dim sqlAuxiliar = $"SELECT ({Objeto.Definition?.RenreVo}) FROM DATABASE {Me.Catalog.Name.EncorchetaSiToca}"
-            Dim selectAux = Me.Catalog.ParseSingleSelect(sqlAuxiliar)
+            Dim selectAux = sqlAuxiliar.ParseSingleSelect(Me.Catalog)
             selectAux.PadreSalto = Me.SelectStm
             _infraObjeto = selectAux.Columns.Single.Expression
             _infraObjeto.Catalog = Me.Catalog

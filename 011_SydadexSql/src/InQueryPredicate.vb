@@ -1,4 +1,4 @@
-Imports System.Runtime.CompilerServices
+﻿Imports System.Runtime.CompilerServices
 
 Friend Class InQueryPredicate
 	Inherits Predicate
@@ -26,7 +26,7 @@ Friend Class InQueryPredicate
 			Dim Conditions = Expressions.Count.Range(0) _
 							.Select(Function(i) New With {i, .expr = Expressions.ElementAt(i)}) _
 							.Select(Function(x) New With {.Pair = x, .name = SubqueryColumns.ElementAt(x.i).Alias.EncorchetaAliasSiToca(config.Dialect)}) _
-							.Select(Function(x) $"{x.Pair.expr.Code(config)}={SubqueryName}.{x.name}").JoinAND
+							.Select(Function(x) $"{CodigoExterior(x.Pair.expr, config)}={SubqueryName}.{x.name}").JoinAND
 			Dim Exists As String
 			' With WITH syntax the subquery is declared once through GetWithItem and referenced
 			' here only by name; otherwise it is inlined as a derived table under the same name.
@@ -55,6 +55,24 @@ Friend Class InQueryPredicate
 			Return SQ.IsFromDatabase AndAlso UQ.IsFromDatabase
 		End Get
 	End Property
+
+	''' <summary>
+	''' A left operand as the EXISTS sees it. Inside EXISTS (SELECT 1 FROM subquery WHERE b=subquery.b) a bare
+	''' column b names the subquery's own column (the condition is then always true), so a bare column of a
+	''' select over one table is qualified with that table's alias (or name): t.b=subquery1.b.
+	''' </summary>
+	Private Function CodigoExterior(expr As Expression, config As Config) As String
+		Dim codigo As String = expr.Code(config).SQL
+		Dim exterior = SelectStm
+		If exterior Is Nothing OrElse exterior.IsFromDatabase OrElse Not expr.IsColumnName Then Return codigo
+		If expr.ColumnIdentifier Is Nothing OrElse expr.ColumnIdentifier.Partes.Count <> 1 Then Return codigo
+		Dim tablas = exterior.FromClause?.Tables?.ToList
+		If tablas Is Nothing OrElse tablas.Count <> 1 Then Return codigo
+		Dim tabla = tablas.Single
+		Dim conAlias = tabla.AliasName IsNot Nothing AndAlso Not String.IsNullOrEmpty(tabla.AliasName.Name)
+		If Not conAlias AndAlso Not TypeOf tabla.ResultSet Is TableFilteredResultSet Then Return codigo
+		Return $"{tabla.TableAlias.EncorchetaSiToca(config.ActualDialect)}.{codigo}"
+	End Function
 
 	Private Function SubqueryCode(Config As Config) As String
 		Return CType(UnionStatement.Nodes.Single, SelectStm).Code(Config).SQL

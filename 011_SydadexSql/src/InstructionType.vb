@@ -255,4 +255,49 @@ Public Enum InstructionType
 	<Description("INFO")>
 	INFO
 
+	' Names the ETL engine (Sydadex.Etl) reads. Each equals the type of the statements it stands for, so a
+	' statement's Type matches it: a deploy phase keeps the statements of its type (DeployStepAction), a TipoCreate
+	' groups them (SydadexFile). Explicit values, so the members above keep their numbers.
+	<Description("CREATE VIRTUAL VIEW")>
+	CreateVirtualView = 1000
+
+	' No statement of the grammar declares a type: the phase stays, empty.
+	<Description("CREATE TYPE")>
+	TypeDeployment = 1001
+
+	<Description("CREATE DATABASE")>
+	DATABASE = CreateDatabase
+	<Description("CREATE SCHEMA")>
+	SCHEMA = CreateSchema
+	<Description("CREATE FUNCTION")>
+	[FUNCTION] = CreateFunction
+	<Description("CREATE INDEX")>
+	INDEX = CreateIndex
+	<Description("DECLARE STRATEGY")>
+	STRATEGY = DeclareStrategy
+	<Description("START TRANSACTION")>
+	Transact = StartTransaction
+	<Description("UNION")>
+	SelectStatement = Union
+	<Description("CREATE DATABASE")>
+	DatabaseDeployment = CreateDatabase
+	<Description("CREATE SCHEMA")>
+	SchemaDeployment = CreateSchema
+	<Description("CREATE TABLE")>
+	TableDeployment = CreateTable
+	<Description("LOAD")>
+	TableLoadDeployment = Load
+	<Description("ETL")>
+	TableCopyDeployment = [Etl]
+	<Description("CREATE INDEX")>
+	IndexDeployment = CreateIndex
+	<Description("ALTER TABLE")>
+	TableCreationDeployment = AlterTable
+	<Description("FREE SQL")>
+	RawDeployment = FreeSql
+	<Description("CREATE VIEW")>
+	ViewDeployment = CreateView
+	<Description("INSERT")>
+	DataDeployment = Insert
+
    End Enum

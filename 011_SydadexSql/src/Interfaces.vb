@@ -1,4 +1,4 @@
-Imports System.ComponentModel
+﻿Imports System.ComponentModel
 
 Friend Interface CustomSelect
     Property Columns As ColumnsClause
@@ -143,6 +143,10 @@ Public Interface ICreateProcedure
     Function TargetTables() As IEnumerable(Of IIdentifier)
     ReadOnly Property Loads As IEnumerable(Of IEtlStatement)
     ReadOnly Property CreateProcedureName As String
+    ''' <summary>Named after the table its body loads (the table's load-procedure name).</summary>
+    ReadOnly Property Autonamed As Boolean?
+    ''' <summary>The full name of the one table the body loads; Nothing when it loads none or several.</summary>
+    ReadOnly Property BodyTableName As String
 End Interface
 
 Public Interface ICreateTable
@@ -265,6 +269,10 @@ Public Interface IEtlStatement
     ReadOnly Property StrategyName As String
     ReadOnly Property AddColumns As Boolean
     ReadOnly Property AddBusinessKey As Boolean
+    ''' <summary>The CREATE TABLE of the target the load states, if any.</summary>
+    ReadOnly Property CreateTable As ICreateTable
+    ''' <summary>Whether the load creates its target table (a strategy with ADD CREATE TABLE).</summary>
+    ReadOnly Property AddCreateTable As Boolean
 End Interface
 
 Friend Interface IEvaluable

@@ -157,7 +157,7 @@ Public MustInherit Class Language
       If _SystemFunctionVariables Is Nothing Then
         ' Only ArgumentlessFunctionName types that carry a DescriptionAttribute are included, and
         ' the description text is the word that is added.
-        Dim sql = ConcreteTypes(GetType(ArgumentlessFunctionName)).Where(Function(t) t.HasAttribute(Of DescriptionAttribute)).Select(Function(t) t.GetDescription).Ordered
+        Dim sql = ConcreteTypes(GetType(ArgumentlessFunctionName)).Where(Function(t) t.HasAttribute(Of System.ComponentModel.DescriptionAttribute)).Select(Function(t) t.GetDescription).Ordered
         _SystemFunctionVariables = New StringList(sql)
       End If
       Return _SystemFunctionVariables

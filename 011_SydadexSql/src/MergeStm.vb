@@ -33,7 +33,8 @@ Friend Class MergeStm
         If WithStm.Nodes.Count <> 0 Then
             sb.AppendLine(WithStm.Code(config).TrimCrLf)
         End If
-        sb.AppendLine("MERGE " & MergeTable.Code(config))
+        ' INTO tells this MERGE from the ETL one (MERGE [type] table ...) when the script is read back.
+        sb.AppendLine("MERGE INTO " & MergeTable.Code(config))
         sb.AppendLine($"USING {UsingTable.Code(config)} ON {SearchList.Code(config)}")
 
         ' Branches are always written in this order: matched, not matched, not matched by source.

@@ -34,4 +34,32 @@ Public Enum OperatorType
 
 	[That] = 26
 	[NotThat] = 27
+
+	' Operators of ValmeZo's filter predicates.
+	NotDefined = 28
+	[Select] = 29
+	ContainsAll = 30
+	Empty = 31
+	Exists = 32
+	NotExists = 33
+	AllThat = 34
+	AnyThat = 35
+
+	' Names ValmeZo's predicates give the operators above.
+	Igual = [Equal]
+	Distinct = NotEqual
+	Distinto = NotEqual
+	GreaterThanOrEqualTo = [GraterOrEqualThan]
+	LessThanOrEqualTo = [LessOrEqualThan]
+	LikePattern = [Like]
+	NotLikePattern = [NotLike]
+	InTheList = [In]
+	OutOfTheList = [NotIn]
+	InTheSubquery = [InSubquery]
+	OutsideTheSubquery = [NotInSubquery]
+	IsInTheList = [IsInSubquery]
+	IsNotInTheList = [IsNotInSubquery]
+	ThatNot = [NotThat]
+	EsNull = [IsNull]
+	EsNotNull = [IsNotNull]
 End Enum

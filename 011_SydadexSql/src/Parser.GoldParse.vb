@@ -75,7 +75,10 @@ Partial Friend Class RenreVoParser
         ' A single parenthesised expression becomes a plain value, so (a) is not a one-item list.
         ' Any other count becomes a list value, for example (a, b).
         If expressions.Items.Count = 1 Then
-            Return New ExpressionValue(expressions.Single)
+            ' The expression leaves the list: it hangs under the value that holds it now.
+            Dim value As New ExpressionValue(expressions.Single)
+            value.Expression.Padre = value
+            Return value
         Else
             Return New ExpressionListValue(expressions)
         End If
@@ -229,8 +232,8 @@ Partial Friend Class RenreVoParser
 
     'proyect ::= <Partitionword> <Optionalby> <Columnnameoptionallist>
     Protected Overrides Function CreateRule_Partitionlist(Tokens As IEnumerable(Of Token), config As Config) As Object
-        Dim columns = CType(Tokens.Item(1), ColumnNameList)
-        ' The PartitionBy is built from token 1 cast to ColumnNameList.
+        Dim columns = CType(Tokens.Item(2), ColumnNameList)
+        ' The PartitionBy is built from token 2 (PARTITION, optional BY, the column list).
         Return New PartitionBy(columns)
     End Function
 

@@ -54,7 +54,7 @@ Friend MustInherit Class Predicate
 	''' </summary>
 	Protected ReadOnly Property Position As Integer?
 		Get
-			Dim Lista As List(Of Predicate) = SelectStm?.SubqueryPredicates.EmptyIfNull.ToList
+			Dim Lista As List(Of Predicate) = (SelectStm?.SubqueryPredicates).EmptyIfNull.ToList
 			If Lista.Contains(Me) Then
 				Return Lista.IndexOf(Me) + 1
 			Else

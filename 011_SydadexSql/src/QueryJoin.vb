@@ -242,13 +242,14 @@ Friend Class QueryJoin
             Return Nothing
         End If
 
-        Dim toAlias = Me.OnClause.Tablas.FirstOrDefault(Function(t) t.ToUpperInvariant <> Me.FromTable.TableAlias.ToUpperInvariant)
+        Dim toAlias = Me.OnClause.Tablas.FirstOrDefault(Function(t) Not t.EsEquivalente(Me.FromTable.TableAlias))
 
+        ' Aliases compare as names: [columns] is columns, whatever the case.
         If toAlias Is Nothing Then
             Return Nothing
         End If
 
-        Return SelectStm.FromClause.Tables.SkipNulls.Where(Function(ft) ft.TableAlias.ToUpperInvariant = toAlias.ToUpperInvariant).FirstOrDefault
+        Return SelectStm.FromClause.Tables.SkipNulls.Where(Function(ft) ft.TableAlias.EsEquivalente(toAlias)).FirstOrDefault
     End Function
 
     Function FromTable2() As QueryTable

@@ -587,7 +587,11 @@ Partial Public Class SelectStm
         ElseIf FromClause Is Nothing Then
             resultado.Append($"SELECT {ColumnsClause.Code(config).EnUnaLinea};")
         Else
-            resultado.Append(SentenciaSelect(config).Code(config))
+            Dim sentencia = SentenciaSelect(config)
+            ' SentenciaSelect leaves the ORDER BY out of SQL (the database path adds it in SentenciaOrderBy); a
+            ' query written in SQL keeps its own, except as the source of a DML statement.
+            If config.IsSql AndAlso OrderBy IsNot Nothing AndAlso Not IsDmlSource() Then sentencia.ClausulasOrderBy = OrderBy.ClausulaOrderBy(config)
+            resultado.Append(sentencia.Code(config))
         End If
         Return resultado.ToString
     End Function
@@ -790,8 +794,15 @@ Partial Public Class SelectStm
         Return New SentenciaSelect({"*"}, allRows, predicates)
     End Function
     Private Function SentenciaQualifyWithOver(allRows As SentenciaSQL, columnsClause As ColumnsClause, predicates As PredicateList, config As Config) As SentenciaSelect
-        Dim qualifyPredicate = predicates.Code(config)
+        Dim qualifyPredicate As String = predicates.Code(config)
         Dim d = config.ActualDialect
+        ' The predicate is evaluated over the candidates, which only have the columns' aliases: an expression of
+        ' a selected column is read by its alias (ORDER BY SUM(s.Amount) becomes ORDER BY Sold).
+        For Each col In columnsClause.Columns.Select(Function(c) New With {.Codigo = CStr(c.Expression.Code(config)), .Alias = c.AliasEncorchetado(d)}).
+                                              Where(Function(x) Not String.IsNullOrEmpty(x.Codigo) AndAlso x.Codigo <> x.Alias).
+                                              OrderByDescending(Function(x) x.Codigo.Length).ToList
+            qualifyPredicate = ReemplazaExpresion(qualifyPredicate, col.Codigo, col.Alias)
+        Next
         allRows.Nombre = "allCandidates"
         Dim allRowsQualified As New SentenciaSQL("allRowsQualified")
         Dim columnasSelect = columnsClause.Columns.Select(Function(c) c.AliasEncorchetado(d)).ToList
@@ -963,7 +974,11 @@ Partial Public Class SelectStm
         If IsFromDatabase Then
             ' The order of steps is common statement, then calculated columns, then TOP.
             ' Queries not over the database are wrapped as raw SQL of their own code.
-            Return SentenciaTopThat(SentenciaCalculada(SentenciaComun(config), config), config)
+            ' The ORDER BY of the query goes on the outermost select (SentenciaOrderBy was called nowhere: the
+            ' generated SQL lost the query's order).
+            ' SentenciaQualify and SentenciaTopOver were called nowhere either (QUALIFY and TOP were lost):
+            ' common -> calculated -> qualify -> top -> order -> TOP ... THAT.
+            Return SentenciaTopThat(SentenciaOrderBy(SentenciaTopOver(SentenciaQualify(SentenciaCalculada(SentenciaComun(config), config), config), config), config), config)
         Else
             Return New SentenciaSQL(New AnySql(Code(config)))
         End If
@@ -1130,7 +1145,7 @@ Partial Public Class SelectStm
                 ' result. SentenciaDeDimensiones applies the whole WHERE to the dimension
                 ' select.
                 If p.TieneIndicadores Then
-                    Yield CStr(p.Code(config))
+                    Yield FiltroSobreConsultasAtomicas(p, config)
                 End If
             Next
         End If
@@ -1139,11 +1154,36 @@ Partial Public Class SelectStm
                 ' Calculated HAVING items are left out here, because SentenciaCalculada
                 ' applies them on the outer in-memory select.
                 If Not p.EsCalculate() Then
-                    Yield CStr(p.Code(config))
+                    Yield FiltroSobreConsultasAtomicas(p, config)
                 End If
             Next
         End If
 
+    End Function
+
+    ''' <summary>
+    ''' A filter over measures as the joined result sees it: each measure column's aggregate is read from its
+    ''' atomic query (SUM(s.Amount)>10 becomes Q1.Sold>10). An aggregate that is no measure column of the select
+    ''' stays written over the base tables (not valid after the join: the indicators of filters would need their
+    ''' own aliases in the atomic queries).
+    ''' </summary>
+    Private Shared Function ReemplazaExpresion(texto As String, codigo As String, reemplazo As String) As String
+        ' Whole occurrences only: not inside a longer name (x in MAX(, a.x in b.a.x).
+        Return Text.RegularExpressions.Regex.Replace(texto, "(?<![\w.\[@#$])" & Text.RegularExpressions.Regex.Escape(codigo) & "(?![\w\]$#@])", reemplazo.Replace("$", "$$"))
+    End Function
+
+    Private Function FiltroSobreConsultasAtomicas(p As Expression, config As Config) As String
+        Dim sql As String = CStr(p.Code(config))
+        Dim d = config.ActualDialect
+        Dim sustituciones = AtomicQueries.SelectMany(Function(aq) aq.ColumnasIndicador.Select(Function(c) New With {
+                                .Codigo = CStr(c.Expression.Code(config)),
+                                .Referencia = $"{aq.Name}.{c.AliasEncorchetado(d).Desencorcheta(d).EncorchetaAliasSiToca(d)}"})).
+                            Where(Function(x) Not String.IsNullOrEmpty(x.Codigo)).
+                            OrderByDescending(Function(x) x.Codigo.Length).ToList
+        For Each s In sustituciones
+            sql = ReemplazaExpresion(sql, s.Codigo, s.Referencia)
+        Next
+        Return sql
     End Function
     Friend Iterator Function Variables() As IEnumerable(Of ISqlVariable)
         For Each item In ExtensionesDeEnumerable.EmptyIfNull(WithList?.Items)

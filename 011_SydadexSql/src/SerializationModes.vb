@@ -8,4 +8,22 @@ Public Enum SerializationModes
 	[InOneLine]
 	Sql
 	SingleInstanceMode
+	' Modes ValmeZo's SDL types name: laid out like Normal, or in one line.
+	IgnoreSecrets = Normal
+	Json = Normal
+	JsonMode = Normal
+	Detailed = Normal
+	NoDefaultProperties = Normal
+	AllProperties = Normal
+	Xml = Normal
+	Raw = Normal
+	Extended = Normal
+	FullExtended = Normal
+	Attributes = Normal
+	Definition = Normal
+	Properties = Normal
+	Full = Normal
+	NameOnly = Normal
+	Catalog = Normal
+	OneLineValuesWithDelimiter = [InOneLine]
 End Enum

@@ -32,4 +32,36 @@ Public Enum SqlDialect
 	<Description("Snowflake")>
 	Snowflake
 
-   End Enum
+	<Description("Databricks")>
+	Databricks
+
+	<Description("Google BigQuery")>
+	BigQuery
+
+	<Description("Amazon Redshift")>
+	Redshift
+
+	<Description("Microsoft Fabric")>
+	Fabric
+
+	<Description("DuckDB")>
+	DuckDB
+
+	<Description("ODBC")>
+	ODBC
+
+	<Description("dBase")>
+	Dbase
+
+	' No dialect chosen.
+	None
+
+	' Names ValmeZo gives the dialects above.
+	TransactSql = SQLServer
+	TSql = SQLServer
+	Microsoft = SQLServer
+	MicrosoftSql = SQLServer
+	PostgreSql = Postgres
+	Generic = Other
+
+End Enum

@@ -1,4 +1,4 @@
-Friend MustInherit Class SqlStm
+﻿Friend MustInherit Class SqlStm
   Inherits ScriptNode
   Implements IInstruccion, IStatement
 
@@ -11,6 +11,19 @@ Friend MustInherit Class SqlStm
       Return MyBase.Location
     End Get
   End Property
+
+  ''' <summary>
+  ''' Where the statement starts in its text (its Location).
+  ''' </summary>
+  Public ReadOnly Property StatmentTextPosition As TextPosition Implements IStatement.StatmentTextPosition
+    Get
+      Return MyBase.Location
+    End Get
+  End Property
+
+  Private Function IStatement_SubInstrucciones() As IEnumerable(Of IStatement) Implements IStatement.SubInstrucciones
+    Return SubStatements()
+  End Function
 
   Public ReadOnly Property Type As InstructionType Implements IInstruccion.Type, IStatement.Type
     Get
@@ -73,8 +86,9 @@ Friend MustInherit Class SqlStm
     If sharedContext Is Nothing Then sharedContext = New Global.Sydadex.Sql.SharedContext
     TranspileContext = sharedContext
     Dim replacements = sharedContext?.Replacements
-    ' ToList forces generation now, while TranspileContext still refers to this context.
-    Return SQLs(sharedContext).Select(Function(s) ExtensionesDeString.Replace(s.SQL, replacements)).ToList
+    ' ToList forces generation now, while TranspileContext still refers to this context. A statement
+    ' that gives no SQL (a declared object or logger) yields Nothing, and is left out.
+    Return SQLs(sharedContext).Where(Function(s) s IsNot Nothing).Select(Function(s) ExtensionesDeString.Replace(s.SQL, replacements)).ToList
   End Function
 
   Public Function Items() As IEnumerable(Of IInstruccion) Implements IInstruccion.Items

@@ -1,6 +1,7 @@
 Imports System.Text
 Imports ValmeZo
 Imports ValmeZo.Language
+Imports DralaZa.Literals
 Imports Sydadex.API
 Imports Sydadex.Sql
 Imports Crono.APIs

@@ -104,4 +104,94 @@ Public Class QueryAnalysisTests
         Assert.Contains("HAVING (SELECT count(*) FROM Sales s)-count(CASE WHEN c.Id IS NOT NULL THEN 1 END) NOT BETWEEN 0 AND (SELECT CASE WHEN 1=1 THEN 5 ELSE 0 END)", sql)
     End Sub
 
+    ''' <summary>A catalog "Ventas": sales (the fact table) looking up customers and products.</summary>
+    Private Shared Function SalesCatalogContext() As ISharedContext
+        Return New TranspileContext With {.Catalogs = {SalesCatalog()}}
+    End Function
+
+    Private Shared Function SalesCatalog() As ICatalog
+        Dim catalog As New Catalog With {
+            .Name = "Ventas",
+            .Tables = New List(Of ITable) From {
+                New Table With {.TableAlias = "s", .TableName = "dbo.Sales"},
+                New Table With {.TableAlias = "c", .TableName = "dbo.Customers"},
+                New Table With {.TableAlias = "p", .TableName = "dbo.Products"}},
+            .Joins = New List(Of IJoin) From {
+                New Execution.Join With {.TableAlias1 = "s", .TableAlias2 = "c", .JoinType = JoinType.InnerJoin, .Predicate = "s.CustomerId = c.Id".ToExpression},
+                New Execution.Join With {.TableAlias1 = "s", .TableAlias2 = "p", .JoinType = JoinType.InnerJoin, .Predicate = "s.ProductId = p.Id".ToExpression}}}
+        catalog.Initialize()
+        Return catalog
+    End Function
+
+    <Fact>
+    Public Sub DatabaseQuery_IsAnsweredOverTheCatalogOfTheContext()
+        Dim query = "SELECT c.Region, p.Family, SUM(s.Amount) AS Sold FROM DATABASE Ventas".ToSydadexConsulta
+        ' The catalog's joins are written by the query; the dimensions group it.
+        Assert.Equal("SELECT c.Region AS Region, p.Family AS Family, SUM(s.Amount) AS Sold FROM dbo.Sales s " &
+                     "INNER JOIN dbo.Customers c ON (s.CustomerId=c.Id) INNER JOIN dbo.Products p ON (s.ProductId=p.Id) " &
+                     "GROUP BY c.Region, p.Family",
+                     Lines(String.Join(vbCrLf, query.Transpile(SalesCatalogContext()))))
+        Dim atomic = query.AtomicQueries.Single
+        Assert.Equal({"Region", "Family"}, atomic.DimensionColumnNames)
+        Dim diagram = query.AtomicDiagrams.Single
+        Assert.Equal("s", diagram.Table.TableAlias)
+        Assert.Equal({"c", "p"}, diagram.Paths.Select(Function(d) d.Table.TableAlias).OrderBy(Function(a) a))
+    End Sub
+
+    <Fact>
+    Public Sub SelectParsedAgainstACatalog_IsAnalysedWithoutTranspilingFirst()
+        ' As ValmeZo's cubes ask: catalog.ParseSingleSelect(text).AtomicQueries.
+        Dim query = SalesCatalog().ParseSingleSelect("SELECT p.Family, SUM(s.Amount) AS Sold, COUNT(s.Id) AS Lines FROM DATABASE Ventas")
+        Dim atomic = query.AtomicQueries.Single
+        Assert.Equal({"Family"}, atomic.DimensionColumnNames)
+        Assert.Equal({"Sold", "Lines"}, atomic.MeasureColumnNames)
+        Assert.Equal("SELECT p.Family AS Family, SUM(s.Amount) AS Sold, COUNT(s.Id) AS Lines FROM dbo.Sales s " &
+                     "INNER JOIN dbo.Products p ON (s.ProductId=p.Id) GROUP BY p.Family", Lines(atomic.SQL))
+    End Sub
+
+    <Fact>
+    Public Sub FiltersOfACatalogQuery_GoToWhereOrHavingAndBringTheirTables()
+        Dim sql = Function(text As String) Lines(String.Join(vbCrLf, text.ToSydadexConsulta.Transpile(SalesCatalogContext())))
+        ' A filter on a table no column reads brings that table's join.
+        Assert.Equal("SELECT c.Region AS Region, SUM(s.Amount) AS Sold FROM dbo.Sales s INNER JOIN dbo.Customers c ON (s.CustomerId=c.Id) " &
+                     "INNER JOIN dbo.Products p ON (s.ProductId=p.Id) WHERE p.Family='Toys' GROUP BY c.Region",
+                     sql("SELECT c.Region, SUM(s.Amount) AS Sold FROM DATABASE Ventas WHERE p.Family = 'Toys'"))
+        ' A filter over a measure is a HAVING, whether written in WHERE or in HAVING.
+        Assert.Equal("SELECT c.Region AS Region, SUM(s.Amount) AS Sold FROM dbo.Sales s INNER JOIN dbo.Customers c ON (s.CustomerId=c.Id) " &
+                     "WHERE c.Region<>'X' GROUP BY c.Region HAVING SUM(s.Amount)>100",
+                     sql("SELECT c.Region, SUM(s.Amount) AS Sold FROM DATABASE Ventas WHERE SUM(s.Amount) > 100 AND c.Region <> 'X'"))
+        Assert.EndsWith("GROUP BY c.Region HAVING SUM(s.Amount)>100",
+                        sql("SELECT c.Region, SUM(s.Amount) AS Sold FROM DATABASE Ventas HAVING SUM(s.Amount) > 100"))
+        ' TOP and ORDER BY go on the outermost select.
+        Assert.Equal("SELECT TOP 5 c.Region AS Region, SUM(s.Amount) AS Sold FROM dbo.Sales s INNER JOIN dbo.Customers c ON (s.CustomerId=c.Id) " &
+                     "GROUP BY c.Region ORDER BY Sold DESC",
+                     sql("SELECT TOP 5 c.Region, SUM(s.Amount) AS Sold FROM DATABASE Ventas ORDER BY Sold DESC"))
+    End Sub
+
+    <Fact>
+    Public Sub MeasureFilterOverSeveralAtomicQueries_ReadsTheMeasureFromItsQuery()
+        Dim query = ("SELECT c.Region, SUM(s.Amount) AS Sold, MAX(c.CreditLimit) AS TopLimit FROM SCHEMA Sales s " &
+                     "INNER JOIN Customers c ON s.CustomerId = c.Id WHERE c.Region <> 'X' AND SUM(s.Amount) > 10 GROUP BY c.Region").ToSydadexConsulta
+        Dim sql = Lines(String.Join(vbCrLf, query.Transpile(Nothing)))
+        ' The dimension filter restricts every atomic query; the measure filter the joined result.
+        Assert.Contains("INNER JOIN Customers c ON (s.CustomerId=c.Id) WHERE c.Region<>'X' GROUP BY c.Region )", sql)
+        Assert.Contains("FROM Customers c WHERE c.Region<>'X' GROUP BY c.Region )", sql)
+        Assert.EndsWith("WHERE Q1.Sold>10", sql)
+    End Sub
+
+    <Fact>
+    Public Sub Qualify_FiltersTheCandidatesByTheirAliases()
+        Dim sql = Lines(String.Join(vbCrLf, ("SELECT c.Region, SUM(s.Amount) AS Sold FROM DATABASE Ventas " &
+                                             "QUALIFY ROW_NUMBER() OVER (ORDER BY SUM(s.Amount) DESC) <= 3").ToSydadexConsulta.Transpile(SalesCatalogContext())))
+        Assert.StartsWith("SELECT Region, Sold FROM ( SELECT Region, Sold, CASE WHEN ROW_NUMBER() OVER (ORDER BY Sold DESC)<=3 THEN 'YES' END qualified FROM (", sql)
+        Assert.EndsWith(") allCandidates ) allRowsQualified WHERE qualified='YES'", sql)
+    End Sub
+
+    <Fact>
+    Public Sub ColumnOverOtherColumns_IsWrittenWithTheirExpressions()
+        Dim sql = Lines(String.Join(vbCrLf, "SELECT c.Region, SUM(s.Amount) AS Sold, COUNT(s.Id) AS Lines, Sold / Lines AS Average FROM DATABASE Ventas".
+                                            ToSydadexConsulta.Transpile(SalesCatalogContext())))
+        Assert.StartsWith("SELECT c.Region AS Region, SUM(s.Amount) AS Sold, COUNT(s.Id) AS Lines, SUM(s.Amount)/COUNT(s.Id) AS Average FROM dbo.Sales s", sql)
+    End Sub
+
 End Class

@@ -69,7 +69,7 @@ while @n < 10 set @n = @n + 1
 
     <Fact>
     Public Sub Script_IsTranspiledToEachDialect()
-        Dim sql = [Enum].GetValues(Of SqlDialect).ToDictionary(Function(d) d, Function(d) Lf(String.Join(vbLf, Script.Transpile(d))))
+        Dim sql = [Enum].GetValues(Of SqlDialect).Distinct().ToDictionary(Function(d) d, Function(d) Lf(String.Join(vbLf, Script.Transpile(d))))
         ' The declared object gives no SQL: ten statements, in script order.
         Assert.Equal(10, Script.Transpile(SqlDialect.SQLServer).Count)
 
@@ -149,6 +149,74 @@ select Name, Price from {table} where Price > 1 and Name in ('Pen', 'Book')"
         Assert.Contains("a IN ('x','y')", sql)
         Assert.Contains("b NOT IN (1,2)", sql)
         Assert.Contains("d BETWEEN 1 AND 5", sql)
+    End Sub
+
+    <Fact>
+    Public Sub IntegersAndIifColumns_AreTranspiled()
+        ' The integers' own column list hangs under them, and an IIF value is a column of its own.
+        Dim sql = Lf("select c.num, iif(c.num > 2, 1, 0) as big from integers between 0 and 3 c".TranspileSingle)
+        Assert.Contains("iif(c.num>2,1,0) AS big", sql)
+        Assert.Contains("(SELECT 0 num" & vbLf & vbTab & "UNION ALL SELECT 1", sql)
+    End Sub
+
+    <Fact>
+    Public Sub FreeSqlInBackticks_IsPassedOnAsItIs()
+        ' The form the CSV views write their rows in.
+        Dim script = "sql`SELECT 1 AS a" & vbLf & "UNION ALL SELECT 2`"
+        Assert.Equal("SELECT 1 AS a" & vbLf & "UNION ALL SELECT 2", script.TranspileSingle)
+        Assert.Contains("`SELECT 1 AS a" & vbLf & "UNION ALL SELECT 2`", script.ParseScript.RenreVo)
+    End Sub
+
+    <Fact>
+    Public Sub Parentheses_KeepTheirGrouping()
+        Dim script = "select (a + b) * 2 as m, (a) as n from t where x = 1 and (c = 1 or d = 2) and not (e = 1 and f = 2)"
+        Dim renreVo = Lf(script.ParseScript.RenreVo)
+        Assert.Contains("(a+b)*2 AS m", renreVo)
+        Assert.Contains("AND (c=1 OR d=2)", renreVo)
+        Assert.Contains("AND NOT (e=1 AND f=2)", renreVo)
+        Assert.Equal(renreVo, Lf(renreVo.ParseScript.RenreVo))
+        Dim sql = Lf(script.TranspileSingle)
+        Assert.Contains("(a+b)*2 AS m", sql)
+        Assert.Contains(vbTab & "a AS n", sql)
+        Assert.Contains("AND (c=1 OR d=2)", sql)
+    End Sub
+
+    <Fact>
+    Public Sub CreateIndex_IsReadInItsParts()
+        Dim script = "create unique index IX_A on dbo.A (x, y desc) include (z) where x > 0" & vbLf & "create index on dbo.B (k)"
+        Dim renreVo = Lf(script.ParseScript.RenreVo)
+        Assert.Equal("CREATE UNIQUE INDEX IX_A ON dbo.A (x,y desc) INCLUDE (z) WHERE x>0" & vbLf & vbLf & "CREATE INDEX ON dbo.B (k)", renreVo)
+        ' An index without a name gets the one its table gives it.
+        Assert.Equal("CREATE INDEX [INDEX dbo.B(k)] ON dbo.B (k)", script.Transpile(SqlDialect.SQLServer).Last)
+    End Sub
+
+    <Fact>
+    Public Sub LoggersAndColumnAlterations_AreReadBack()
+        Dim script = "declare default logger dbo.Log (@run int) begin procedure initialization print 'start' end;" & vbLf &
+                     "alter table dbo.A (x int, y int)"
+        Dim renreVo = Lf(script.ParseScript.RenreVo)
+        Assert.StartsWith("DECLARE DEFAULT LOGGER dbo.Log (@run int)" & vbLf & "BEGIN PROCEDURE INITIALIZATION", renreVo)
+        Assert.Contains("ALTER TABLE dbo.A (", renreVo)
+        Assert.Equal(renreVo, Lf(renreVo.ParseScript.RenreVo))
+        ' The logger gives no SQL; the columns are added.
+        Assert.Equal("ALTER TABLE dbo.A ADD", Lf(script.Transpile(SqlDialect.SQLServer).Single).Split(vbLf).First)
+    End Sub
+
+    <Fact>
+    Public Sub AnsiMerge_WithItsKeywordsOfSeveralWords_IsReadBack()
+        Dim script = "merge into dbo.T as t using dbo.S s on t.id = s.id when matched then update set v = s.v " &
+                     "when not matched then insert (id, v) values (s.id, s.v)"
+        Dim renreVo = Lf(script.ParseScript.RenreVo)
+        Assert.StartsWith("MERGE INTO dbo.T AS t" & vbLf & "USING dbo.S s ON t.id=s.id" & vbLf & "WHEN MATCHED THEN UPDATE SET", renreVo)
+        Assert.Contains("WHEN NOT MATCHED THEN INSERT (id,v) VALUES (", renreVo)
+        Assert.Equal(renreVo, Lf(renreVo.ParseScript.RenreVo))
+    End Sub
+
+    <Fact>
+    Public Sub TableWithItsColumns_IsASelectOfThem()
+        Dim script = "select * from table dbo.T (a, b) x"
+        Assert.Contains("FROM TABLE dbo.T(a,b) x", Lf(script.ParseScript.RenreVo))
+        Assert.Contains("FROM (SELECT a,b FROM dbo.T) x", Lf(script.TranspileSingle))
     End Sub
 
 End Class

@@ -17,10 +17,10 @@ Partial Public Class Literals
     Private Shared resourceMan As Global.System.Resources.ResourceManager
 
     ''' <summary>
-    ''' Friend keeps other assemblies from creating instances. Every member is shared, so an
-    ''' instance would carry no state of its own.
+    ''' Protected keeps other assemblies from creating instances (DralaZa derives its own keys from it). Every
+    ''' member is shared, so an instance would carry no state of its own.
     ''' </summary>
-    Friend Sub New()
+    Protected Sub New()
     End Sub
 
     ''' <summary>

@@ -95,6 +95,63 @@ Partial Public Module ExtensionesDeString
         Return New MemoryStream(System.Text.Encoding.UTF8.GetBytes(If(text, String.Empty)))
     End Function
 
+    ''' <summary>"Canción" gives "Cancion": the letters without their diacritics.</summary>
+    <Extension> Public Function RemoveAccents(text As String) As String
+        If text Is Nothing Then Return Nothing
+        Dim decomposed = text.Normalize(System.Text.NormalizationForm.FormD)
+        Return New String(decomposed.Where(Function(c) Globalization.CharUnicodeInfo.GetUnicodeCategory(c) <> Globalization.UnicodeCategory.NonSpacingMark).ToArray).Normalize(System.Text.NormalizationForm.FormC)
+    End Function
+
+    ''' <summary>The character's code.</summary>
+    <Extension> Public Function Ascii(c As Char) As Integer
+        Return AscW(c)
+    End Function
+
+    ''' <summary>An absolute address; throws when the text is not one (TryToAbsoluteUri gives Nothing then).</summary>
+    <Extension> Public Function ToAbsoluteUri(absoluteUri As String) As Uri
+        Return New Uri(absoluteUri, UriKind.Absolute)
+    End Function
+
+    ''' <summary>Slashes become backslashes: "a/b" gives "a\b".</summary>
+    <Extension> Public Function ReplaceWebSlashesForWindowSlashes(path As String) As String
+        Return path?.Replace("/"c, "\"c)
+    End Function
+
+    ''' <summary>A file name with none of the characters a file name may not hold.</summary>
+    <Extension> Public Function IsValidFileName(name As String) As Boolean
+        Return Not String.IsNullOrWhiteSpace(name) AndAlso name.IndexOfAny(IO.Path.GetInvalidFileNameChars) < 0
+    End Function
+
+    ''' <summary>A path whose folder part has no invalid path character and whose file name is valid.</summary>
+    <Extension> Public Function IsValidFileFullName(path As String) As Boolean
+        If String.IsNullOrWhiteSpace(path) OrElse path.IndexOfAny(IO.Path.GetInvalidPathChars) >= 0 Then Return False
+        Return IO.Path.GetFileName(path).IsValidFileName
+    End Function
+
+    ''' <summary>The UTF-8 bytes of the text in base 64.</summary>
+    <Extension> Public Function EncodeBase64(text As String) As String
+        Return Convert.ToBase64String(System.Text.Encoding.UTF8.GetBytes(text))
+    End Function
+
+    <Extension> Public Function DecodeBase64(base64 As String) As String
+        Return System.Text.Encoding.UTF8.GetString(Convert.FromBase64String(base64))
+    End Function
+
+    ''' <summary>A word starting with "#"; with a list given, only those of the list (without the "#").</summary>
+    <Extension> Public Function IsHashtag(word As String, Optional hashtags As IEnumerable(Of String) = Nothing) As Boolean
+        If word Is Nothing OrElse Not word.StartsWith("#") OrElse word.Length < 2 Then Return False
+        Return hashtags Is Nothing OrElse hashtags.Any(Function(h) String.Equals(h.TrimStart("#"c), word.Substring(1), StringComparison.OrdinalIgnoreCase))
+    End Function
+
+    ''' <summary>The number as culture-neutral text ("1234.5").</summary>
+    <Extension> Public Function ToNeutralFormat(number As Double) As String
+        Return number.ToString(Globalization.CultureInfo.InvariantCulture)
+    End Function
+
+    <Extension> Public Function ToNeutralFormat(number As Decimal) As String
+        Return number.ToString(Globalization.CultureInfo.InvariantCulture)
+    End Function
+
 End Module
 
 Partial Public Module ExtensionesDeDate
@@ -141,11 +198,6 @@ Partial Public Module ExtensionesDeInteger
         Return CInt(number)
     End Function
 
-    ''' <summary>Nothing for 0, the number otherwise.</summary>
-    <Extension> Public Function NullIfZero(num As Integer) As Integer?
-        Return If(num = 0, CType(Nothing, Integer?), num)
-    End Function
-
     ''' <summary>The first four bytes as an integer (missing ones are 0).</summary>
     <Extension> Public Function ToInteger(bytes As Byte()) As Integer
         Dim b(3) As Byte
@@ -163,6 +215,10 @@ Partial Public Module ExtensionesDeInteger
 End Module
 
 Partial Public Module ExtensionesDeEnumerable
+
+    <Extension> Public Function IsNotNullOrEmpty(Of T)(items As IEnumerable(Of T)) As Boolean
+        Return items IsNot Nothing AndAlso items.Any
+    End Function
 
     <Extension> Public Function ConcatOne(Of T)(items As IEnumerable(Of T), item As T) As IEnumerable(Of T)
         Return items.Concat({item})
@@ -204,6 +260,11 @@ Partial Public Module ExtensionesDeDataTable
 
     <Extension> Public Function ContainsColumn(dt As DataTable, name As String) As Boolean
         Return dt IsNot Nothing AndAlso dt.Columns.Contains(name)
+    End Function
+
+    ''' <summary>The length of the longest text in the column (0 for none).</summary>
+    <Extension> Public Function DetectMaxLength(col As DataColumn) As Integer
+        Return col.Table.Rows.Cast(Of DataRow).Where(Function(r) r.RowState <> DataRowState.Deleted AndAlso Not r.IsNull(col)).Select(Function(r) r(col).ToString.Length).DefaultIfEmpty(0).Max
     End Function
 
     <Extension> Public Function IsDeleted(row As DataRow) As Boolean
@@ -260,6 +321,25 @@ Partial Public Module ExtensionesDeUri
 
     <Extension> Public Function IsRelativeUri(uri As Uri) As Boolean
         Return Not uri.IsAbsoluteUri
+    End Function
+
+    ''' <summary>An https address of the Norteren content host (Uris.NorterenContent).</summary>
+    <Extension> Public Function IsHttpsNorterenContent(uri As Uri) As Boolean
+        Return uri.IsAbsoluteUri AndAlso uri.Scheme = Uri.UriSchemeHttps AndAlso uri.Host.Equals(Uris.NorterenContent.Host, StringComparison.OrdinalIgnoreCase)
+    End Function
+
+    ''' <summary>A norteren://owner/project/path address.</summary>
+    <Extension> Public Function HasNorterenProtocol(uri As Uri) As Boolean
+        Return uri.IsAbsoluteUri AndAlso uri.Scheme = CustomProtocols.norteren.ToString
+    End Function
+
+End Module
+
+Partial Public Module ExtensionesDeDataRow
+
+    ''' <summary>The value of the row in that column, as Sql's GetItem by the column's name.</summary>
+    <Extension> Public Function GetItem(Of T)(row As DataRow, column As DataColumn) As T
+        Return Global.Sydadex.Sql.ExtensionesDeDataRow.GetItem(Of T)(row, column.ColumnName)
     End Function
 
 End Module

@@ -9,6 +9,6 @@ Public Interface IBulkAction
     Property CommandTimeout As Integer
     Property CreateIfNotExists As Boolean
     Property SkipEmptyTables As Boolean
-    Property Parameters As IEnumerable(Of ICronoConsulta)
+    Property Parameters As IEnumerable(Of IQueryStatement)
     ReadOnly Property SourceConnection As IDataSource
 End Interface

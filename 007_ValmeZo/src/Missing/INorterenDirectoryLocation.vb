@@ -4,8 +4,6 @@ Imports Sydadex.Sql
 ''' Members read off the classes that implement it.
 ''' </summary>
 Public Interface INorterenDirectoryLocation
-    Property Owner As String
-    Property Project As String
-    Property Path As String
+    Inherits INorterenLocation
     ReadOnly Property Localizator As String
 End Interface

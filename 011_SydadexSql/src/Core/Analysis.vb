@@ -1,4 +1,4 @@
-Imports System.Runtime.CompilerServices
+﻿Imports System.Runtime.CompilerServices
 
 ' Query analysis over a catalog: its tables and joins form a graph in which a join goes from the
 ' table that holds the key (Table1, e.g. a fact table) to the table it points to (Table2). A
@@ -184,13 +184,6 @@ Friend Module ExtensionesDeCatalogoSql
     End Function
 
     ''' <summary>
-    ''' A select over the catalog read from RenreVo.
-    ''' </summary>
-    <Extension> Friend Function ParseSingleSelect(cat As ICatalog, renreVo As String) As SelectStm
-        Return renreVo.ParseSingleSelect(cat)
-    End Function
-
-    ''' <summary>
     ''' Whether the column is the year, quarter or month column of a time table.
     ''' </summary>
     <Extension> Friend Function EsCampoDeTablaDeTiempo(column As ITableColumn) As Boolean
@@ -354,8 +347,31 @@ Friend Class AtomicQuery
         If TablaCentral IsNot Nothing Then lista.Add(TablaCentral)
         lista.AddRange(ColumnasDimension.SelectMany(Function(c) c.Tablas))
         lista.AddRange(Indicadores.SelectMany(Function(i) i.Campos).Select(Function(c) c.Table))
+        lista.AddRange(FiltrosAlcanzables.SelectMany(Function(f) f.Tablas))
         Return AgregaTablasAdicionales(lista.SkipNulls.Distinct.ToList)
     End Function
+
+    ''' <summary>
+    ''' Whether the central table reaches the table (it is the central table or joins lead to it).
+    ''' </summary>
+    Private Function Alcanza(t As ITable) As Boolean
+        Return TablaCentral Is Nothing OrElse t Is TablaCentral OrElse TablaCentral.ExistsJoinsTo(t)
+    End Function
+
+    ''' <summary>
+    ''' The dimensional filters of the select's WHERE (no measures in them) whose tables the central table
+    ''' reaches: they restrict the rows this query aggregates. With OR between them, all or none.
+    ''' </summary>
+    Private ReadOnly Property FiltrosAlcanzables As List(Of Expression)
+        Get
+            Dim where = SelectStm.WhereStm()
+            If where Is Nothing Then Return New List(Of Expression)
+            Dim filtros = where.Items.Where(Function(i) i.IsDimensionalFilter).ToList
+            Dim alcanzables = filtros.Where(Function(f) f.Tablas.All(Function(t) Alcanza(t))).ToList
+            If where.UnionType = TiposUnionFiltros.AND OrElse alcanzables.Count = filtros.Count Then Return alcanzables
+            Return New List(Of Expression)
+        End Get
+    End Property
 
     ''' <summary>
     ''' The tables plus the detail tables they name (the tables a table's rows depend on).
@@ -391,10 +407,27 @@ Friend Class AtomicQuery
         Dim diagrama = Diagram()
         If diagrama IsNot Nothing Then sentencia.ClausulaFrom = New ClausulaFrom(diagrama.Table, diagrama.AllJoins, cfg)
         Dim filtros = dimensiones.Select(Function(c) c.ClausulaWhereImplicita(cfg)).Where(Function(s) Not String.IsNullOrEmpty(s)).ToList
+        Dim propios = FiltrosAlcanzables
+        If propios.Count > 0 Then
+            Dim codigos = propios.Select(Function(f) f.Code(cfg).SQL).ToList
+            If SelectStm.WhereStm().UnionType = TiposUnionFiltros.AND Then filtros.AddRange(codigos) Else filtros.Add("(" & String.Join(" OR ", codigos) & ")")
+        End If
         filtros.AddRange(Tablas.Where(Function(t) t.WhereClause IsNot Nothing).Select(Function(t) t.WhereClause.ApplyVariables(cfg.SqlVariables).ToSQL(cfg.ActualDialect)))
         If filtros.Count > 0 Then sentencia.ClausulasWhere = New ClausulaWhere(filtros)
         Dim grupos = dimensiones.Where(Function(c) c.IncluirEnGroupBy).Select(Function(c) c.Expression.Code(cfg).SQL).ToList
         If grupos.Count > 0 Then sentencia.ClausulaGroupBy = New ClausulaGroupBy(grupos)
+        ' A select answered by this query alone filters its measures here (HAVING); with several atomic queries
+        ' the joined result is filtered (SelectStm.ClausulasWhereEnComun). Calculated and QUALIFY items are
+        ' applied later (SentenciaCalculada, SentenciaQualify).
+        If Not SelectStm.HaySentenciaUnificadora Then
+            Dim having As New List(Of String)
+            Dim where = SelectStm.WhereStm()
+            If where IsNot Nothing Then having.AddRange(where.SqlsHaving(cfg))
+            If SelectStm.Having IsNot Nothing Then
+                having.AddRange(SelectStm.Having.Items.Where(Function(i) Not i.EsCalculate AndAlso Not i.IsQualifyPredicate).Select(Function(i) i.Code(cfg).SQL))
+            End If
+            If having.Count > 0 Then sentencia.ClausulasHaving = New ClausulaHaving(having)
+        End If
         Return New SentenciaSQL(Name, sentencia)
     End Function
 

@@ -212,7 +212,7 @@ Friend MustInherit Class Expression
     ''' An expression that reads calculated columns: it is evaluated over the calculated result.
     ''' </summary>
     Public Function EsCalculate() As Boolean
-        Return Identificadores.Any(Function(i) i.Column()?.IsCalculated)
+        Return Identificadores.Any(Function(i) If(i.Column()?.IsCalculated, False))
     End Function
 
 #Region "Filtros de columna"
@@ -246,9 +246,13 @@ Friend MustInherit Class Expression
 
 #End Region
 
+    ''' <summary>
+    ''' A filter of the dimensions (it goes in WHERE): one without measures; a filter over measures goes in
+    ''' HAVING (PredicateList.SqlsWhere / SqlsHaving). IS IN always filters in WHERE.
+    ''' </summary>
     Public Overridable ReadOnly Property IsDimensionalFilter As Boolean
         Get
-            Return False
+            Return Not TieneIndicadores()
         End Get
     End Property
 

@@ -17,3 +17,18 @@ Public Module ExtensionesDeNombres
     ' UniqueBkKeywordInName(SqlDialect): ExtensionesDeDialect.vb.
 
 End Module
+
+''' <summary>
+''' Queries over a catalog, as the callers outside the assembly ask for them (ValmeZo cubes and queries).
+''' </summary>
+Public Module ExtensionesDeCatalogoPublicas
+
+    ''' <summary>
+    ''' The single SELECT of a RenreVo text, read against the catalog (its context knows the catalog, so
+    ''' FROM DATABASE and the atomic queries resolve against it).
+    ''' </summary>
+    <Extension> Public Function ParseSingleSelect(cat As ICatalog, renreVo As String) As ISydadexConsulta
+        Return renreVo.ParseSingleSelect(cat)
+    End Function
+
+End Module

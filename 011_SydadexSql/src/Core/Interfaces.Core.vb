@@ -1,4 +1,4 @@
-''' <summary>
+﻿''' <summary>
 ''' A parsed statement as the upper layers see it (the newer form of IInstruccion).
 ''' </summary>
 Public Interface IStatement
@@ -12,6 +12,10 @@ Public Interface IStatement
     ReadOnly Property StatementSubtype As String
     ReadOnly Property StatementType As String
     ReadOnly Property Items As IEnumerable(Of IStatement)
+    ''' <summary>Where the statement starts in its text (its Location; Nothing when the parser gave none).</summary>
+    ReadOnly Property StatmentTextPosition As TextPosition
+    ''' <summary>The statements directly inside this one (not the ones nested in them).</summary>
+    Function SubInstrucciones() As IEnumerable(Of IStatement)
 End Interface
 
 ''' <summary>

@@ -52,6 +52,16 @@ Public MustInherit Class ActionStatement
         End Get
     End Property
 
+    Private ReadOnly Property IStatement_StatmentTextPosition As TextPosition Implements IStatement.StatmentTextPosition
+        Get
+            Return Location
+        End Get
+    End Property
+
+    Private Function IStatement_SubInstrucciones() As IEnumerable(Of IStatement) Implements IStatement.SubInstrucciones
+        Return SubStatements()
+    End Function
+
     Public Overridable ReadOnly Property MainIdentifier As IIdentifier Implements IStatement.MainIdentifier
         Get
             Return Nothing
@@ -535,8 +545,9 @@ Friend Class Procedure
     End Property
 End Class
 
-Friend Class CreateProcedureStm
+Partial Friend Class CreateProcedureStm
     Inherits SqlStm
+    Implements ICreateProcedure
     Friend ReadOnly Procedure As Procedure
     Friend ReadOnly OrAlter As Boolean
 
@@ -555,6 +566,63 @@ Friend Class CreateProcedureStm
     Public Function DatabaseName() As String
         Return Procedure.ProcedureName.DatabaseName()
     End Function
+
+    ''' <summary>
+    ''' CREATE [OR ALTER] PROCEDURE name [(parameters)] AS body. MAIN and WITHOUT LOGGER are RenreVo's own
+    ''' and only written back there.
+    ''' </summary>
+    Friend Overrides Function SqlCode(config As Config) As SqlString
+        Dim sb As New Text.StringBuilder("CREATE ")
+        If OrAlter Then sb.Append("OR ALTER ")
+        If config.IsRenreVo AndAlso IsMain Then sb.Append("MAIN ")
+        sb.Append("PROCEDURE ").Append(ProcedureName.Code(config).SQL)
+        If Procedure.Parameters IsNot Nothing AndAlso Procedure.Parameters.Items.Count > 0 Then
+            sb.Append("(").Append(String.Join(", ", Procedure.Parameters.Items.Select(Function(p) p.Code(config).SQL))).Append(")")
+        End If
+        If config.IsRenreVo AndAlso Procedure.WithoutLogger IsNot Nothing Then sb.Append(" ").Append(Procedure.WithoutLogger.Code(config).SQL)
+        sb.AppendLine(" AS")
+        Dim body = TryCast(Procedure.Body, ScriptNode)
+        If body IsNot Nothing Then sb.Append(body.Code(config).SQL)
+        Return sb.ToString
+    End Function
+
+#Region "ICreateProcedure"
+
+    Public ReadOnly Property Name As IIdentifier Implements ICreateProcedure.Name
+        Get
+            Return ProcedureName
+        End Get
+    End Property
+
+    Public ReadOnly Property IsMain As Boolean Implements ICreateProcedure.IsMain
+        Get
+            Return Procedure.ProcedureType = ProcedureType.Main
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The loads (ETL statements) of the body, in script order.
+    ''' </summary>
+    Public ReadOnly Property Loads As IEnumerable(Of IEtlStatement) Implements ICreateProcedure.Loads
+        Get
+            Return DescendientesTipo(Of IEtlStatement)().ToList
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The tables the loads of the body fill.
+    ''' </summary>
+    Public Function TargetTables() As IEnumerable(Of IIdentifier) Implements ICreateProcedure.TargetTables
+        Return Loads.Select(Function(l) l.TargetTable).Where(Function(t) t IsNot Nothing).ToList
+    End Function
+
+    Public ReadOnly Property CreateProcedureName As String Implements ICreateProcedure.CreateProcedureName
+        Get
+            Return Procedure.FullName
+        End Get
+    End Property
+
+#End Region
 End Class
 
 ''' <summary>
@@ -960,8 +1028,10 @@ Friend Class CreateTable
         Dim sb As New Text.StringBuilder
         Dim nombre = TableName?.Code(config)
         If TipoCreateTable = CreateTableType.OnlyAlter Then
-            sb.AppendLine($"ALTER TABLE {nombre} ADD")
+            ' RenreVo writes the columns between parentheses, as it reads them.
+            sb.AppendLine($"ALTER TABLE {nombre} {If(config.IsSql, "ADD", "(")}")
             sb.Append(CreateColumnList.Code(config).Tabulado)
+            If Not config.IsSql Then sb.AppendLine().Append(")")
             Return sb.ToString
         End If
         Dim cabecera As String = "CREATE"

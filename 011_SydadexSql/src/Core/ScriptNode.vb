@@ -173,8 +173,20 @@ Public MustInherit Class ScriptNode
 
     Private Sub AddChild(result As List(Of ScriptNode), n As ScriptNode)
         If n Is Me OrElse result.Contains(n) Then Exit Sub
-        If n.Padre Is Nothing OrElse n.Padre Is Me Then result.Add(n)
+        ' A node built by a constructor (not by a rule) has no parent yet: it hangs under its holder. The
+        ' node a jump comes from (PadreSalto) and the holder's own ancestors are references, not children.
+        If n.Padre Is Nothing AndAlso n IsNot PadreSalto AndAlso Not EsAscendiente(n) Then n.Padre = Me
+        If n.Padre Is Me Then result.Add(n)
     End Sub
+
+    Private Function EsAscendiente(n As ScriptNode) As Boolean
+        Dim p = Me.Padre
+        While p IsNot Nothing
+            If p Is n Then Return True
+            p = p.Padre
+        End While
+        Return False
+    End Function
 
     ''' <summary>
     ''' The node a node built from another text (a catalog object's definition) expands; the
@@ -201,9 +213,16 @@ Public MustInherit Class ScriptNode
         End Get
     End Property
 
+    ''' <summary>
+    ''' A single value: a unary expression, a leaf, or a node whose only child is one (a parenthesized
+    ''' value whose expression is one); an operation or an AND/OR list of several items is not.
+    ''' </summary>
     Public ReadOnly Property IsUnary As Boolean
         Get
-            Return Nodes.Count <= 1
+            If TypeOf Me Is ExpressionUnary Then Return True
+            If TypeOf Me Is ExpressionValue AndAlso DirectCast(Me, ExpressionValue).Expression IsNot Nothing Then Return DirectCast(Me, ExpressionValue).Expression.IsUnary
+            Dim children = Nodes
+            Return children.Count = 0 OrElse (children.Count = 1 AndAlso children(0).IsUnary)
         End Get
     End Property
 
@@ -280,6 +299,21 @@ Public MustInherit Class ScriptNode
 
     ''' <summary>
     ''' The statements directly under the node (not the ones nested in them).
+    ''' </summary>
+    Friend Function SubStatements() As IEnumerable(Of IStatement)
+        Dim result As New List(Of IStatement)
+        For Each n In Nodes
+            If TypeOf n Is IStatement Then
+                result.Add(CType(n, IStatement))
+            Else
+                result.AddRange(n.SubStatements)
+            End If
+        Next
+        Return result
+    End Function
+
+    ''' <summary>
+    ''' The instructions directly under the node (not the ones nested in them).
     ''' </summary>
     Friend Function SubInstrucciones() As IEnumerable(Of IInstruccion)
         Dim result As New List(Of IInstruccion)

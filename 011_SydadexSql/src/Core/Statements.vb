@@ -141,12 +141,6 @@ Friend Class DeclareObjectStm
         Return "!" & GenericObject.Code(config)
     End Function
 
-    ''' <summary>A declared object gives no SQL statement.</summary>
-    Friend Overrides Function Codes(config As Config) As IEnumerable(Of SqlString)
-        If config.IsSql Then Return {}
-        Return MyBase.Codes(config)
-    End Function
-
     Public Function Value() As Object
         Return GenericObject.Value
     End Function
@@ -438,7 +432,7 @@ End Class
 ''' DEFAULT value FOR column of a CREATE TABLE.
 ''' </summary>
 Friend Class DefaultColumnConstraint
-    Inherits ScriptNode
+    Inherits Constraint
     Friend ReadOnly DefaultValue As Object
     Friend ReadOnly Columns As Object
 
@@ -446,6 +440,11 @@ Friend Class DefaultColumnConstraint
         Me.DefaultValue = defaultValue
         Me.Columns = columns
     End Sub
+
+    ''' <summary>DEFAULT value FOR column (the table constraint rules take it as a Constraint).</summary>
+    Friend Overrides Function Code(config As Config) As SqlString
+        Return $"{CType(DefaultValue, ScriptNode).Code(config)} FOR {CType(Columns, ScriptNode).Code(config)}"
+    End Function
 End Class
 
 ''' <summary>
@@ -592,6 +591,12 @@ Friend Class LoggerClause
         Me.Location = location
         Me.Statements = statements
     End Sub
+
+    ''' <summary>BEGIN PROCEDURE INITIALIZATION ... END, as the clause is read.</summary>
+    Friend Overrides Function Code(config As Config) As SqlString
+        Dim lugar = Text.RegularExpressions.Regex.Replace(Location.ToString, "(?<=[a-z])(?=[A-Z])", " ").ToUpperInvariant
+        Return $"BEGIN {lugar}{vbCrLf}{Statements.Code(config).SQL.TrimCrLf.Tabulado}{vbCrLf}END"
+    End Function
 End Class
 
 Friend Class LoggerClauseList
@@ -618,6 +623,18 @@ Friend Class DbLogger
         Me.Clauses = clauses
         Me.IsDefault = isDefault
     End Sub
+
+    ''' <summary>[DEFAULT] LOGGER name [(parameters)] and its clauses, as the logger is read.</summary>
+    Friend Overrides Function Code(config As Config) As SqlString
+        Dim sb As New Text.StringBuilder
+        If CBool(IsDefault) Then sb.Append("DEFAULT ")
+        sb.Append($"LOGGER {CType(Name, ScriptNode).Code(config)}")
+        If Parameters IsNot Nothing Then sb.Append($" ({CType(Parameters, ScriptNode).Code(config)})")
+        For Each clausula In Clauses.Items
+            sb.AppendLine().Append(clausula.Code(config).SQL)
+        Next
+        Return sb.ToString
+    End Function
 End Class
 
 ''' <summary>
@@ -634,7 +651,7 @@ Friend Class DeclareLogger
 
     Friend Overrides Function SqlCode(config As Config) As SqlString
         If config.IsSql Then Return Nothing
-        Return "DECLARE " & Logger.Code(config)
+        Return "DECLARE " & Logger.Code(config) & ";"
     End Function
 End Class
 
@@ -691,12 +708,47 @@ End Class
 ''' </summary>
 Friend Class CreateIndexStm
     Inherits SqlStm
-    Friend ReadOnly Parts As Object()
+    Friend ReadOnly Name As IndexName
+    Friend ReadOnly Table As TableName
+    Friend ReadOnly Columns As ConstraintColumnList
+    Friend ReadOnly Include As IncludeIndexColumns
+    Friend ReadOnly Where As PredicateList
+    Private ReadOnly IsUnique, OrReplace, IfNotExists As Boolean
+    Private ReadOnly Clustered As ClusteredType
 
-    Sub New(table As Object, unique As Object, clustered As Object, columns As Object, partialIndex As Object, include As Object, orReplace As Object, name As Object, options As Object)
-        MyBase.New(InstructionType.CreateIndex, TryCast(name, Identifier))
-        Parts = {table, unique, clustered, columns, partialIndex, include, orReplace, name, options}
+    ' The hook hands the symbols of CREATE [OR REPLACE] [UNIQUE] [CLUSTERED] INDEX [IF NOT EXISTS] [name] ON table (columns)
+    ' [INCLUDE (...)] [WHERE ...] in this order: name, unique, clustered, table, columns, include, or replace, if not exists, where.
+    Sub New(name As Object, unique As Object, clustered As Object, table As Object, columns As Object, include As Object, orReplace As Object, ifNotExists As Object, where As Object)
+        MyBase.New(InstructionType.CreateIndex, TryCast(table, Identifier))
+        Me.Name = name
+        Me.IsUnique = CBool(unique)
+        Me.Clustered = CType(clustered, ClusteredType)
+        Me.Table = table
+        Me.Columns = columns
+        Me.Include = include
+        Me.OrReplace = CBool(orReplace)
+        Me.IfNotExists = CBool(ifNotExists)
+        Me.Where = where
     End Sub
+
+    Friend Overrides Function SqlCode(config As Config) As SqlString
+        Dim partes As New List(Of String) From {"CREATE"}
+        If OrReplace AndAlso Not config.IsSql Then partes.Add("OR REPLACE")
+        If IsUnique Then partes.Add("UNIQUE")
+        If Clustered <> ClusteredType.None Then partes.Add(Clustered.DescriptionAttribute)
+        partes.Add("INDEX")
+        If IfNotExists AndAlso Not config.IsSql Then partes.Add("IF NOT EXISTS")
+        If Name IsNot Nothing Then
+            partes.Add(Name.Code(config))
+        ElseIf config.IsSql Then
+            ' SQL Server needs a name: the one the table gives an index of these columns.
+            partes.Add(Table.GetDefaultIndexName(Columns.Items.Select(Function(c) c.ColumnName?.OnlyColumnName).ToList, Where).EncorchetaSiToca(config))
+        End If
+        partes.Add($"ON {Table.Code(config)} ({Columns.Code(config)})")
+        If Include IsNot Nothing Then partes.Add(Include.Code(config))
+        If Where IsNot Nothing Then partes.Add("WHERE " & Where.Code(config).SQL)
+        Return String.Join(" ", partes)
+    End Function
 End Class
 
 ''' <summary>

@@ -17,6 +17,16 @@ Namespace GoldParser
             Return tokens.Select(AddressOf Value)
         End Function
 
+        ''' <summary>
+        ''' The objects of type T: those built by the nonterminals, or, when none is, the texts of the
+        ''' terminals (a keyword's text is a String too, so it must not hide a String a rule built).
+        ''' </summary>
+        Private Function Typed(Of T)(tokens As IEnumerable(Of Token)) As IEnumerable(Of T)
+            Dim built = tokens.Where(Function(tk) tk.Reduction IsNot Nothing).Select(AddressOf Value).OfType(Of T).ToList
+            If built.Count > 0 Then Return built
+            Return Values(tokens).OfType(Of T)
+        End Function
+
         Private Function Cast(Of T)(o As Object) As T
             If o Is Nothing Then Return Nothing
             Return CType(o, T)
@@ -37,12 +47,12 @@ Namespace GoldParser
         End Function
 
         <Extension> Public Function SingleItem(Of T)(tokens As IEnumerable(Of Token)) As T
-            Return Values(tokens).OfType(Of T).Single
+            Return Typed(Of T)(tokens).Single
         End Function
 
         ''' <summary>The first object of type T among the tokens, or Nothing.</summary>
         <Extension> Public Function GetItem(Of T)(tokens As IEnumerable(Of Token)) As T
-            Return Values(tokens).OfType(Of T).FirstOrDefault
+            Return Typed(Of T)(tokens).FirstOrDefault
         End Function
 
         <Extension> Public Function FirstItem(tokens As IEnumerable(Of Token)) As Object
@@ -50,7 +60,7 @@ Namespace GoldParser
         End Function
 
         <Extension> Public Function FirstItem(Of T)(tokens As IEnumerable(Of Token)) As T
-            Return Values(tokens).OfType(Of T).FirstOrDefault
+            Return Typed(Of T)(tokens).FirstOrDefault
         End Function
 
         <Extension> Public Function LastItem(tokens As IEnumerable(Of Token)) As Object
@@ -58,7 +68,7 @@ Namespace GoldParser
         End Function
 
         <Extension> Public Function LastItem(Of T)(tokens As IEnumerable(Of Token)) As T
-            Return Values(tokens).OfType(Of T).LastOrDefault
+            Return Typed(Of T)(tokens).LastOrDefault
         End Function
 
         <Extension> Public Function GetString(tokens As IEnumerable(Of Token), index As Integer) As String

@@ -398,7 +398,7 @@ Partial Public Module ExtensionesDeString
     ''' <summary>Removes the first and last characters when they are matching quotes (no unescaping).</summary>
     <Extension> Public Function QuitaComillas(s As String) As String
         If s Is Nothing OrElse s.Length < 2 Then Return s
-        If (s.StartsWith("'") AndAlso s.EndsWith("'")) OrElse (s.StartsWith("""") AndAlso s.EndsWith("""")) Then Return s.Substring(1, s.Length - 2)
+        If (s.StartsWith("'") AndAlso s.EndsWith("'")) OrElse (s.StartsWith("""") AndAlso s.EndsWith("""")) OrElse (s.StartsWith("`") AndAlso s.EndsWith("`")) Then Return s.Substring(1, s.Length - 2)
         Return s
     End Function
 

@@ -140,7 +140,7 @@ Public Module ExtensionesDeEnum
     Public Function DescriptionAttribute(value As [Enum]) As String
         If value Is Nothing Then Return Nothing
         Dim field = value.GetType.GetField(value.ToString)
-        Dim att = field?.GetCustomAttributes(GetType(DescriptionAttribute), False).Cast(Of DescriptionAttribute).FirstOrDefault
+        Dim att = field?.GetCustomAttributes(GetType(System.ComponentModel.DescriptionAttribute), False).Cast(Of System.ComponentModel.DescriptionAttribute).FirstOrDefault
         Return If(att Is Nothing, value.ToString, att.Description)
     End Function
 
