@@ -76,7 +76,7 @@ Public Class BackupAmazonRdsDatabaseAction
             Dim dt = engine.Connection.ExecuteQuery(sql)
             lifecycle = dt.DataRows.Single.GetItem(Of String)("lifecycle")
             taskInfo = dt.DataRows.Single.GetItem(Of String)("task_info")
-            For Each line In taskInfo.Lines.Skip(lastTaskInfoLineCount)
+            For Each line As String In taskInfo.Lines.Skip(lastTaskInfoLineCount)
                 Logger.WriteLine(line)
             Next
             lastTaskInfoLineCount = taskInfo.LinesCount

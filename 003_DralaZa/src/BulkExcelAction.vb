@@ -59,7 +59,7 @@ Public Class BulkExcelAction
         ' The schema must exist before any load, because every target table is qualified with
         ' TargetSchema.
         engine.Connection.CreateSchemaIfNotExist(TargetSchema, engine)
-        For Each action In SubActions()
+        For Each action As EngineAction In SubActions()
             engine.Execute(action)
         Next
     End Sub

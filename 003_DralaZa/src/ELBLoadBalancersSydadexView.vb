@@ -7,7 +7,7 @@ Public Class ELBLoadBalancersSydadexView : Inherits AwsSydadexView(Of LoadBalanc
     Public Shared ReadOnly Identifier As IIdentifier = ViewName.ToIdentifier
 
     Public Overrides Sub FillRows(context As TranspileContext)
-        For Each load In client.ELB.LoadBalancers
+        For Each load As LoadBalancer In client.ELB.LoadBalancers
             ' The column is named StateName even though it holds the state's Code value, matching
             ' aws.ec2_instances. A missing State or Code gives Nothing instead of failing.
             Dim stateCodeKey = KeyValue("StateName", load.State?.Code?.Value)

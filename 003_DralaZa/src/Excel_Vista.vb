@@ -27,10 +27,10 @@ Public Class ExcelCronoView
 
     Public Overrides Function Table(context As TranspileContext) As DataTable
         ' Both FileName and TableName are required, and an empty string counts as missing.
-        If IsNull(Me.FileName.NullIfEmpty) Then
+        If ExtensionesDeObject_Common.IsNull(Me.FileName.NullIfEmpty) Then
             Throw New NullReferenceException(NameOf(FileName))
         End If
-        If IsNull(Me.TableName.NullIfEmpty) Then
+        If ExtensionesDeObject_Common.IsNull(Me.TableName.NullIfEmpty) Then
             Throw New NullReferenceException(NameOf(TableName))
         End If
 

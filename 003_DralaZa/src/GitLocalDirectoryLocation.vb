@@ -43,7 +43,7 @@ Public Class GitLocalDirectoryLocation
         _Tree = entry.Target.Cast(Of Tree)
     End Sub
 
-    Public ReadOnly Property DirectoryName As String Implements ILocation.Name
+    Public ReadOnly Property DirectoryName As String Implements IDirectoryLocation.DirectoryName
         Get
             ' Path always ends with "/", so it is trimmed before taking the last segment. Example:
             ' "/a/b/" gives "b".
@@ -91,7 +91,7 @@ Public Class GitLocalDirectoryLocation
         Return Me.Tree IsNot Nothing
     End Function
     Public Function ParentDirectory() As IDirectoryLocation Implements IDirectoryLocation.ParentDirectory
-        Return If(Me.IsRoot, Nothing, New GitLocalDirectoryLocation(Me.PathDirectory().TrimSlashes(), Me.RootTree, Me.BaseUri))
+        Return If(Me.IsRoot, Nothing, New GitLocalDirectoryLocation(Me.Path.PathDirectory().TrimSlashes(), Me.RootTree, Me.BaseUri))
     End Function
 
     Public ReadOnly Property IsRoot As Boolean

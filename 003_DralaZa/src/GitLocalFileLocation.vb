@@ -117,7 +117,7 @@ Public Class GitLocalFileLocation
         Throw New NotImplementedException
     End Sub
     Public Overrides Function ParentDirectory() As IDirectoryLocation
-        Return New GitLocalDirectoryLocation(Me.PathDirectory().TrimSlashes(), Me.RootTree, Me.BaseUri)
+        Return New GitLocalDirectoryLocation(Me.Path.PathDirectory().TrimSlashes(), Me.RootTree, Me.BaseUri)
     End Function
 
 End Class

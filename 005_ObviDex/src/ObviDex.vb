@@ -116,7 +116,7 @@ Public Module ExtensionesDeReport
         For Each r In items.EmptyIfNull
             r.Dashboard = dashboard
             If TypeOf r Is Report Then
-                Call SetParents(r.Cast(Of Report).Sheets, r)
+                Call SetParents(r.Cast(Of Report).Sheets, r.Cast(Of Report))
             ElseIf TypeOf r Is ReportContainer Then
                 Call SetParents(r.Cast(Of ReportContainer).Items, dashboard)
             End If

@@ -65,6 +65,8 @@ Public Enum Alignment As Integer
     <Description(GetType(Literals), "Left")> Left
     <Description(GetType(Literals), "Centered")> Center
     <Description(GetType(Literals), "Right")> Right
+    ''' <summary>Callers' name of Auto (no alignment specified).</summary>
+    NotSpecified = Auto
 End Enum
 Public Enum ApiDirectoryKind As Integer
     None

@@ -142,7 +142,7 @@ Public Class ApiService
         ' Yields nothing unless the service is cacheable or static.
         If Cacheable = False AndAlso IsStaticApi = False Then Return
         For Each ept In Endpoints
-            For Each Str In ept.CacheableEndpoints(engine)
+            For Each Str As String In ept.CacheableEndpoints(engine)
                 Yield Str
             Next
         Next
@@ -172,9 +172,9 @@ Public Class ApiService
         ' The missing-endpoint check comes before the token check, so unknown paths answer 404
         ' even without a valid token.
         If endPoint Is Nothing Then
-            Return HttpStatusCode.NotFound.ToHttpResponseMessage
+            Return Net.HttpStatusCode.NotFound.ToHttpResponseMessage
         ElseIf isAnnonymous = False AndAlso req.HasValidToken(Issuer) = False Then
-            Return HttpStatusCode.Unauthorized.ToTextResponseMessage
+            Return Net.HttpStatusCode.Unauthorized.ToTextResponseMessage
         Else
             ' The synchronous endpoint work runs on a pool thread so the awaiting caller is not
             ' blocked.

@@ -135,7 +135,7 @@ Public MustInherit Class Audit
                                                              ' The AuditDocument instance is discarded; it is
                                                              ' constructed only for the work its constructor
                                                              ' does.
-                                                             Call New AuditDocument(Session, document, documentLocation, [event])
+                                                             Dim audit As New AuditDocument(Session, document, documentLocation, [event])
 
                                                          End If
 

@@ -14,8 +14,8 @@ Public Class AuthenticatedUser
     Property DomainName As String
     Property DomainPath As String
 
-    Shared DefaultRead As New Authorization With {.Access = AccessType.ReadOnly, .UserName = AuthorizationAllMark}
-    Public Shared DefaultDeny As New Authorization With {.Access = AccessType.Deny, .UserName = AuthorizationAllMark}
+    Shared DefaultRead As New Sydadex.Sql.Authorization With {.Access = AccessType.ReadOnly, .UserName = AuthorizationAllMark}
+    Public Shared DefaultDeny As New Sydadex.Sql.Authorization With {.Access = AccessType.Deny, .UserName = AuthorizationAllMark}
     Public Shared DefaultAnonymous As New AuthenticatedUser
 
     Public Const AuthorizationAllMark = "*"

@@ -16,6 +16,8 @@ Public Class AuthorizedBusinessItem
     ''' </summary>
     Public Sub New(obj As ICommonBusinessItem, user As AuthenticatedUser)
         Me.Guid = obj.Guid
+        Me.AlternativeGuids = obj.AlternativeGuids
+        Me.ForbiddenTables = obj.ForbiddenTables
         Me.Name = obj.Name
         ' A Nothing list stays Nothing; otherwise the copy gets its own list, so adding or
         ' removing translations here leaves obj's list unchanged.
@@ -54,6 +56,7 @@ Public Class AuthorizedBusinessItem
         Me.ShortName = obj.ShortName
         Me.ShortcutTargetGuid = obj.ShortcutTargetGuid
         Me.WrapText = obj.WrapText
+        Me.ShowAsView = obj.ShowAsView
         ' user is used only here. The children are passed through AuthorizedBusinessItems with
         ' that user instead of being copied as they are.
         Me.Items =
@@ -83,6 +86,8 @@ Public Class AuthorizedBusinessItem
     Public Property MapAttribute As String Implements ICommonBusinessItem.MapAttribute
 
     Public Property Guid As String Implements ICommonBusinessItem.Guid
+    Public Property AlternativeGuids As List(Of String) Implements ICommonBusinessItem.AlternativeGuids
+    Public Property ForbiddenTables As IEnumerable(Of String) Implements ICommonBusinessItem.ForbiddenTables
     Public Property Authorizations As IEnumerable(Of IAuthorization) Implements ICommonBusinessItem.Authorizations
     Public Property Items As IEnumerable(Of IBusinessItem) Implements ICommonBusinessItem.Items
     Public Property AggregationFunction As AggregationTypes Implements ICommonBusinessItem.AggregationFunction
@@ -94,6 +99,7 @@ Public Class AuthorizedBusinessItem
     Public Property ShortName As String Implements ICommonBusinessItem.ShortName
     Public Property ShortcutTargetGuid As String Implements ICommonBusinessItem.ShortcutTargetGuid
     Public Property WrapText As Boolean Implements ICommonBusinessItem.WrapText
+    Public Property ShowAsView As Boolean Implements ICommonBusinessItem.ShowAsView
     Public Property Translations As List(Of ITranslation) Implements ICommonBusinessItem.Translations
     Public Property Description As String Implements ICommonBusinessItem.Description
     Public Property ObjectNature As ObjectNature Implements ICommonBusinessItem.ObjectNature
@@ -117,7 +123,7 @@ Public Class AuthorizedBusinessItem
         Throw New NotImplementedException()
     End Function
 
-    Public Function DocumentationItems() As IEnumerable(Of IDocumentableTreeItem) Implements IDocumentableTreeItem.DocumentationItems
+    Public Function DocumentationItems() As IEnumerable(Of IDocumentableTreeItem) Implements IDocumentableTreeItemContainer.DocumentationItems
         Throw New NotImplementedException()
     End Function
 

@@ -5,7 +5,7 @@ Imports Microsoft.Data.SqlClient
 <Sql.Category("Importación y exportación")>
 Public Class BulkAction
     Inherits EngineAction
-    Implements IDataModel, IInitialize, Sql.HiddenFeature
+    Implements IDataModel, IInitialize, Sql.HiddenFeature, IDefineSchemas
 
     Public Property Sources As IEnumerable(Of ISource)
     Public Property TargetConnection As IDataSource
@@ -103,7 +103,7 @@ Public Class BulkAction
 
     Public Sub CreateForeignKeys(engine As EngineContext)
         For Each table In Tables
-            For Each join In table.Joins.EmptyIfNull()
+            For Each join As JoinModel In table.Joins.EmptyIfNull()
                 Dim sql = table.CreateForeignKeySql(Me, join, engine)
                 Me.GetTargetConnection(engine).ExecuteNonQuery(sql)
             Next

@@ -47,7 +47,7 @@ Public Class BulkInsertTableAction
             End If
         End If
 
-        Dim SqlSelect = Data.Transpile.Single
+        Dim SqlSelect = Data.Transpile(engine).Single
 
         ' This always runs after the optional drop, so a dropped table is recreated from the query
         ' columns in the destination dialect.

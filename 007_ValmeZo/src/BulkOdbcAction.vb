@@ -93,7 +93,7 @@ Public Class BulkOdbcAction
             .DataReaderHandler = Sub(reader, e) ExecuteReader(reader, e, target)
         }                            
 
-        ExtensionesDeLogMessage.WriteText(engine, String.Format(Language.Literals.StartReadingDataFromParameter, SourceTableName))            
+        engine.WriteText(String.Format(Language.Literals.StartReadingDataFromParameter, SourceTableName))            
         queryAction.ExecuteQuery(engine)      
 
         ' Stamped after the copy, using local time, and only for dialects that support

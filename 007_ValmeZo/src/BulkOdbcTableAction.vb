@@ -69,7 +69,7 @@ Public Class BulkOdbcTableAction
 
         engine.ParseOptions.SqlDialect = Dialect
 
-        Return q.TranspileWithVariables([params].ToSqlVariables(), engine)
+        Return q.TranspileWithVariables([params].ToSqlVariables(), Dialect)
     End Function
 
     Public Overrides Sub Invoke(engine As EngineContext)

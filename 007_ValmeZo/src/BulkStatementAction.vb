@@ -90,7 +90,7 @@ Public Class BulkStatementAction
     ''' </summary>
     Sub SetExtendedProperties(engine As EngineContext)
         Dim ds = engine.Connection
-        ds.SetExtendedPropertyOnTable(TargetTable, SydadexViews.Procedures.LoadType.ToString, BulkLoadType)
+        ds.SetExtendedPropertyOnTable(TargetTable, Sydadex.Sql.CronoViews.Procedures.LoadType.ToString, BulkLoadType)
         ' The query is stored on a single line.
         ds.SetExtendedPropertyOnTable(TargetTable, NameOf(RenreVo), RenreVo.EnUnaLinea)
         ds.SetExtendedPropertyOnTable(TargetTable, NameOf(Dialect), Dialect)

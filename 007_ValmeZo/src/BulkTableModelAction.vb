@@ -12,7 +12,7 @@ Friend Class BulkTableModelAction
     Public Property CommandTimeout As Integer Implements IBulkAction.CommandTimeout
     Public Property CreateIfNotExists As Boolean = True Implements IBulkAction.CreateIfNotExists
     Public Property SkipEmptyTables As Boolean = False Implements IBulkAction.SkipEmptyTables
-    Public Property Parameters As IEnumerable(Of IQueryStatement) = Nothing
+    Public Property Parameters As IEnumerable(Of IQueryStatement) = Nothing Implements IBulkAction.Parameters
 
     Public ReadOnly Property SourceConnection As IDataSource Implements IBulkAction.SourceConnection
 
@@ -31,7 +31,7 @@ Friend Class BulkTableModelAction
     End Sub
 
     Public Overrides Sub Invoke(engine As EngineContext)
-        Execute(SubActions, engine)
+        SubActions.Execute(engine)
     End Sub
 
     Public Sub BulkRemoteTable(engine As EngineContext)

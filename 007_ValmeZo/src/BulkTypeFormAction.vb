@@ -17,7 +17,8 @@ Public Class BulkTypeFormAction
     Public Overrides Sub Invoke(engine As EngineContext)
         Connection.CheckConnection
         Dim DS = FullDataset()
-        Connection.BulkDataset(DS, CleanTableMode.Drop)
+        ' BulkDataset drops and recreates every table of the data set (the Drop mode).
+        Connection.BulkDataset(DS)
     End Sub
 
     Public Function FullDataset() As DataSet

@@ -22,7 +22,7 @@ Public Class CalendarUserDevice
                     .DeviceGuid = Device.DeviceGuid,
                     .OSFullName = Device.OSFullName,
                     .ComputerName = Device.ComputerName,
-                    .Username = Device.DomainUserName,
+                    .Username = Device.UserName,
                     .Domain = Environment.UserDomainName
                     }
         End If

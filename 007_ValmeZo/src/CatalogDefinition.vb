@@ -70,6 +70,12 @@ Public Class CatalogDefinition
     ''' Shadows the base Name to implement ICatalogDefinition.Name. The value is still stored in
     ''' the base.
     ''' </summary>
+    Private ReadOnly Property ICatalogDefinition_Localizator As String Implements ICatalogDefinition.Localizator
+        Get
+            Return Location?.Localizator
+        End Get
+    End Property
+
     Public Shadows Property Name As String Implements ICatalogDefinition.Name
         Get
             Return MyBase.Name

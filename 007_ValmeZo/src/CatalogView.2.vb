@@ -51,7 +51,7 @@ Partial Public Class CatalogView
         End Get
     End Property
 
-    Public Property Guid As String
+    Public Property Guid As String Implements IAICatalog.Guid
 
     Public Sub RemoveDeletedBusinessItems() Implements ICatalogView.RemoveDeletedBusinessItems
         ' Only plain views may be pruned. Other view types fail the assertion.

@@ -23,7 +23,7 @@ Public Class ChatAssistant
             ' The catalog is loaded on first read only. A null CatalogLocation leaves it Nothing,
             ' so every later read tries again.
             If _Catalog Is Nothing Then
-                _Catalog = CatalogLocation?.ToFileLocation.CronoDeserialize(Of ICommonCatalog)
+                _Catalog = CatalogLocation?.ToFileLocation.SydadexDeserialize(Of ICommonCatalog)
             End If
             Return _Catalog
         End Get
@@ -80,7 +80,7 @@ Public Class ChatAssistant
         Get
             ' The instructions are downloaded again on every read, so each CreateThread call makes
             ' one request.
-            Return $"{DefaultInstruciontsUrl}".ToUri.DownloadString(Nothing)
+            Return $"{DefaultInstruciontsUrl}".ToUri.DownloadString(CType(Nothing, HttpClientOptions))
         End Get
     End Property
     Private ReadOnly Property SkillTemplate As String

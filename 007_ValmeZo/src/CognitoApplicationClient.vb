@@ -88,7 +88,7 @@ Public MustInherit Class CognitoApplicationClient
 
         Dim content = data.ToFormUrlEncodedContent()
 
-        Dim result = Me.CognitoUri.CombineUrl("oauth2/token").HttpPostAsync(Of HttpContent, JsonElement)(content, Nothing).SyncResult()
+        Dim result = Me.CognitoUri.CombineUrl("oauth2/token").HttpPostAsync(Of HttpContent, JsonElement)(content, CType(Nothing, String)).SyncResult()
 
         Return result.ToWebToken()
 
@@ -132,7 +132,7 @@ Public MustInherit Class CognitoApplicationClient
 
         Dim content = data.ToFormUrlEncodedContent()
 
-        Dim result = Await Me.CognitoUri.CombineUrl("oauth2/token").HttpPostAsync(Of HttpContent, JsonElement)(content, Nothing)
+        Dim result = Await Me.CognitoUri.CombineUrl("oauth2/token").HttpPostAsync(Of HttpContent, JsonElement)(content, CType(Nothing, String))
 
         Return result.ToWebToken()
 

@@ -1,5 +1,5 @@
 Imports Sydadex.Sql
-Imports Sydadex.Sql.SydadexViews
+Imports Sydadex.Sql.CronoViews
 
 ''' <summary>
 ''' Holds one column's metadata as settable properties. The row is passed only to the ItemMetadata

@@ -179,6 +179,7 @@ Public Class CommonBusinessItem
     Public Property ShortName As String Implements ICommonBusinessItem.ShortName
 
     Public Property WrapText As Boolean = False Implements ICommonBusinessItem.WrapText
+    Public Property ShowAsView As Boolean Implements ICommonBusinessItem.ShowAsView
 
 #Region "BusinessItem IDocumentable"
 

@@ -7,11 +7,11 @@ Public Class CommonCatalog
 
 #Region "Configuration at SydadexAdmin"
 
-  Public Property DefaultFilterTypeForColumns As Sydadex.Sql.FilterType
-  Public Overridable Property Name As String Implements IDataModel.Name
-  Public Property Guid As String
+  Public Property DefaultFilterTypeForColumns As Sydadex.Sql.FilterType Implements ICommonCatalog.DefaultFilterTypeForColumns
+  Public Overridable Property Name As String Implements IDataModel.Name, ICatalog.Name
+  Public Property Guid As String Implements ICatalog.Guid
 
-  Public Property DataSource As Sydadex.Sql.IDataSource
+  Public Property DataSource As Sydadex.Sql.IDataSource Implements ICatalog.DataSource
     Get
       ' The catalog's Dialect is copied onto the source and its actual source on every read, so a
       ' Dialect set after the source still applies.
@@ -30,11 +30,11 @@ Public Class CommonCatalog
   End Property
   Private _DataSource As Sydadex.Sql.IDataSource
 
-  Public Property Tables As List(Of Sydadex.Sql.ITable)
-  Public Property Joins As List(Of Sydadex.Sql.IJoin)
-  Public Property Authorizations As IEnumerable(Of Sydadex.Sql.IAuthorization)
+  Public Property Tables As List(Of Sydadex.Sql.ITable) Implements ICatalog.Tables
+  Public Property Joins As List(Of Sydadex.Sql.IJoin) Implements ICatalog.Joins
+  Public Property Authorizations As IEnumerable(Of Sydadex.Sql.IAuthorization) Implements ICatalog.Authorizations
 
-  Public Property Items As IEnumerable(Of Sydadex.Sql.IBusinessItem)
+  Public Property Items As IEnumerable(Of Sydadex.Sql.IBusinessItem) Implements ICatalog.Items
 
   Public Property TableFilter As String Implements ICommonCatalog.TableFilter
 
@@ -44,7 +44,7 @@ Public Class CommonCatalog
 
   Public Property Parameters As IEnumerable(Of Parameter) Implements ICommonCatalog.Parameters
 
-  Public Property Dialect As Sydadex.Sql.SqlDialect
+  Public Property Dialect As Sydadex.Sql.SqlDialect Implements ICatalog.Dialect
 
   Public Property DocumentationUrl As Uri Implements ICommonCatalog.DocumentationUrl
 
@@ -54,7 +54,7 @@ Public Class CommonCatalog
 
   Public Property ConnectionMode As ConnectionMode = ValmeZo.ConnectionMode.Default Implements ICommonCatalog.ConnectionMode
 
-  Public Property CustomConnection As Sydadex.Sql.IDataSource
+  Public Property CustomConnection As Sydadex.Sql.IDataSource Implements ICommonCatalog.CustomConnection
 
   Public Property MakeDirectConnection As Boolean Implements ICommonCatalog.MakeDirectConnection
 
@@ -106,6 +106,15 @@ Public Class CommonCatalog
   End Property
   Private _Views As IEnumerable(Of CatalogView)
 
+  Private Property ICommonCatalog_Views As IEnumerable(Of CatalogViewBase) Implements ICommonCatalog.Views
+    Get
+      Return Views
+    End Get
+    Set(value As IEnumerable(Of CatalogViewBase))
+      Views = value?.Cast(Of CatalogView).ToList
+    End Set
+  End Property
+
   Public ReadOnly Iterator Property AllViews As IEnumerable(Of CatalogView)
     Get
       ' Order is fixed: the catalog itself, then explicit views, then tables and then business
@@ -149,7 +158,7 @@ Public Class CommonCatalog
     ' Without server endpoints, Nothing is passed as the minimum version.
     EntryAssembly.CheckSupportedVersion(Me.ServerEndpoints?.BellaLinMinimumSupportedVersion)
 
-    DiscardNotUsedTranslations(Me)
+    Me.DiscardNotUsedTranslations()
   End Sub
 
   Public Sub OnParametersUpdated(updatedParameters As IEnumerable(Of Parameter)) Implements ICommonCatalog.OnParametersUpdated

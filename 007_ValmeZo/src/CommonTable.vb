@@ -14,9 +14,9 @@ Public Class CommonTable
     ''' These collections default to empty arrays so callers can enumerate them without a null
     ''' check. Indexes and OrderColumns have no default.
     ''' </summary>
-    Property ForeignKeys As IEnumerable(Of IForeignKey) = {}
-    Property Indexes As IEnumerable(Of TableIndex)
-    Overridable Property TableAlias$ Implements ITableModel.TableAlias
+    Property ForeignKeys As IEnumerable(Of IForeignKey) = {} Implements ICommonTable.ForeignKeys
+    Property Indexes As IEnumerable(Of TableIndex) Implements ICommonTable.Indexes
+    Overridable Property TableAlias$ Implements ITable.TableAlias
         Get
             ' With no alias set, the default is the last dotted part of TableName, splitting only
             ' on dots outside brackets. With TableName also Nothing, the stored value is returned
@@ -31,23 +31,23 @@ Public Class CommonTable
         End Set
     End Property
     Private _TableAlias$
-    Property TableName$ Implements ITableModel.TableName
-    Property Subquery As ISydadexConsulta Implements ITableModel.Subquery
-    Property PkColumns As IEnumerable(Of String) = {}
-    Property IsTimeTable As Boolean
-    Property YearColumn$
-    Property QuarterColumn$
-    Property MonthColumn$
-    Property OrderColumns As IEnumerable(Of String)
-    Property DetailTableAlias As String
-    Property AdditionalTables As IEnumerable(Of String) = {}
-    Property RowsCount As Integer 'cantidad aproximada de registros; es la que figura en los catálogos de motores
-    Property WhereClause As IExpression
-    Overridable Property TableColumns As IEnumerable(Of ITableColumn) Implements ITableModel.TableColumns
-    Overridable Property Catalog As ICatalog Implements ITableModel.Catalog
-    Property Diagram As Sql.IDiagram
-    Property Materialize As Boolean
-    Property IsView As Boolean Implements ITableModel.IsView
+    Property TableName$ Implements ITable.TableName
+    Property Subquery As ISydadexConsulta Implements ITable.Subquery
+    Property PkColumns As IEnumerable(Of String) = {} Implements ITable.PkColumns
+    Property IsTimeTable As Boolean Implements ITable.IsTimeTable
+    Property YearColumn$ Implements ITable.YearColumn
+    Property QuarterColumn$ Implements ITable.QuarterColumn
+    Property MonthColumn$ Implements ITable.MonthColumn
+    Property OrderColumns As IEnumerable(Of String) Implements ITable.OrderColumns
+    Property DetailTableAlias As String Implements ITable.DetailTableAlias
+    Property AdditionalTables As IEnumerable(Of String) = {} Implements ITable.AdditionalTables
+    Property RowsCount As Integer Implements ITable.RowsCount 'cantidad aproximada de registros; es la que figura en los catálogos de motores
+    Property WhereClause As IExpression Implements ITable.WhereClause
+    Overridable Property TableColumns As IEnumerable(Of ITableColumn) Implements ITable.TableColumns
+    Overridable Property Catalog As ICatalog Implements ITable.Catalog
+    Property Diagram As Sql.IDiagram Implements ITable.Diagram
+    Property Materialize As Boolean Implements ITable.Materialize
+    Property IsView As Boolean Implements ICommonTable.IsView
     Property RenreVoView As ISydadexConsulta
     Public ReadOnly Property HasAlias As Boolean
         Get
@@ -56,15 +56,15 @@ Public Class CommonTable
             Return (TableAlias IsNot Nothing) AndAlso TableAlias <> TableName?.ToIdentifier.Name
         End Get
     End Property
-    Property SecurityJoin As IJoin
+    Property SecurityJoin As IJoin Implements ITable.SecurityJoin
 
-    Public ReadOnly Property Identifier As IIdentifier Implements Sql.ICompareValue.Identifier
+    Public ReadOnly Property Identifier As IIdentifier Implements ITableModel.Identifier
         Get
             Return TableAlias?.ToIdentifier
         End Get
     End Property
 
-    Public ReadOnly Property Joins As IEnumerable(Of IJoinModel) Implements ICommonTable.Joins
+    Public ReadOnly Property Joins As IEnumerable(Of IJoinModel) Implements ICommonTable.Joins, ITableModel.Joins
         Get
             ' This returns Nothing, not an empty sequence, when Catalog is Nothing. Each read
             ' builds new JoinModel wrappers.
@@ -76,7 +76,7 @@ Public Class CommonTable
 
     Public ReadOnly Property Columns As IEnumerable(Of ICommonTableColumn) Implements ICommonTable.Columns
         Get
-            Return TableColumns
+            Return TableColumns?.OfType(Of ICommonTableColumn)
         End Get
     End Property
 
@@ -106,11 +106,72 @@ Public Class CommonTable
     End Property
 
     Property AllowGrainExpansion As Boolean
+
+    ''' <summary>
+    ''' The columns of the primary key: those marked IsPk or named in PkColumns.
+    ''' </summary>
+    Public ReadOnly Property PrimaryKeyColumns As IEnumerable(Of ICommonTableColumn)
+        Get
+            Return Columns.EmptyIfNull.Where(Function(c) c.IsPk OrElse PkColumns.EmptyIfNull.Any(Function(pk) pk.EsEquivalente(c.Name))).ToList
+        End Get
+    End Property
+
+    Public Function ContainsColumn(columnName As String) As Boolean
+        Return TableColumns.EmptyIfNull.Any(Function(c) c.Name.EsEquivalente(columnName))
+    End Function
+
+    Public ReadOnly Property IsSubquery As Boolean Implements ICommonTable.IsSubquery
+        Get
+            Return Subquery IsNot Nothing
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' A table shown as a view of the catalog; the view is named ViewName, by default the table alias.
+    ''' </summary>
+    Property ShowAsView As Boolean Implements ICommonTable.ShowAsView
+    Property ViewName As String Implements ICommonTable.ViewName
+        Get
+            Return If(_ViewName, TableAlias)
+        End Get
+        Set(value As String)
+            _ViewName = value
+        End Set
+    End Property
+    Private _ViewName As String
+
+    ''' <summary>
+    ''' As a data model table (entity diagrams), a catalog table reads and writes its own name and columns.
+    ''' </summary>
+    Private Property ITableModel_SourceName As String Implements ITableModel.SourceName
+        Get
+            Return TableName
+        End Get
+        Set(value As String)
+            TableName = value
+        End Set
+    End Property
+    Private Property ITableModel_TargetTableName As String Implements ITableModel.TargetTableName
+        Get
+            Return TableName
+        End Get
+        Set(value As String)
+            TableName = value
+        End Set
+    End Property
+    Private Property ITableModel_Columns As IEnumerable(Of ICommonTableColumn) Implements ITableModel.Columns
+        Get
+            Return Columns
+        End Get
+        Set(value As IEnumerable(Of ICommonTableColumn))
+            TableColumns = value?.Cast(Of ITableColumn)
+        End Set
+    End Property
 End Class
 
 <SerializationPriority(SerializationPriorities.First)>
 Public Class CommonTableColumn
-    Implements ICommonTableColumn
+    Implements ICommonTableColumn, ITableColumn, ISchemaElement
 
     Sub New()
     End Sub
@@ -118,7 +179,7 @@ Public Class CommonTableColumn
     Property DataType As String Implements ITableColumn.DataType, ICommonTableColumn.DataType
     Property Table As ITable Implements ITableColumn.Table
     Overridable Property Name As String Implements ITableColumn.Name, ICommonTableColumn.Name
-    Overridable Property Guid As String Implements ISchemaElement.Guid
+    Overridable Property Guid As String Implements ISchemaElement.Guid, ITableColumn.Guid
     Property IsNullable As Boolean Implements ICommonTableColumn.IsNullable
     Property IsIdentity As Boolean Implements ICommonTableColumn.IsIdentity
     Property IsPk As Boolean Implements ICommonTableColumn.IsPk

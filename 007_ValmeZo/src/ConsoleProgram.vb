@@ -236,7 +236,7 @@ Public MustInherit Class ConsoleProgram
         If logFile Is Nothing Then Exit Sub
 
         Dim line = $"{ToIsoFormatWithTime(Date.Now)} {FullCommand}"
-        Dim logAction = Sub() logFile.AddLine(line)
+        Dim logAction As Action = Sub() logFile.AddLine(line)
         Try
             ' Logging failures are swallowed so they never stop the command.
             logAction.TryInvokeManyTimes(3, 2500)

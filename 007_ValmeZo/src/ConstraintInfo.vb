@@ -28,10 +28,13 @@ Public Class ColumnInfo
     ''' <summary>
     ''' The callers' name for IsPrimaryKey (the row column is is_primary_key).
     ''' </summary>
-    Public ReadOnly Property IsPk As Boolean
+    Public Property IsPk As Boolean
         Get
             Return IsPrimaryKey
         End Get
+        Set(value As Boolean)
+            IsPrimaryKey = value
+        End Set
     End Property
     Public Property Position As Integer
     '** Valors per defecte no sería un simple object, perque ha d'ésser una constant! 
@@ -141,8 +144,9 @@ Public Class ColumnInfo
     End Function
 
     Public Function ForeignKey() As ForeignKey
-        Return (Table?.GetForeignKeys()).EmptyIfNull().Where(
+        Dim fk = (Table?.GetForeignKeys()).EmptyIfNull().Where(
             Function(ix) ix.ColumnNames.Count = 1 AndAlso ix.ColumnNames.Single = Name).FirstOrDefault
+        Return If(fk Is Nothing, Nothing, New ForeignKey(fk))
     End Function
 
     Public Function ForeignKeyInfo(logger As Logger) As ForeignKeyInfo

@@ -9,7 +9,7 @@ Public Class CopyFileAction
 
     Public Property SourceLocation As String
     Public Property TargetLocation As String
-    Public Property Data As Sydadex.Sql.IQueryStatement
+    Public Property Data As Sydadex.Sql.IQueryStatement Implements IHasDataProperty.Data
 
     Public Property ParallelExecution As Boolean = False Implements IHasDataProperty.ParallelExecution
     Public Property MaxDegreeOfParallelism As Integer = 10 Implements IHasDataProperty.MaxDegreeOfParallelism

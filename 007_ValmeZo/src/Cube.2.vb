@@ -54,7 +54,7 @@ Public Class Cube : Implements ICube
             If value Is Nothing Then
                 Me.SourceCatalog = Nothing
             Else
-                Me.SourceCatalog = _SourceCatalogLocation.CronoDeserialize(Of ICommonCatalog)
+                Me.SourceCatalog = _SourceCatalogLocation.SydadexDeserialize(Of ICommonCatalog)
             End If
             Predicates.Catalog = Me.SourceCatalog
         End Set

@@ -53,11 +53,11 @@ Partial Public Class CubeCatalog
         Throw New NotImplementedException
     End Sub
 
-    Public Function DocumentationItems() As IEnumerable(Of IDocumentableTreeItem) Implements IDocumentable.DocumentationItems
+    Public Function DocumentationItems() As IEnumerable(Of IDocumentableTreeItem) Implements IDocumentableTreeItemContainer.DocumentationItems
         Throw New NotImplementedException
     End Function
 
-    Public Function DocumentationParent() As IDocumentableTreeItemContainer Implements IDocumentable.DocumentationParent
+    Public Function DocumentationParent() As IDocumentableTreeItemContainer Implements IDocumentableTreeItem.DocumentationParent
         Throw New NotImplementedException
     End Function
 
@@ -90,22 +90,22 @@ Partial Public Class CubeCatalog
 
     Public Property Views As IEnumerable(Of CatalogViewBase) Implements ICommonCatalog.Views
 
-    Property DataSource As IDataSource Implements IDataSource.DataSource
+    Property DataSource As IDataSource Implements ICatalog.DataSource
     Property Items As IEnumerable(Of IBusinessItem) Implements ICatalog.Items
 
-    Property Dialect As SqlDialect Implements IDataSource.Dialect
-    Property Guid As String
+    Property Dialect As SqlDialect Implements ICatalog.Dialect
+    Property Guid As String Implements ICatalog.Guid
     Property Name As String Implements ICatalog.Name
     Property Tables As List(Of ITable) Implements ICatalog.Tables
 
-    Property Authorizations As IEnumerable(Of IAuthorization) Implements IServable.Authorizations
+    Property Authorizations As IEnumerable(Of IAuthorization) Implements ICatalog.Authorizations
     ''' <summary>
     ''' The constructor leaves Joins unset, so it stays Nothing until assigned.
     ''' </summary>
     Property Joins As List(Of IJoin) Implements ICatalog.Joins
-    Property DefaultFilterTypeForColumns As FilterType = FilterType.USE_FIRST_TABLE_ALIAS Implements ICatalog.DefaultFilterTypeForColumns, ICommonCatalog.DefaultFilterTypeForColumns
+    Property DefaultFilterTypeForColumns As FilterType = FilterType.USE_FIRST_TABLE_ALIAS Implements ICommonCatalog.DefaultFilterTypeForColumns
 
-    Property TableFilter As String Implements ICatalog.TableFilter, ICommonCatalog.TableFilter
+    Property TableFilter As String Implements ICommonCatalog.TableFilter
     Property DefaultLanguage As Languages Implements ICommonCatalog.DefaultLanguage
     Property SecondaryLanguages As IEnumerable(Of Languages) Implements ICommonCatalog.SecondaryLanguages
     Property Parameters As IEnumerable(Of Parameter) Implements ICommonCatalog.Parameters

@@ -62,7 +62,7 @@ Public Class JobFinalAction : Inherits EngineAction
                 .Id = NorterenEventId,
                 .NorterenId = engine.NorterenId,
                 .Name = Job.Name,
-                .StartDate = dateSource.Date,
+                .StartDate = dateSource.StartExecutionDate,
                 .Status = dateSource.Status,
                 .EndDate = jobMain.EndExecutionDate,
                 .Content = log.LogToHtml.ToString,

@@ -44,11 +44,11 @@ Public Class CubeTable
 
     Public Property YearColumn As String Implements ITable.YearColumn
 
-    Public Property Catalog As Sql.ICatalog Implements ICommonCatalogItem.Catalog
+    Public Property Catalog As Sql.ICatalog Implements ITable.Catalog
 
-    Public Property Diagram As Sql.IDiagram Implements ICommonCatalogItem.Diagram
+    Public Property Diagram As Sql.IDiagram Implements ITable.Diagram
 
-    Public Property Materialize As Boolean Implements ICommonCatalogItem.Materialize
+    Public Property Materialize As Boolean Implements ITable.Materialize
 
     Public Property SecurityJoin As Sql.IJoin Implements ITable.SecurityJoin
 

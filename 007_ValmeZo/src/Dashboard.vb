@@ -94,7 +94,13 @@ Partial Public Class Dashboard
 
     Public Event LocationChanged As EventHandler
 
-    Private Property SaveLocation As FileLocation
+    Public ReadOnly Property DefaultFileName As String Implements ISaveableAs.DefaultFileName
+        Get
+            Return $"{Name}.{Extension}"
+        End Get
+    End Property
+
+    Private Property SaveLocation As FileLocation Implements ISaveable.SaveLocation, ISaveableAs.SaveLocation
         Get
             Return TryCast(ReportDefinition?.Location, FileLocation)
         End Get
@@ -133,14 +139,14 @@ Partial Public Class Dashboard
 
 
     Private _ReportDefinition As ReportDefinition
-    Public Property Reports As IEnumerable(Of IReportBase) Implements IDashboard.Reports, IContainer(Of IReportBase).Contents
+    Public Property Reports As IEnumerable(Of IReportBase) Implements IDashboard.Reports, IContainer(Of IReportBase).Items
     Public ReadOnly Property ActualReports As IEnumerable(Of Report)
         Get
             Return Reports.ActualReports
         End Get
     End Property
 
-    Public ReadOnly Property ActualReportsCount As Integer Implements IContainer(Of IReportBase).ActualReportsCount
+    Public ReadOnly Property ActualReportsCount As Integer
         Get
             Return ActualReports.Count
         End Get
@@ -581,9 +587,9 @@ Partial Public Class Dashboard
         End Get
     End Property
 
-    Public Property Parameters As IEnumerable(Of Parameter) = New Parameter() {} Implements IDashboard.Parameters
+    Public Property Parameters As IEnumerable(Of Parameter) = New Parameter() {} Implements IDashboard.Parameters, IParameterDependent.Parameters
 
-    Private UserBusinessItemsContainer As New UserBusinessItem With {.Name = Language.Literals.UserItems, .Guid = "UserBusinessItemsFolder"}
+    Friend UserBusinessItemsContainer As New UserBusinessItem With {.Name = Language.Literals.UserItems, .Guid = "UserBusinessItemsFolder"}
 
     Public Property UserBusinessItems As IEnumerable(Of UserBusinessItem)
         Get
@@ -647,6 +653,17 @@ Partial Public Class Dashboard
         End If
     End Sub
 
+    Public Event NecesitaEstablecerParametros(report As Report)
+
+    ''' <summary>
+    ''' Raised when some parameter the report uses has no value, so the user is asked for it.
+    ''' </summary>
+    Friend Sub RaisePreguntarParametrosSiDebe(report As Report)
+        If report.ParametersUsed.Any(Function(param) Not param.IsAssigned) Then
+            RaiseEvent NecesitaEstablecerParametros(report)
+        End If
+    End Sub
+
     Friend Sub OnParametersUpdated(updatedParameters As IEnumerable(Of Parameter)) Implements IParameterDependent.OnParametersUpdated
         For Each report In ActualReports
             ' Reports that use a changed parameter drop their cached column expression information
@@ -674,7 +691,7 @@ Partial Public Class Dashboard
 #Region "Save"
     Public Function FileContent() As String Implements ISaveable.FileContent
         Try
-            Return SydadexSerialize(Me)
+            Return Me.SydadexSerialize
         Catch ex As Exception
             Throw New SydadexException(Language.Literals.CouldNotGenerateTheDashboardContent)
         End Try

@@ -44,7 +44,7 @@ Public Class DataExecutionHandler
         Using cmd = dbConnection.ExecutionCommand(request)
             Try
                 request.Command = cmd
-                Dim value = cmd.ExecuteNonQuery
+                Dim value = cmd.ExecuteNonQuery(request.RenreVo?.TranspilingContext)
                 ' A negative result, returned for statements that affect no rows, leaves the
                 ' previous RecordsAffected unchanged.
                 If value >= 0 Then request.RecordsAffected = value
@@ -86,7 +86,7 @@ Public Class DataExecutionHandler
             req.SetStartDate(logger, False)
             Using cmd = dbConnection.ExecutionCommand(req)
                 req.Command = cmd
-                Using rdr = cmd.ExecuteReader(cb)
+                Using rdr = cmd.ExecuteReader(cb, req.RenreVo?.TranspilingContext)
                     Dim schema = rdr.GetSchemaTable
                     schema.SetSqlDialect(req.SqlDialect)
                     If schemaOnly Then
@@ -119,10 +119,10 @@ Public Class DataExecutionHandler
         Dim maxRows = req.RenreVo.MaxRows
         dt.SetExtendedProperty(TableExtendeProperties.TableSchema, schema)
         Dim incompleteResults As Boolean = False
-        If req.DataReaderHandler IsNot Nothing Then
+        If req.RenreVo.DataReaderHandler IsNot Nothing Then
             ' The handler consumes the reader itself, so the table receives no rows.
-            req.DataReaderHandler(reader, logger)
-        ElseIf maxRows Is Nothing AndAlso req.RowDataReaderHandler Is Nothing Then
+            req.RenreVo.DataReaderHandler.Invoke(reader, logger)
+        ElseIf maxRows Is Nothing AndAlso req.RenreVo.RowDataReaderHandler Is Nothing Then
             dt.AssignDataSet
             dt.DataSet.Load(reader, LoadOption.PreserveChanges, dt)
             For Each col As DataColumn In dt.Columns
@@ -163,7 +163,7 @@ Public Class DataExecutionHandler
         End If
 
         ' By default rows are added without accepting changes, which Load does afterwards.
-        Dim rdrAction = If(req.RowDataReaderHandler, Sub(table As DataTable, row As Object(), l As Logger) table.LoadDataRow(row, False))
+        Dim rdrAction As Action(Of DataTable, Object(), Logger) = If(req.RenreVo.RowDataReaderHandler, Sub(table As DataTable, row As Object(), l As Logger) table.LoadDataRow(row, False))
 
         While reader.Read
             ' The check runs after Read, so True means at least one row beyond the limit exists.

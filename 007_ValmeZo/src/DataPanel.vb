@@ -1,6 +1,5 @@
 Imports Sydadex.Sql
 Imports ValmeZo.Language
-Imports ValmeZo.Language.Literals
 Imports Sydadex.Sql.Utils
 
 Public Class DataPanel
@@ -627,7 +626,7 @@ Public Class DataPanel
             ElseIf Me.Type.EsTabla Then
                 Return TablesVerifications(Me.Consulta.Columns, Me.Type)
             ElseIf Me.Consulta.Columns.IndicadoresNoNumericos(Me.DataTable).Count > 0 Then
-                Return ThisViewCannotBeRepresentedBecauseIndicatorReturnsNonNumericalData
+                Return Literals.ThisViewCannotBeRepresentedBecauseIndicatorReturnsNonNumericalData
             ElseIf Me.Type.EsGrafico Then
                 Return ComprobacionesGraficos(Me.Consulta.Columns, Me.DataTableActivo, Me.Type)
             ElseIf Me.Type.EsVelocimetro Then
@@ -650,34 +649,34 @@ Public Class DataPanel
         If pType = PanelType.Funnel Then
             'Caso especial para embudos
             If dimensionesUtiles.Count > 1 Then
-                Return TheFunnelChartOnlySupportsOneDimensionAsMaximum
+                Return Literals.TheFunnelChartOnlySupportsOneDimensionAsMaximum
             ElseIf indicadoresUtiles.Count = 0 Then
-                Return ThereIsNotEnoughDataToRepresentAChart
+                Return Literals.ThereIsNotEnoughDataToRepresentAChart
             End If
         ElseIf dimensionesUtiles.Count = 0 Or indicadoresUtiles.Count = 0 Then
-            Return ThereIsNotEnoughDataToRepresentAChart
+            Return Literals.ThereIsNotEnoughDataToRepresentAChart
         ElseIf pType.EsDeStock AndAlso (Not {3, 4}.Contains(indicadoresUtiles.Count) Or dimensionesUtiles.Count <> 1) Then
-            Return StockChartsNeedOneDimensionAndThreeOrFourIndicators
+            Return Literals.StockChartsNeedOneDimensionAndThreeOrFourIndicators
 
         ElseIf (dimensionesUtiles.Count > 2) OrElse (indicadoresUtiles.Count > 1 AndAlso dimensionesUtiles.Count > 1) Then
-            Return ThereAreTooManyArgumentsToRepresentTheChart
+            Return Literals.ThereAreTooManyArgumentsToRepresentTheChart
         ElseIf pType.EsDeDispersion Then
             ' Los gráficos XY necesitan al menos 2 indicadores, y como máximo 3
             If indicadoresUtiles.Count < 2 Then
-                Return ScatterChartsNeedAtLeastTwoIndicatorsInOrderToShowTheXAxisAndYAxis
+                Return Literals.ScatterChartsNeedAtLeastTwoIndicatorsInOrderToShowTheXAxisAndYAxis
             ElseIf indicadoresUtiles.Count > 3 Then
-                Return ScatterChartsAtMostAllowThreeIndicatorsInOrderToShowTheXAxysYAxisAndThickness
+                Return Literals.ScatterChartsAtMostAllowThreeIndicatorsInOrderToShowTheXAxysYAxisAndThickness
             End If
         End If
 
         If pType.SuperType = PanelSuperType.Bar OrElse pType.SuperType = PanelSuperType.Pie Then
             If dt.Rows.Count > 1000 Then
-                Return CannotRepresentBarOrPieChartsWithMoreThanThousandRecords
+                Return Literals.CannotRepresentBarOrPieChartsWithMoreThanThousandRecords
             End If
         End If
 
         If dt.Rows.Count > 10000 Then
-            Return CannotRepresentAnyKindOfChartWithMoreThanTenThousandRecords
+            Return Literals.CannotRepresentAnyKindOfChartWithMoreThanTenThousandRecords
         End If
         Return Nothing
     End Function
@@ -686,7 +685,7 @@ Public Class DataPanel
         If Me.Estado <> PanelState.Updated OrElse (Me.NumIndicadores >= 1 AndAlso Me.DataTable.Rows.Count = 1) Then
             Return Nothing
         Else
-            Return TheGaugeCanOnlyBeRepresentedWhenThereIsOnlyOneValue
+            Return Literals.TheGaugeCanOnlyBeRepresentedWhenThereIsOnlyOneValue
         End If
     End Function
 
@@ -694,11 +693,11 @@ Public Class DataPanel
         Dim dimensiones = columnas.Dimensiones
         If pType = PanelType.PivotTable Then
             If dimensiones.Count > 2 Then
-                Return ThePivotTableAsMaximumAllowsTwoDimensions
+                Return Literals.ThePivotTableAsMaximumAllowsTwoDimensions
             ElseIf dimensiones.Count = 2 AndAlso columnas.Indicadores.Count > 1 Then
-                Return ThePivotTableOnlyAllowsOneIndicatorWheItIsShownWithTwoDimensions
+                Return Literals.ThePivotTableOnlyAllowsOneIndicatorWheItIsShownWithTwoDimensions
             ElseIf columnas.Indicadores.Count = 0 Then
-                Return ThePivotTableNeedsAnIndicator
+                Return Literals.ThePivotTableNeedsAnIndicator
             End If
         End If
         Return Nothing
@@ -710,43 +709,43 @@ Public Class DataPanel
         Dim dimensionesUtiles = columnas.DimensionesUtiles
 
         If pType = PanelType.MapCircular AndAlso dimensionesUtiles.Count > 2 Then
-            Return ThisMapAtMostAcceptsTwoDimensions
+            Return Literals.ThisMapAtMostAcceptsTwoDimensions
         ElseIf pType <> PanelType.TreeMap AndAlso dimensionesGeograficas.Count = 0 Then
-            Return MapsRequireOneGeographicDimension
+            Return Literals.MapsRequireOneGeographicDimension
         ElseIf pType = PanelType.MapCircular Then
             If indicadoresUtiles.Count = 0 Then
-                Return PieChartsMapsNeedAtLeastOneIndicator
+                Return Literals.PieChartsMapsNeedAtLeastOneIndicator
             ElseIf indicadoresUtiles.Count > 1 AndAlso dimensionesUtiles.Count = 2 Then
-                Return WhenTwoDimensionsPieChartMapsOnlySupportsOneIndicator
+                Return Literals.WhenTwoDimensionsPieChartMapsOnlySupportsOneIndicator
             ElseIf dimensionesGeograficas.First.SydadexExpression.BusinessItem.GeographyLatitudeField Is Nothing Then
-                Return String.Format(TheLatitudeFieldHasForParameterHasNotBeenSpecifiedInTheCatalog, dimensionesGeograficas.First.Alias)
+                Return String.Format(Literals.TheLatitudeFieldHasForParameterHasNotBeenSpecifiedInTheCatalog, dimensionesGeograficas.First.Alias)
             ElseIf dimensionesGeograficas.First.SydadexExpression.BusinessItem.GeographyLongitudeField Is Nothing Then
-                Return String.Format(TheLengthFieldForPArameterHasNotBeenSpecifiedInTheCatalog, dimensionesGeograficas.First.Alias)
+                Return String.Format(Literals.TheLengthFieldForPArameterHasNotBeenSpecifiedInTheCatalog, dimensionesGeograficas.First.Alias)
             End If
         ElseIf pType = PanelType.MapColorized Then
             If Not dimensionesGeograficas.Count = 1 Or Not indicadoresUtiles.Count = 1 Then
-                Return ThisChartCanOnlyBeConstructedFromAGrographicalDimensionAndAnIndicator
+                Return Literals.ThisChartCanOnlyBeConstructedFromAGrographicalDimensionAndAnIndicator
             ElseIf dimensionesGeograficas.Single.RutaDeMapa.IsNullOrEmpty Then
-                Return String.Format(TheMapPathForTheDimensionParameterHasNotBeenSpecifiedInTheCatalog, dimensionesGeograficas.Single.Alias)
+                Return String.Format(Literals.TheMapPathForTheDimensionParameterHasNotBeenSpecifiedInTheCatalog, dimensionesGeograficas.Single.Alias)
             ElseIf dimensionesGeograficas.Single.AttributoDeMapa.IsNullOrEmpty Then
-                Return String.Format(TheAttributeToLinkParameterWithTheMapHasNotBeenSpecifiedInTheCatalog, dimensionesGeograficas.Single.Alias)
+                Return String.Format(Literals.TheAttributeToLinkParameterWithTheMapHasNotBeenSpecifiedInTheCatalog, dimensionesGeograficas.Single.Alias)
             ElseIf dimensionesGeograficas.Single.SydadexExpression.BusinessItem.GeographyIdFieldLinkToMapAttribute Is Nothing Then
-                Return String.Format(TheIdFieldToLinkParameterWithMapHasNotBeenSpecifiedInTheCatalog, dimensionesGeograficas.Single.Alias)
+                Return String.Format(Literals.TheIdFieldToLinkParameterWithMapHasNotBeenSpecifiedInTheCatalog, dimensionesGeograficas.Single.Alias)
             End If
         ElseIf pType = PanelType.TreeMap Then
             If dimensionesUtiles.Count = 0 Then
-                Return ThisChartRequiresAtLeastOneDimension
+                Return Literals.ThisChartRequiresAtLeastOneDimension
             ElseIf indicadoresUtiles.Count = 0 Then
-                Return ThisChartRequiresAnIndicator
+                Return Literals.ThisChartRequiresAnIndicator
             ElseIf indicadoresUtiles.Count > 1 Then
-                Return ThisChartOnlyAllowsOneIndicator
+                Return Literals.ThisChartOnlyAllowsOneIndicator
             End If
         End If
 
         If pType <> PanelType.TreeMap AndAlso dimensionesGeograficas.First.ListadoDeCoordenadas Is Nothing Then
-            Return String.Format(ItWasNotPossibleToObtainTheCoordinatesListForTheDimensionParameterBetweenQuotes, dimensionesGeograficas.First.Alias)
+            Return String.Format(Literals.ItWasNotPossibleToObtainTheCoordinatesListForTheDimensionParameterBetweenQuotes, dimensionesGeograficas.First.Alias)
         ElseIf dt.Rows.Count > 2000 Then
-            Return CannotBeRepresentedMapsWithMoreThanTwoThousandRecords
+            Return Literals.CannotBeRepresentedMapsWithMoreThanTwoThousandRecords
         Else
             Return Nothing
         End If
@@ -757,9 +756,9 @@ Public Class DataPanel
         Dim dimensiones = Me.Consulta.Columns.Dimensiones
 
         If dimensiones.Count <> 1 Or indicadoresUtiles.Count <> 1 Then
-            Return TheDatePickerCanOnlyBeRepresentedWithADateDimensionAndAnIndicator
+            Return Literals.TheDatePickerCanOnlyBeRepresentedWithADateDimensionAndAnIndicator
         ElseIf Me.Estado = PanelState.Updated AndAlso Me.DataTable.Columns(dimensiones.Single.FieldName).DataType IsNot GetType(Date) Then
-            Return String.Format(TheDataOfTheDimensionParameterAreNotDates, dimensiones.Single.Alias)
+            Return String.Format(Literals.TheDataOfTheDimensionParameterAreNotDates, dimensiones.Single.Alias)
         Else
             Return Nothing
         End If
@@ -769,9 +768,9 @@ Public Class DataPanel
         Dim dimensionesConFecha = columnas.DimensionsOfType(Of DateTime).ToList
 
         If dimensionesConFecha.Count = 0 Then
-            Return TheCalendarNeedsADateDimension
+            Return Literals.TheCalendarNeedsADateDimension
         ElseIf columnas.Count = 1 OrElse (dimensionesConFecha.Count = 2 AndAlso columnas.Count = 2) Then
-            Return TheCalendarRequiresAnyDataToShowInAdditionToTheDate
+            Return Literals.TheCalendarRequiresAnyDataToShowInAdditionToTheDate
         Else
             Return Nothing
         End If
@@ -1860,7 +1859,7 @@ Public Class DataPanel
             Dim dt = Me.Catalogo.ExecuteQuery(request, context)
 
             If dt.HasPartialResults Then
-                Throw New SydadexException({String.Format(MaximumNumberOfRecordsReachedParenthesesParameterRecords, context.MaxRows), String.Format(TheMaximumNumberOfRecordsCanBeIncreasedInTheDocumentPropertiesIfNecessary, Language.Literals.MaximumNumberOfRecords)}.JoinSpace)
+                Throw New SydadexException({String.Format(Literals.MaximumNumberOfRecordsReachedParenthesesParameterRecords, context.MaxRows), String.Format(Literals.TheMaximumNumberOfRecordsCanBeIncreasedInTheDocumentPropertiesIfNecessary, Language.Literals.MaximumNumberOfRecords)}.JoinSpace)
             End If
 
             Return dt
@@ -1927,7 +1926,7 @@ Public Class DataPanel
     Public ReadOnly RenreVoRequests As New List(Of ExecutionAction)
 
     Public Function Duplicar() As DataPanel
-        Dim panel = SydadexDeserialize(Of DataPanel)(SydadexSerialize(Me))
+        Dim panel = Me.SydadexSerialize.SydadexDeserialize(Of DataPanel)()
 
         panel.Sheet = Me.Sheet
         panel.Consulta = Me.Consulta.Clone
@@ -2197,10 +2196,10 @@ Public Class DataPanel
                 ex = New SydadexException(String.Format(Language.Literals.ErrorInsertingDataColonParameterParameter, ex1.Message), ex1, False)
             End Try
             If ex IsNot Nothing Then
-                Box(ex, log.ToString)
+                UserInteraction.Box(ex, log.ToString)
             Else
                 Await Me.ExcuteAsync()
-                Box(Language.Literals.ActionExecutedSuccessfully)
+                UserInteraction.Box(Language.Literals.ActionExecutedSuccessfully)
             End If
 
             Me.LogDataInput.AppendLine(Language.Literals.TitleBetweenHyphensExecutionUpperCase)

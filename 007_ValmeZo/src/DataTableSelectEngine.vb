@@ -105,7 +105,7 @@ Public Class DataTableSelectEngine
             ' Each group holds at least one row, which CopyToDataTable needs.
             Dim sourceGroup As DataTable = group.SourceRows.CopyToDataTable
             For Each c In MeasureColumns
-                group.OutputRow(c.Alias) = c.Expression.Evaluate(sourceGroup)
+                group.OutputRow(c.Alias) = c.Expression.Evaluate(CType(Nothing, ExpressionDictionary), sourceGroup)
             Next
         Next
         Return rowGroups.Select(Function(group) group.OutputRow)

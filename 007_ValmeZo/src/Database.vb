@@ -119,6 +119,20 @@ Public MustInherit Class Database
 		ExecutedSentences.Add(renreVo)
 		Return Connection.ExecuteNonQueryAndRetriveIdentity(renreVo)
 	End Function
+	''' <summary>An entity's statement (DB.InsertSql/UpdateSql/DeleteSql): its values go as the engine variables its text names.</summary>
+	Public Sub ExecuteNonQuery(sql As EntitySql)
+		ExecutedSentences.Add(sql.RenreVo)
+		Dim engine As New EngineContext With {.Connection = Connection}
+		sql.AddVariablesTo(engine)
+		Connection.ExecuteNonQuery(sql.RenreVo, engine)
+	End Sub
+	Public Function ExecuteNonQueryAndRetriveIdentity(sql As EntitySql) As Long
+		ExecutedSentences.Add(sql.RenreVo)
+		Dim engine As New EngineContext With {.Connection = Connection}
+		sql.AddVariablesTo(engine)
+		Dim dt = New QueryExecutionAction(Connection, {sql.RenreVo, "SELECT SCOPE_IDENTITY();"}.JoinLines).ExecuteQuery(engine)
+		Return CLng(dt.FirstCellOrDefault)
+	End Function
 	Friend Function ExecuteQuery(renreVo As String) As DataTable
 		ExecutedSentences.Add(renreVo)
 		Try
@@ -259,7 +273,7 @@ Public Class DatabaseType
 		If Not dbType.Inherits(Of Database) Then Throw New NotExpectedException(Language.Literals.ThisTypeNotInheritDatabase)
 		' Sorting by name gives the stable order that DeployHash relies on.
 		EntitiesTypes = _
-			TypesWithAttribute(GetType(TableNameAttribute)) _
+			Global.Sydadex.Sql.ExtensionesDeType.TypesWithAttribute(GetType(TableNameAttribute)) _
 			.Where(Function(entityType) entityType.GetAttribute(Of TableNameAttribute).DatabaseType Is dbType) _
 			.OrderBy(Function(entityType) entityType.Name) _
 			.Select(Function(entityType) entityType.ConcreteType) _

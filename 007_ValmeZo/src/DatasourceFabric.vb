@@ -90,7 +90,7 @@ Public Class DatasourceFabric
     End Property
 
     <JsonIgnore>
-    <NoSerializeAttribute>
+    <NoSerialize>
     Public Overrides ReadOnly Property ConnectionString As String
         Get
             Dim strret As New Text.StringBuilder

@@ -48,7 +48,7 @@ Public Class DbInfo
 
   Dim _OdbcSchemas As IEnumerable(Of SchemaInfo)
   <JsonIgnore>
-  Public ReadOnly Property Schemas As IEnumerable(Of SchemaInfo)
+  Public Property Schemas As IEnumerable(Of SchemaInfo)
     Get
       ' Preloaded schemas win when not Nothing. Otherwise all schemas are fetched and filtered to
       ' this database on every read.
@@ -56,6 +56,10 @@ Public Class DbInfo
         Me._OdbcSchemas,
         DataSource.GetSchemasInfo.Where(Function(s) s.DatabaseName = Name))
     End Get
+    Set(value As IEnumerable(Of SchemaInfo))
+      ' OdbcTables preloads the schemas it built from the driver's tables.
+      Me._OdbcSchemas = value
+    End Set
   End Property
 
   <JsonIgnore>

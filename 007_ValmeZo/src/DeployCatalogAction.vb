@@ -2,6 +2,7 @@ Public Class DeployCatalogAction
     Inherits EngineAction
 
     Private ReadOnly DataSource As Sql.IDataSource
+    Public ReadOnly Property Catalog As CommonCatalog
 
     Public Overrides Sub Invoke(engine As EngineContext)
         Me.SubActions.Execute(engine)

@@ -27,7 +27,7 @@ Public Class DesktopCognitoApplicationClient
         End If
     End Function
 
-    Public Function ReadToken(file As IO.FileInfo) As WebToken
+    Public Overloads Function ReadToken(file As IO.FileInfo) As WebToken
 
         ' The file holds encrypted text. If reading or decrypting yields Nothing, no token is
         ' returned.

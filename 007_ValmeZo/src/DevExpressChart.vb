@@ -53,14 +53,14 @@ Partial Class DevExpressChart
          animationDic.Add("enabled", False)
       End If
 
-      If chartAppearance?.ShowCrosshairLines.ByDefaultFalse Then
+      If (chartAppearance?.ShowCrosshairLines).ByDefaultFalse Then
          Dim dic_crosshair As Dictionary(Of String, Object) = dic.AddDictionary("crosshair")
          dic_crosshair.Add("enabled", True)
          Dim crossLabeldic As Dictionary(Of String, Object) = dic_crosshair.AddDictionary("label")
          crossLabeldic.Add("visible", True)
       End If
 
-      If chartAppearance?.AllowHorizontalNavigation.ByDefaultFalse Then
+      If (chartAppearance?.AllowHorizontalNavigation).ByDefaultFalse Then
          Dim scrollBardic As Dictionary(Of String, Object) = dic.AddDictionary("scrollBar")
          scrollBardic.Add("visible", True)
          Dim scrollingHorizontalPosition = "bottom"

@@ -10,7 +10,7 @@ Public Class DevExpressColumn
     Public ReadOnly Property Alignment As String
         Get
             ' With no alignment set, measures align right and all other columns align left.
-            Dim a As Alignment? = If(Column.Alignment = DisplayColumns.Alignment.NotSpecified, If(IsMeasure, DisplayColumns.Alignment.Right, DisplayColumns.Alignment.Left), Column.Alignment)
+            Dim a As Alignment? = If(Column.Alignment = Global.ValmeZo.Alignment.NotSpecified, If(IsMeasure, Global.ValmeZo.Alignment.Right, Global.ValmeZo.Alignment.Left), Column.Alignment)
             Return a.ToString()
         End Get
     End Property
@@ -131,7 +131,7 @@ Public Class DevExpressColumn
     Public ReadOnly Property SortOrder As String
         Get
             ' The SortMode name in lower case. None yields Nothing, so no sortOrder is written.
-            If Not Column.SortMode = Common.SortMode.None Then
+            If Not Column.SortMode = OrderMode.None Then
                 Return Column.SortMode.ToString.ToLowerInvariant
             End If
             Return Nothing

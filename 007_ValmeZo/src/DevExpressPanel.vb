@@ -131,6 +131,13 @@ Public MustInherit Class DevExpressPanel
         End Get
     End Property
 
+    ''' <summary>
+    ''' The panel as markdown: its HTML elements (markdown keeps inline HTML), one per line.
+    ''' </summary>
+    Public Function GetMarkdown() As String
+        Return String.Join(vbCrLf, HtmlElements.Select(Function(e) e.ToString))
+    End Function
+
     Public Function GetScript() As String
         Dim scripts As New StringBuilder
         Dim json = GetJson

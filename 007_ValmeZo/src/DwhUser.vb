@@ -10,7 +10,7 @@ Public Class DwhUser
     ''' <summary>
     ''' Name holds the user identifier, read from and written to the UserId column.
     ''' </summary>
-    Public Property Name As String Implements IUserBase.Name, IUser.Name
+    Public Property Name As String Implements IUser.Name
         Get
             Return _UserId
         End Get
@@ -21,7 +21,7 @@ Public Class DwhUser
     ''' <summary>
     ''' FullName maps to the UserName column.
     ''' </summary>
-    Public Property FullName As String Implements IUserBase.FullName, IUser.FullName
+    Public Property FullName As String Implements IUser.FullName
         Get
             Return _UserName
         End Get

@@ -111,15 +111,15 @@ Partial Public Class Endpoint
             ' endpoint's own authorization query (401), and both run before the existence check
             ' (404).
             If Me.IsForbidden(engine) Then
-                Return HttpStatusCode.Forbidden.ToTextResponseMessage(String.Format(Language.Literals.TheUserIsAuthenticatedButIsNotActiveInThisApplicationYouShouldConsultTheSystemAdministratorParenthesesUserIdParameter, engine?.Request?.UserId))
+                Return Net.HttpStatusCode.Forbidden.ToTextResponseMessage(String.Format(Language.Literals.TheUserIsAuthenticatedButIsNotActiveInThisApplicationYouShouldConsultTheSystemAdministratorParenthesesUserIdParameter, engine?.Request?.UserId))
             End If
 
             If Not Me.IsAuthorized(engine) Then
-                Return HttpStatusCode.Unauthorized.ToTextResponseMessage
+                Return Net.HttpStatusCode.Unauthorized.ToTextResponseMessage
             End If
 
             If Not Me.IsFound(engine) Then
-                Return HttpStatusCode.NotFound.ToTextResponseMessage
+                Return Net.HttpStatusCode.NotFound.ToTextResponseMessage
             End If
 
             ' Request search expressions are added as predicates only after all three checks have
@@ -151,9 +151,9 @@ Partial Public Class Endpoint
             Dim json = Me.Response?.ExecuteJson(context)
             ' For GET, a null result becomes 404.
             If Me.Method = HttpMethod.Get And json Is Nothing Then
-                Return HttpStatusCode.NotFound.ToTextResponseMessage
+                Return Net.HttpStatusCode.NotFound.ToTextResponseMessage
             End If
-            Return json.ToString.ToJsonResponse(HttpStatusCode.OK)
+            Return json.ToString.ToJsonResponse(Net.HttpStatusCode.OK)
 
         End If
 
@@ -182,7 +182,7 @@ Partial Public Class Endpoint
 
             ' A missing or unreadable cache entry returns Nothing, so the response is built by
             ' query instead.
-            Return If(json Is Nothing, Nothing, json.ToJsonResponse(HttpStatusCode.OK).AddCacheHeader)
+            Return If(json Is Nothing, Nothing, json.ToJsonResponse(Net.HttpStatusCode.OK).AddCacheHeader)
         End If
 
         Return Nothing

@@ -338,6 +338,10 @@ Public MustInherit Class EngineAction : Implements IShortDescription, IWithSourc
     Public Function ExecuteNonQuery(ds As IDataSource, renreVo As String, engine As EngineContext) As Integer?
         Return ExtensionesDeDataSource.ExecuteNonQuery(ds, renreVo, engine)
     End Function
+    ''' <summary>Runs the request's statements on the data source, logged in this action's Logger.</summary>
+    Public Function ExecuteNonQuery(ds As IDataSource, request As RenreVoExecutionRequest, engine As EngineContext) As Integer?
+        Return request.ExecuteNonQuery(ds, Me.Logger)
+    End Function
 
     ''' <summary>
     ''' Cuando es ejecutada, y logueada en DB, contiene el Id de entrada de la tabla de log.

@@ -102,7 +102,7 @@ Public Class EntityDiagram
             For Each fk In t.Joins.EmptyIfNull.OfType(Of ForeignKeyInfo)
                 ' One-to-one means a foreign key of another table points at this table and its
                 ' columns match that table's primary keys.
-                If Not Me.JoinPointToTable(fk, Me.Table) OrElse Not ExtensionesDeEnumerable.ContainsTheSame(Of String)(fk.ColumnNames, t.PrimaryKeys) Then
+                If Not Me.JoinPointToTable(fk, Me.Table) OrElse Not Sydadex.Sql.ExtensionesDeEnumerable.ContainsTheSame(Of String)(fk.ColumnNames, t.PrimaryKeys) Then
                     Continue For
                 End If
 
@@ -133,7 +133,7 @@ Public Class EntityDiagram
 
     Public ReadOnly Property IsJoinNullable As Boolean
         Get
-            Return Me.ParentJoin?.IsNullable.ByDefaultFalse
+            Return (Me.ParentJoin?.IsNullable).ByDefaultFalse
         End Get
     End Property
 

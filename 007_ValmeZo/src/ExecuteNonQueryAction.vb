@@ -22,7 +22,7 @@ Public Class ExecuteNonQueryAction
         ' source.
         If TypeOf Me.Sentence Is IVirtualStatement Then
             Dim TranspileContext As New Sql.TranspileContext With {.EngineContext = engine}
-            Me.Sentence.SaveVirtualStatement(TranspileContext)
+            Global.Sydadex.Sql.ExtensionesDeVirtualStatement.SaveVirtualStatement(Me.Sentence, TranspileContext)
             engine.WriteText(String.Format(Language.Literals.SavedParameterBetweenParentheses, Me.Sentence.StatementType))
 
         Else

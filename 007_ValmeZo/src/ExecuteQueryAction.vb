@@ -53,6 +53,11 @@ Public Class ExecuteQueryAction
         Return GetData()
     End Function
 
+    ''' <summary>Runs the query on that data source (the engine's connection when Nothing) and gives its table.</summary>
+    Public Shared Function Execute(query As IQueryStatement, engine As EngineContext, connection As IDataSource) As DataTable
+        Return New ExecuteQueryAction(query) With {.Connection = connection}.Get(engine)
+    End Function
+
     Friend Shared Function ExecuteQuery(action As ExecuteQueryAction, engine As EngineContext) As DataTable
         Return action.ExecuteQuery(engine)
     End Function

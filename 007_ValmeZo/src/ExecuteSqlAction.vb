@@ -10,7 +10,7 @@ Public Class ExecuteSqlAction
     Private DataTable As DataTable
 
     Public Property RecordsAffected As Integer
-    Public Overrides Property SQL As String
+    Public Shadows Property SQL As String
 
     ''' <summary>
     ''' Private. Instances come only from ExecuteQuery and GetNonQueryAction.

@@ -50,7 +50,7 @@ Public Class ExecuteWorkflowAction
             Dim execProc = New ExecuteProcedureAction With {.Name = ProcedureName}
             Dim logId = LoggedAncestors.FirstOrDefault?.DbLogId
             If logId.HasValue Then
-                execProc.Parameter1 = logId.Value.ToExpression
+                execProc.Parameter1 = logId.Value.ToExpression(Of Long)
             End If
 
             execProc.Execute(engine)
@@ -200,7 +200,7 @@ Public Class ExecuteWorkflowAction
             If Workflow.FileLocation.IsCSV Then
                 Yield New BulkCsvAction(Workflow.FileLocation)
             Else
-                Yield Workflow.FileLocation.SydadexDeserializeAction
+                Yield Workflow.FileLocation.CronoDeserializeAction
             End If
 
         Else

@@ -12,7 +12,7 @@ Public Class ExportQuery
     ''' Name is stored on Query, so the getter returns Nothing and the setter does nothing while
     ''' Query is unset.
     ''' </summary>
-    Public Property Name As String Implements ITableModel.Name, IExportQueryBase.Name
+    Public Property Name As String Implements IExportQueryBase.Name
         Get
             Return Query?.Name
         End Get
@@ -46,7 +46,7 @@ Public Class ExportQuery
     Public Sub New(queryName As String,
                     catalogLocation As FileLocation,
                     renreVoText As String)
-        Dim catalog = catalogLocation.CronoDeserialize(Of ICommonCatalog)
+        Dim catalog = catalogLocation.SydadexDeserialize(Of ICommonCatalog)
         CatalogGuid = catalog?.Guid
         Me.Query = New Query(catalog, renreVoText) With {.Name = queryName}
     End Sub
@@ -70,7 +70,7 @@ Public Class ExportQuery
 
     End Function
 
-    Public Function Table(catalog As ICommonCatalog) As DataTable Implements ITableModel.Table
+    Public Function Table(catalog As ICommonCatalog) As DataTable
 
         NotExpectedException.AssertNotNullReference(catalog, NameOf(catalog))
         Dim dt = catalog?.ExecuteQuery(RenreVo)
@@ -109,7 +109,7 @@ Public Class ExportQuery
         End Get
     End Property
 
-    Public ReadOnly Property Columns As IEnumerable(Of ICommonTableColumn) Implements ITableModel.Columns
+    Public ReadOnly Property Columns As IEnumerable(Of ICommonTableColumn)
         Get
             Return Query.Columns.Select(Function(column)
                                             Return New ColumnInfo(column)
@@ -120,8 +120,36 @@ Public Class ExportQuery
     ''' <summary>
     ''' Example: schema "dbo" gives "[dbo]." followed by Name as returned by EncorchetaSiToca.
     ''' </summary>
-    Public Function TableIdentifier(schemaName As String) As IIdentifier Implements ITableModel.TableIdentifier
+    Public Function TableIdentifier(schemaName As String) As IIdentifier
         Return $"[{schemaName}].{Name.EncorchetaSiToca}".ToIdentifier
     End Function
+
+    ''' <summary>
+    ''' As a data model table, an export query is named by its query and has the query's columns.
+    ''' </summary>
+    Private Property ITableModel_SourceName As String Implements ITableModel.SourceName
+        Get
+            Return Name
+        End Get
+        Set(value As String)
+            Name = value
+        End Set
+    End Property
+    Private Property ITableModel_TargetTableName As String Implements ITableModel.TargetTableName
+        Get
+            Return Name
+        End Get
+        Set(value As String)
+            Name = value
+        End Set
+    End Property
+    Private Property ITableModel_Columns As IEnumerable(Of ICommonTableColumn) Implements ITableModel.Columns
+        Get
+            Return Columns
+        End Get
+        Set(value As IEnumerable(Of ICommonTableColumn))
+            Throw New NotSupportedException
+        End Set
+    End Property
 
 End Class

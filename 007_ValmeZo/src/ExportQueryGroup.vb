@@ -4,6 +4,7 @@ Imports Sydadex.Sql
 Public Class ExportQueryGroup
     Implements IExportQueryBase
     Implements IContainer(Of IExportQueryBase)
+    Implements INamed
 
     Public Property Name As String Implements IExportQueryBase.Name, INamed.Name
     Public Property Items As IEnumerable(Of IExportQueryBase) Implements IContainer(Of IExportQueryBase).Items

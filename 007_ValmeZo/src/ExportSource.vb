@@ -4,6 +4,7 @@ Imports Sydadex.Sql
 Public Class ExportSource
     Implements IContainer(Of IExportQueryBase)
     Implements IDataModel
+    Implements INamed
 
     Public Property Items As IEnumerable(Of IExportQueryBase) Implements IContainer(Of IExportQueryBase).Items
 

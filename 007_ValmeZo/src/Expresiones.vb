@@ -43,7 +43,7 @@ Partial Public Class Expresiones
             MyBase.Add(CType(obj, SydadexExpression))
         ElseIf TypeOf obj Is Query Then
             MyBase.Add(New SydadexExpression(obj))
-        ElseIf TypeOf obj Is Sql.ICronoConsulta Then
+        ElseIf TypeOf obj Is ICronoConsulta Then
             Dim consulta As Object = Sydadex.Sql.ExtensionesDeType.TryCreateFrom(ExtensionesDeType.CreatorClasses(GetType(Query)).Last, obj)
             MyBase.Add(New SydadexExpression(consulta))
         ElseIf TypeOf obj Is Sql.IExpression Then
@@ -100,6 +100,13 @@ Partial Public Class Expresiones
         End Get
     End Property
 
+    ''' <summary>Subquery operators (EsSubConsulta) keep a single query expression.</summary>
+    Private ReadOnly Property PredicateOperatorIsQuery As Boolean
+        Get
+            Return Me.Predicate.Operator.EsSubConsulta
+        End Get
+    End Property
+
     Private ReadOnly Property PredicateOperatorIsThat As Boolean
         Get
             Return {Sydadex.Sql.OperatorType.AllThat, Sydadex.Sql.OperatorType.AnyThat}.Contains(Me.Predicate.Operator)
@@ -138,7 +145,7 @@ Partial Public Class Expresiones
                     Dim Ordenadas As IEnumerable(Of SydadexExpression)
                     If Me.Predicate.BusinessItem?.LovOrderBy IsNot Nothing Then
                         Dim ListaDeValores = Me.Predicate.BusinessItem.TryListOfValues
-                        Ordenadas = Me.OrderBy(Function(exp) Sql.CoreModule.Try(Function() ListaDeValores.IndexOf(exp.Value), -1)).ToList
+                        Ordenadas = Me.OrderBy(Function(exp) Sydadex.Sql.CoreModule.Try(Function() ListaDeValores.IndexOf(exp.Value), -1)).ToList
                     Else
                         Ordenadas = Me.OrderBy(Function(exp) exp.RenreVo).ToList
                     End If

@@ -57,9 +57,9 @@ Public Module ExtensionesDeAssembly
     <Runtime.CompilerServices.Extension> _
     Public Function Product(assembly As Reflection.Assembly) As SydadexProducts
         Dim cProduct As AssemblySydadexProductAttribute = assembly.CustomAttribute(Of AssemblySydadexProductAttribute)
-        ' Or does not short-circuit, so IsSydadexAware is evaluated even when the
+        ' Or does not short-circuit, so IsCronoAware is evaluated even when the
         ' attribute is missing. Either condition gives None.
-        If cProduct Is Nothing Or Not assembly.IsSydadexAware Then
+        If cProduct Is Nothing Or Not assembly.IsCronoAware Then
             Return SydadexProducts.None
         Else
             Return cProduct.Product

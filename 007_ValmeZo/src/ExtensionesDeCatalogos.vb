@@ -22,7 +22,7 @@ Public Module ExtensionesDeCatalogos
     <Extension> _
     Public Function EngineContext(cat As ICommonCatalog) As EngineContext
         ' A Nothing catalog gets the default context instead of failing.
-        If cat Is Nothing Then Return Common.EngineContext.Default()
+        If cat Is Nothing Then Return EngineContext.Default()
         Return New EngineContext With {.Catalogs = {cat}, .ParseOptions = cat.User.DefaultParseOptions}
     End Function
 

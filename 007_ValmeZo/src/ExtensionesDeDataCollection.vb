@@ -168,7 +168,7 @@ Friend Iterator Function GetRenreVoDeclares(dataCollectionSchema As IJsonStateme
             If item.ExistsProperty(colName) Then
                 Dim colValue = item.GetPropertyIfExistsOfType(column.NetType, colName)
                 If colValue Is Nothing Then colValue = DBNull.Value
-                Yield $"DECLARE @{colName}={SydadexSerialize(Of Object)(colValue)}".NoTranslate
+                Yield $"DECLARE @{colName}={SydadexSerialize(colValue)}".NoTranslate
             End If
         Next
     Else

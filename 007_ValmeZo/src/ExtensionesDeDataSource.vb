@@ -91,7 +91,7 @@ Public Module ExtensionesDeDataSource
   Public Function ExecuteNonQuery(stm As IStatement, context As TranspileContext) As Integer?
     ' Virtual statements are saved into the context, not executed, and report 0 rows.
     If TypeOf stm Is IVirtualStatement Then
-      stm.SaveVirtualStatement(context)
+      Global.Sydadex.Sql.ExtensionesDeVirtualStatement.SaveVirtualStatement(stm, context)
       Return 0
     End If
     ' context must not be Nothing, because the next line uses context.Connection without a check.
@@ -690,7 +690,7 @@ Public Module ExtensionesDeDataSource
     Dim con As String = ds.ActualDatasource(engine)?.ConnectionString
     If con Is Nothing Then Return Nothing
     ' Any @@ARCHITECTURE text in the connection string is replaced with Device.ArchitectureId.
-    Return con.Replace(ArchitectureVariable)
+    Return con.Replace(New IReplacement() {ArchitectureVariable})
   End Function
 
   <Extension()>

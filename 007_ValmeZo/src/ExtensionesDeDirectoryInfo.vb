@@ -257,7 +257,7 @@ Public Module ExtensionesDeDirectoryInfo
         ' The name combines the computer name and the current month, so each machine gets one
         ' folder per month.
         Dim output As IO.DirectoryInfo = dir?.CombineDirectory($"{Device.ComputerName} {Today.ToYYYYMM}")
-        CreateIfNotExists(output)
+        output.CreateIfNotExists()
         Return output
     End Function
 

@@ -10,9 +10,9 @@ Public Module ExtensionesDeDisplaySource
 
   <Extension()>
   Public Function SortingColumns(columns As IEnumerable(Of IDisplayColumn)) As IEnumerable(Of IDisplayColumn)
-    ' Columns with a negative SortIndex or NoSort are left out, as are disabled QueryColumns. The
+    ' Columns with a negative SortIndex or no sort mode (None) are left out, as are disabled QueryColumns. The
     ' rest are ordered by SortIndex ascending.
-    Return columns.Where(Function(c) c.SortIndex >= 0 AndAlso c.SortMode <> SortMode.NoSort AndAlso (Not TypeOf c Is QueryColumn OrElse CType(c, QueryColumn).IsEnabled)).OrderBy(Function(c) c.SortIndex)
+    Return columns.Where(Function(c) c.SortIndex >= 0 AndAlso c.SortMode <> OrderMode.None AndAlso (Not TypeOf c Is QueryColumn OrElse CType(c, QueryColumn).IsEnabled)).OrderBy(Function(c) c.SortIndex)
   End Function
 
   <Extension()>

@@ -17,7 +17,7 @@ Public Module ExtensionesDeDocumentable
       Dim FileInfo = doc.GenerateDocumentationFile
       ' The file is opened only if it exists now. Otherwise the user is told the item has no
       ' documentation.
-      If FileInfo IsNot Nothing AndAlso FileInfo.ExistsNow Then FileInfo.Start() Else Box($"{doc.Name} no está documentado")
+      If FileInfo IsNot Nothing AndAlso FileInfo.ExistsNow Then FileInfo.Start() Else UserInteraction.Box($"{doc.Name} no está documentado")
     End If
   End Sub
 

@@ -193,7 +193,7 @@ Public Module ExtensionesDeExpression
         Return exp?.Simplify(engine.ExpressionDictionary)
     End Function
 
-    <Runtime.CompilerServices.Extension> Public Function IsMeasure(exp As IExpression, engine As EngineContext) As Boolean
+    <Runtime.CompilerServices.Extension> Public Function IsMeasure(exp As IExpression, Optional engine As EngineContext = Nothing) As Boolean
         If exp Is Nothing Then Return False
 
         Return exp.Simplify(engine).IsMeasure

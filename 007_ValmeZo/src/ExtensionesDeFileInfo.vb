@@ -264,7 +264,7 @@ Public Module ExtensionesDeFileInfo
         ' other handles read the file but not write or delete it. FileMode.Open throws if the file
         ' is missing. Keys are FullName compared ordinally, so the same path in different casing
         ' counts as a separate lock.
-        LockedFiles.AddOrUpdate(f.FullName, New FileStream(f.FullName, FileMode.Open, FileAccess.Read, FileShare.Read))
+        LockedFiles(f.FullName) = New FileStream(f.FullName, FileMode.Open, FileAccess.Read, FileShare.Read)
     End Sub
 
     <Runtime.CompilerServices.Extension>
@@ -1193,7 +1193,7 @@ Public Module ExtensionesDeFileInfo
 
     <Runtime.CompilerServices.Extension>
     Public Function SydadexDeserializeAction([file] As FileInfo) As EngineAction
-        Return [file].ToFileLocation.SydadexDeserializeAction
+        Return [file].ToFileLocation.CronoDeserializeAction
     End Function
 
     <Runtime.CompilerServices.Extension>

@@ -29,7 +29,7 @@ Public Module ExtensionesDeFileLocation
             ' With no catalog definitions, Catalogs ends as Nothing, not as an empty list.
             toret.Catalogs = catalogs _
                 .EmptyIfNull _
-                .Select(Function(def) def.CronoDeserializeCatalog) _
+                .Select(Function(def) def.SydadexDeserializeCatalog) _
                 .ToList _
                 .NullIfEmpty
         End If
@@ -89,7 +89,7 @@ Public Module ExtensionesDeFileLocation
                                 opt As MarkdownOptions,
                                 engine As EngineContext) As IDisplay
 
-        displayFile.AssertNotNullReference(NameOf(displayFile))
+        NotExpectedException.AssertNotNullReference(displayFile, NameOf(displayFile))
         ' A file that is not .display returns Nothing without an existence check. Only .display
         ' files throw when missing.
         If displayFile.FileExtension <> FileExtensions.display Then Return Nothing
@@ -98,7 +98,7 @@ Public Module ExtensionesDeFileLocation
 
         ' A null deserialization result yields Nothing, not an exception.
         Return displayFile _
-            .TryCronoDeserialize(Of IDisplaySource) _
+            .TrySydadexDeserialize(Of IDisplaySource) _
             ?.GetDisplay(opt, engine)
 
     End Function
@@ -191,7 +191,7 @@ Public Module ExtensionesDeFileLocation
         Dim content = location.ReadText
         Dim yamlContent = content.RemoveYamlHeader()
         Dim yaml = content.YamlHeader.NullIfEmpty()
-        Dim toret = yamlContent.CronoDeserialize(Of EngineAction)(location)
+        Dim toret = yamlContent.SydadexDeserialize(Of EngineAction)(location)
         ' A YAML header turns the action into an AuditableAction. The header is read as its
         ' AuditDefinition, while the body is deserialized without it.
         If yaml Is Nothing Then Return toret

@@ -40,7 +40,7 @@ Public Module ExtensionesDeHeader
         ' failed deserialization gives Nothing.
         If f IsNot Nothing AndAlso f.FileExtension() = FileExtensions.metadata Then
 
-            Dim meta = f.TrySydadexDeserializeFast(Of ICommonCatalog)()
+            Dim meta = f.TrySydadexDeserialize(Of ICommonCatalog)()
 
             Return meta?.Authorizations
         End If

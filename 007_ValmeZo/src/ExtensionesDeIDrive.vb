@@ -13,7 +13,7 @@ Public Module ExtensionesDeIDrive
     <Extension>
     Public Function CreateFileLocationsFromPaths(drive As IDrive, paths As IEnumerable(Of String)) As IEnumerable(Of IFileLocation)
         ' Plain strings become accessible paths so both overloads share one file filter.
-        Dim accPaths = paths.ToAccessiblePaths()
+        Dim accPaths = {paths.ToAccessiblePath()}
         Return CreateFileLocationsFromAccessiblePaths(drive, accPaths)
     End Function
 End Module

@@ -40,7 +40,7 @@ Public Module ExtensionesDeITable
   End Function
 
   Private Function JoinsTree(table As ITable, returnList As List(Of IJoin)) As List(Of IJoin)
-    For Each join In table.Catalog.JoinsFrom(table)
+    For Each join As IJoin In table.Catalog.JoinsFrom(table)
       ' A join already collected is not followed again, so a cycle in the join graph is walked
       ' once.
       If Not returnList.Contains(join) Then

@@ -107,7 +107,7 @@ Public Module ExtensionesDeLocation
             result = ConfigFile(location).TryReadHeaderProperty(Of IEnumerable(Of IAuthorization))("Auth")
         End If
         ' A null result is cached as an empty list.
-        Dict.AddOrUpdate(location.Localizator, result.EmptyIfNull.ToList())
+        Dict(location.Localizator) = result.EmptyIfNull.ToList()
         Return result
     End Function
 

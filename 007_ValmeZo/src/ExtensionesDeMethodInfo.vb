@@ -40,7 +40,7 @@ Public Module ExtensionesDeMethodInfo
     End Sub
 
     <Extension()>
-    Public Function InvokeStaticFunction(Of t)(method As MethodInfo, Optional ByVal parameters() As Object = Nothing) As t
+    Public Function InvokeStaticFunction(Of t)(method As MethodInfo, ParamArray parameters() As Object) As t
         Return CType(method.Invoke(Nothing, parameters), t)
     End Function
 

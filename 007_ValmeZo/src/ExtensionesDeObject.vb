@@ -26,28 +26,6 @@ Public Module ExtensionesDeObject
     End If
   End Function
 
-  <Extension>
-  Public Function NextAvaliableName(Of T)(collection As IEnumerable(Of T), selector As Func(Of T, String), referencia As String) As String
-    Return NextAvaliableName(collection, selector, referencia, referencia & " ({0})")
-  End Function
-
-  <Extension>
-  Public Function NextAvaliableName(Of T)(collection As IEnumerable(Of T), selector As Func(Of T, String), referencia As String, pattern As String) As String
-    ' Returns the first free name, filling gaps: with "Report" and "Report (2)" taken, the
-    ' result is "Report (1)".
-    Dim lista = collection.Select(selector).ToList
-
-    If Not lista.Contains(referencia) Then
-      Return referencia
-    Else
-      Dim getName = Function(i As Integer) String.Format(pattern, i)
-      Dim n = 1
-      Do While lista.Contains(getName(n))
-        n += 1
-      Loop
-      Return getName(n)
-    End If
-  End Function
 
   <Extension>
   Public Function CreateExpression(ByVal obj As Object) As IExpression

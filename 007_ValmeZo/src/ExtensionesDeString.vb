@@ -1044,7 +1044,7 @@ Public Module ExtensionesDeString
     ElseIf Not versionText.EmptyIfNull.Split(".").Count.IsBetween(2, 4) Then
       Return Nothing
     ElseIf versionText.EmptyIfNull.Split(".").First.IsNumericString Then
-      Return [Try](Function() Version.Parse(versionText), Nothing)
+      Return [Try](Function() System.Version.Parse(versionText), Nothing)
     Else
       Return Nothing
     End If
@@ -1500,7 +1500,7 @@ Public Module ExtensionesDeString
   ''' Convierte el tipoto RenreVo a un objeto IStatement 
   ''' </summary>
   <Runtime.CompilerServices.Extension>
-  Public Function ToStatement(renreVo As String, loc As ISharedLocation) As IStatement
+  Public Function ToStatement(renreVo As String, Optional loc As ISharedLocation = Nothing) As IStatement
     ' Single throws when the text holds zero statements or more than one.
     Return renreVo.ToStatements(loc).Single
   End Function
@@ -1508,11 +1508,11 @@ Public Module ExtensionesDeString
 #Region "Deserialize"
 
   <Runtime.CompilerServices.Extension>
-  Public Function SydadexDeserialize(Of T)(sdl As String, location As FileLocation) As T
+  Public Function SydadexDeserialize(Of T)(sdl As String, Optional location As FileLocation = Nothing) As T
     Dim env = New EtlEnvironment With {.ProjectDirectory = location?.Cast(Of FileLocation).Root}
     Dim engine = New EngineContext With {.Environment = env}
     Try
-      Return sdl.SydadexDeserialize(Of T)(location, engine)
+      Return Sydadex.Sql.ExtensionesDeString.SydadexDeserialize(Of T)(sdl)
     Catch ex As Exception
       ' Without a location, the original exception is rethrown unchanged. With one, it is wrapped
       ' together with the location's Localizator.
@@ -2198,6 +2198,7 @@ Public Module ExtensionesDeString
     Return result.ToString.TrimEndWhitespaces
   End Function
 
+  <Runtime.CompilerServices.Extension>
   Private Function IsHashtag(word As String, Optional hastags As IEnumerable(Of String) = Nothing) As Boolean
     ' With no list, every word starting with '#' counts. With a list, only words found in it
     ' through ContainsInsensitive count, '#' included.

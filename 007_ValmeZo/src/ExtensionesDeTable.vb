@@ -54,7 +54,7 @@ Partial Public Module ExtensionesDeTable
     End Function
 
     <Extension> Private Function JoinsTree(table As ITable, returnList As List(Of IJoin)) As List(Of IJoin)
-        For Each join In table.Catalog.JoinsFrom(table)
+        For Each join As IJoin In table.Catalog.JoinsFrom(table)
             ' Skipping joins already collected is what stops cycles in the join graph from
             ' recursing forever.
             If Not returnList.Contains(join) Then

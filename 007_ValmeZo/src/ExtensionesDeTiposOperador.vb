@@ -85,30 +85,30 @@ Partial Public Module ExtensionesDeTiposOperador
     <Runtime.CompilerServices.Extension>
     Public Function Description(op As OperatorType) As String
         Select Case op
-            Case OperatorType.Equal : Return Equal
-            Case OperatorType.InTheList : Return InTheList
-            Case OperatorType.Distinct : Return Distinct
-            Case OperatorType.OutOfTheList : Return OutOfTheList
-            Case OperatorType.LessThan : Return LessThan
-            Case OperatorType.GreaterThan : Return GreaterThan
-            Case OperatorType.LessThanOrEqualTo : Return LessThanOrEqualTo
-            Case OperatorType.GreaterThanOrEqualTo : Return GreaterThanOrEqualTo
-            Case OperatorType.Between : Return Between
-            Case OperatorType.Contains : Return Contains
-            Case OperatorType.NotContains : Return NotContains
-            Case OperatorType.StartsWith : Return StartsWith
-            Case OperatorType.NotStartsWith : Return NotStartsWith
-            Case OperatorType.EndsWith : Return EndsWith
-            Case OperatorType.NotEndsWith : Return NotEndsWith
-            Case OperatorType.LikePattern : Return LikePattern
-            Case OperatorType.NotLikePattern : Return NotLikePattern
-            Case OperatorType.IsNull : Return IsNull
-            Case OperatorType.IsNotNull : Return IsNotNull
-            Case OperatorType.That : Return That
-            Case OperatorType.ThatNot : Return ThatNot
+            Case OperatorType.Equal : Return Language.Literals.Equal
+            Case OperatorType.InTheList : Return Language.Literals.InTheList
+            Case OperatorType.Distinct : Return Language.Literals.Distinct
+            Case OperatorType.OutOfTheList : Return Language.Literals.OutOfTheList
+            Case OperatorType.LessThan : Return Language.Literals.LessThan
+            Case OperatorType.GreaterThan : Return Language.Literals.GreaterThan
+            Case OperatorType.LessThanOrEqualTo : Return Language.Literals.LessThanOrEqualTo
+            Case OperatorType.GreaterThanOrEqualTo : Return Language.Literals.GreaterThanOrEqualTo
+            Case OperatorType.Between : Return Language.Literals.Between
+            Case OperatorType.Contains : Return Language.Literals.Contains
+            Case OperatorType.NotContains : Return Language.Literals.NotContains
+            Case OperatorType.StartsWith : Return Language.Literals.StartsWith
+            Case OperatorType.NotStartsWith : Return Language.Literals.NotStartsWith
+            Case OperatorType.EndsWith : Return Language.Literals.EndsWith
+            Case OperatorType.NotEndsWith : Return Language.Literals.NotEndsWith
+            Case OperatorType.LikePattern : Return Language.Literals.LikePattern
+            Case OperatorType.NotLikePattern : Return Language.Literals.NotLikePattern
+            Case OperatorType.IsNull : Return Language.Literals.IsNull
+            Case OperatorType.IsNotNull : Return Language.Literals.IsNotNull
+            Case OperatorType.That : Return Language.Literals.That
+            Case OperatorType.ThatNot : Return Language.Literals.ThatNot
             ' The list forms share the subquery wording.
-            Case OperatorType.InTheSubquery, OperatorType.IsInTheList : Return InTheSubquery
-            Case OperatorType.OutsideTheSubquery, OperatorType.IsNotInTheList : Return OutsideTheSubquery
+            Case OperatorType.InTheSubquery, OperatorType.IsInTheList : Return Language.Literals.InTheSubquery
+            Case OperatorType.OutsideTheSubquery, OperatorType.IsNotInTheList : Return Language.Literals.OutsideTheSubquery
             Case Else : Return op.ToString
         End Select
     End Function

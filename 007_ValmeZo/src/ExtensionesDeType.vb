@@ -206,7 +206,7 @@ Public Module ExtensionesDeType
         If tipo Is GetType(String) Then Return {tipo}
         ' ToList runs the scan of every loaded class once instead of each time the result is
         ' enumerated.
-        Return CurrentDomain.AllClasses.Where(Function(t) Not t.IsAbstract AndAlso Not t.IsAnonymousType AndAlso t.IsSydadexSerializable AndAlso t.InheritsOrImplements(tipo)).ToList()
+        Return CurrentDomain.AllClasses.Where(Function(t) Not t.IsAbstract AndAlso Not t.IsAnonymousType AndAlso t.IsCronoSerializable AndAlso t.InheritsOrImplements(tipo)).ToList()
     End Function
 
     <Extension>

@@ -946,7 +946,7 @@ Public Module ExtensionesDeUri
 
     <Extension>
     Public Function JsonDeserialize(Of T)(uri As Uri) As T
-        Dim stre = uri.DownloadString(Nothing)
+        Dim stre = uri.DownloadString(CType(Nothing, HttpClientOptions))
         ' The download blocks the calling thread.
         Return stre.JsonDeserialize(Of T)
     End Function

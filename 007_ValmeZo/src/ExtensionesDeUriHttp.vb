@@ -196,6 +196,14 @@ Public Module ExtensionesDeUriHttp
 
     End Function
 
+    ''' <summary>Status of the answer to a request with these options (UriLocation.StatusCode): a failing status throws, as every download.</summary>
+    <Extension>
+    Public Function StatusCode(uri As Uri, options As HttpClientOptions) As Net.HttpStatusCode
+        Using response = uri.GetResponseAsync(options).SyncResult
+            Return response.StatusCode
+        End Using
+    End Function
+
     ''' <summary>
     ''' Función incoherente en servidores, solo la debe usar el cliente
     ''' </summary>

@@ -534,7 +534,7 @@ Public Module ExtensionesDeXDocument
 
 	<Extension()> _
 	Public Function InferDataset(ByVal xml As XDocument) As DataSet
-		Return xml.ToString.ToStream.InferDataset(Nothing)
+		Return xml.ToString.ToStream.InferDataset()
 	End Function
 
 	''' <summary>

@@ -132,7 +132,7 @@ Public Module ExtensionesParaTranspilar
     <Runtime.CompilerServices.Extension()>
     Public Sub SaveVirtualStatement(stm As IStatement, engine As EngineContext)
         Dim req As New TranspileContext With {.EngineContext = engine}
-        stm.SaveVirtualStatement(req)
+        Global.Sydadex.Sql.ExtensionesDeVirtualStatement.SaveVirtualStatement(stm, req)
     End Sub
 
 End Module

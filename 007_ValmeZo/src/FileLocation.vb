@@ -1,14 +1,14 @@
 Imports Sydadex.Sql
 
 Partial Public MustInherit Class FileLocation
-    Implements ILocation
+    Implements ILocation, IFileLocation
     Implements Sql.ISharedLocation
-    Public MustOverride ReadOnly Property FileName As String
+    Public MustOverride ReadOnly Property FileName As String Implements IFileLocation.FileName
     Public MustOverride ReadOnly Property Localizator As String Implements ILocation.Localizator
-    Public MustOverride ReadOnly Property IsReadOnly As Boolean
+    Public MustOverride ReadOnly Property IsReadOnly As Boolean Implements IFileLocation.IsReadOnly
     Public MustOverride Sub WriteStream(stream As IO.Stream)
     Public MustOverride Function ReadStream() As IO.Stream
-    Public MustOverride Sub UpdateReadOnlyState()
+    Public MustOverride Sub UpdateReadOnlyState() Implements IFileLocation.UpdateReadOnlyState
     Public MustOverride Function Exists() As Boolean Implements ILocation.Exists
     Public MustOverride Sub Delete() Implements ILocation.Delete
     Public MustOverride Function ParentDirectory() As IDirectoryLocation Implements ILocation.ParentDirectory
@@ -63,7 +63,7 @@ Partial Public MustInherit Class FileLocation
     End Sub
 
 #Region "WriteBytes"
-    Public Overridable Sub WriteBytes(content() As Byte)
+    Public Overridable Sub WriteBytes(content() As Byte) Implements IFileLocation.WriteBytes
         ' The memory stream is disposed once WriteStream returns, so implementations must consume
         ' it before returning.
         Using stream As New IO.MemoryStream(content)
@@ -74,7 +74,7 @@ Partial Public MustInherit Class FileLocation
 #End Region
 
 #Region "ReadText"
-    Public Overridable Function ReadAllText() As String
+    Public Overridable Function ReadAllText() As String Implements IFileLocation.ReadAllText
         Return ReadAllBytes.GetString
     End Function
 
@@ -90,7 +90,7 @@ Partial Public MustInherit Class FileLocation
 
 #End Region
 #Region "ReadBytes"
-    Public Overridable Function ReadAllBytes() As Byte()
+    Public Overridable Function ReadAllBytes() As Byte() Implements IFileLocation.ReadAllBytes
         Using stream = ReadStream()
             Return stream.ToByteArray
         End Using

@@ -78,6 +78,13 @@ Public MustInherit Class Files
             Combine($"config-{assemblyName}.txt")
     End Function
 
+    ''' <summary>The survey service's token and connection (TypeformConfig).</summary>
+    Public Shared ReadOnly Property TypeformToken As IO.FileInfo
+        Get
+            Return SydadexDirectories.ConfigurationDirectory.Combine("typeform.userdata")
+        End Get
+    End Property
+
     Public Shared ReadOnly Property JobsConfiguration As IO.FileInfo
         Get
             Return SydadexDirectories.ConfigurationDirectory.Combine("config-TalteTix.json")

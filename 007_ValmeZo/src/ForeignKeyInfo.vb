@@ -37,7 +37,7 @@ Public Class ForeignKeyInfo
 
   Public Property Columns As IEnumerable(Of ForeignKeyColumnInfo)
 
-  Public ReadOnly Property ParentName As String
+  Public ReadOnly Property ParentName As String Implements IJoinModel.ParentName
     Get
       Return ReferencedTableIdentifier.FullName
     End Get

@@ -43,7 +43,7 @@ Public Class FunctionsCronoView
 		Dim fnTypes = Sydadex.Sql.Language.AllFunctionNameTypes _
 			.Where(Function(fn) Not fn.Implements(Of Sql.HiddenFeature) And Not fn.HasAttribute(Of ObsoleteAttribute) And fn.GetDescription IsNot Nothing) _
 			.Select(Function(fn) fn) _
-			.OrderBy(Function(fn) Sql.Language.GetFunctionCategory(fn.GetDescription).ToString) _
+			.OrderBy(Function(fn) Sydadex.Sql.Language.GetFunctionCategory(fn.GetDescription).ToString) _
 			.ThenBy(Function(fn) fn.GetDescription)
 
 		For Each fn In fnTypes

@@ -11,7 +11,7 @@ Public Class GenerateApiCacheAction
     Public Property DeleteAll As Boolean
 
     Public Overrides Sub Invoke(engine As EngineContext)
-        Dim apiService As ApiService = ServiceLocation.PathToFileLocation(SourceLocation).SydadexDeserialize(Of ApiService)
+        Dim apiService As ApiService = Me.GetFileLocation(ServiceLocation, engine).SydadexDeserialize(Of ApiService)
         ' Copied into a list before Cacheable is set to False below, so the loop works on the set
         ' taken here.
         Dim cacheableEndpoints As List(Of String) = New List(Of String)(apiService.CacheableEndpoints(engine))
@@ -19,9 +19,9 @@ Public Class GenerateApiCacheAction
         If Not apiService.Cacheable Then Throw New SydadexException("El servicio no está configurado para mantener cache")
         If cacheableEndpoints.Count = 0 Then Throw New SydadexException("El servicio no tiene ningún endpoint con cache")
 
-        Dim apiCacheLocation As IDirectoryLocation = apiService.CacheLocation?.PathToDirectoryLocation(SourceLocation)
+        Dim apiCacheLocation As IDirectoryLocation = If(apiService.FileStoreCache.IsNullOrEmpty, Nothing, engine.GetFileStoreDirectoryByName(apiService.FileStoreCache))
         ' An explicit CacheLocation overrides the cache folder named in the service.
-        If CacheLocation IsNot Nothing Then apiCacheLocation = CacheLocation.PathToDirectoryLocation(SourceLocation)
+        If CacheLocation IsNot Nothing Then apiCacheLocation = Me.GetDirectoryLocation(CacheLocation, engine)
         If DeleteAll Then apiCacheLocation.DeleteAllContent
 
         Dim cacheFileName As String = "openapi.json"

@@ -17,7 +17,7 @@ Public Class GitCredentials
         'it is of type GitCredentials otherwise
         'it is considered to be a Node and the
         'de-serialized properties are ignored
-        file.SydadexDeserializeInto(Me)
+        file.ReadAllText.CronoDeserializeInto(Me)
     End Sub
 
     Public Property Username() As String

@@ -43,7 +43,7 @@ Friend Class HeaderParser
                     Composing.AppendLine(Line)
                     ' FirstOrDefault peeks without dequeuing. Comment lines count as non-empty
                     ' here.
-                    Dim NextNotEmptyLine As String = PendingLines.FirstOrDefault(Function(l) Not l.IsNullOrWhiteSpace)
+                    Dim NextNotEmptyLine As String = PendingLines.FirstOrDefault(Function(l) Not String.IsNullOrWhiteSpace(l))
                     If ComposingCharacter = "`" Then
                         'El bloque finaliza cuando otra línea comienza con el mismo carácter
                         If FirstCharacter(Line) = ComposingCharacter Then

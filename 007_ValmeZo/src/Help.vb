@@ -3,7 +3,7 @@
 ''' lists are cached in shared fields.
 ''' </summary>
 Public MustInherit Class Help
-    Inherits Sydadex.Sql.IStatic
+    Implements Sydadex.Sql.IStatic
     Private Shared _AllPages As List(Of GithubDocumentationPage)
     Private Shared _AllHelpPages As List(Of HelpPage)
 

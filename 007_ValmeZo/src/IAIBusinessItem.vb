@@ -1,4 +1,6 @@
 Public Interface IAICatalog
+    Property Name As String
+    Property Guid As String
     ReadOnly Property Items As IEnumerable(Of IAIBusinessItem)
 End Interface
 

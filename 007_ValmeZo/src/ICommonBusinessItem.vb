@@ -32,4 +32,5 @@ Public Interface ICommonBusinessItem
     Property IdColumn As IExpression
     Property IdParentColumn As IExpression
     Property WrapText As Boolean
+    Property ShowAsView As Boolean
 End Interface

@@ -1,4 +1,5 @@
 Public Interface IParameterDependent
+    ReadOnly Property Parameters As IEnumerable(Of Parameter)
     ''' <summary>
     ''' Hook for implementers whose state depends on Parameter values.
     ''' </summary>

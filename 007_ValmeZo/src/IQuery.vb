@@ -12,6 +12,8 @@ Public Interface IQuery
     ''' </summary>
     Property Columns As IEnumerable(Of IQueryColumn)
 
+    Property FinalFilter As FinalFilter
+
     '<OBSOLETEEN2015
     <DontSerializeEmpty>
     Property Predicates As IEnumerable(Of IQueryPredicateBase)

@@ -5,11 +5,13 @@ Public Interface ISaveable
     Function FileContent() As String
     Sub OnBeforeSave()
     Sub OnAfterSave()
+    ReadOnly Property SaveLocation As FileLocation
 End Interface
 
 Public Interface ISaveableAs
     Inherits ISaveable
     ReadOnly Property DefaultFileName As String
+    Shadows Property SaveLocation As FileLocation
 
     Sub OnBeforeSaveAs()
 

@@ -124,6 +124,7 @@ Public Enum Images16
 
     Schema
     [Function]
+    Report
 
 ' ReSharper restore InconsistentNaming
 End Enum

@@ -5,7 +5,7 @@ Imports Sydadex.Sql
 Public Class JoinModel: Implements IJoinModel
 
     Public Property UsingColumnsTable As IEnumerable(Of String)
-    Public Property ParentName As String
+    Public Property ParentName As String Implements IJoinModel.ParentName
     Public Property IsNullable As Boolean Implements IJoinModel.IsNullable
 
     Public Sub New()

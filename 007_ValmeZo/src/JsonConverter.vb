@@ -12,7 +12,7 @@ Public MustInherit Class JsonConverter
     ''' Resolved once, on first use of the class, and shared by every caller. If the resolution
     ''' throws, the class can't be used.
     ''' </summary>
-    Private Shared _Converter As IJsonConverter = CType(Create(ConcreteType(GetType(IJsonConverter)), Nothing), IJsonConverter)
+    Private Shared _Converter As IJsonConverter = CType(Sydadex.Sql.ExtensionesDeType.Create(Sydadex.Sql.ExtensionesDeType.ConcreteType(GetType(IJsonConverter)), Nothing), IJsonConverter)
 
     Shared ReadOnly Property Converter As IJsonConverter
         Get

@@ -104,7 +104,7 @@ Public Class JsonCronoView
     ''' </summary>
     Private Function BaseLocation(engine As ISharedContext) As FileLocation
         Dim localizator = Location.ApplyReplacements(engine)
-        Dim result = localizator.GetFileLocation(engine)
+        Dim result = localizator.ToFileLocation(engine)
         If result Is Nothing Then
             Throw New FileNotFoundException(String.Format(Language.Literals.FileNotFoundParameter, localizator.Quoted))
         End If

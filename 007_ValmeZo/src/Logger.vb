@@ -24,6 +24,13 @@ Public Class Logger
 
     End Function
 
+    ''' <summary>Runs the task inside a timed message with that text; the message ends when the task does.</summary>
+    Public Sub LogTask(task As Action, text As String)
+        Using message = WriteMessage(text, MessageStyle.Informative, timed:=True)
+            task.Invoke()
+        End Using
+    End Sub
+
     Public Sub WriteError(ex As Exception)
 
         WriteMessage(Nothing, MessageStyle.Error, ex)

@@ -49,7 +49,7 @@ Public Class LoggerObserver
 
 
     Private Sub ClearSubscriptions()
-        For Each action In ActionsSubscribed
+        For Each action As EngineAction In ActionsSubscribed
             UnsubsribeAction(action)
         Next
     End Sub

@@ -24,4 +24,17 @@ Public Class MarkdownOptions
     End Sub
 
     Public Property DisplayCreatedCount As Integer = 0
+
+    ''' <summary>
+    ''' Output for an e-mail: panels are written as HTML tables instead of markdown.
+    ''' </summary>
+    Public Property IsMail As Boolean
+    ''' <summary>
+    ''' The section being rendered, for the templates that read it.
+    ''' </summary>
+    Public Property CurrentSection As MarkdownSection
+    ''' <summary>
+    ''' The code templates by the first word of their ::: or ``` block.
+    ''' </summary>
+    Public Property CodeTemplates As New Dictionary(Of String, IMarkdownTemplate)(StringComparer.OrdinalIgnoreCase)
 End Class

@@ -274,7 +274,7 @@ Public Class MarkdownPanel
     End Function
     Public Function GetDevExpressPanel(engine As EngineContext) As DevExpressPanel
         ' The presence of Chart alone decides between the chart and the table renderer.
-        Return If(Chart IsNot Nothing, CType(New DevExpressChart(Me, engine), DevExpressPanel), New DevExpressTable(Me, engine))
+        Return If(Chart IsNot Nothing, CType(New DevExpressChart(Me, engine?.MarkdownOptions, engine), DevExpressPanel), New DevExpressTable(Me, engine?.MarkdownOptions, engine))
 
     End Function
 

@@ -8,7 +8,7 @@ Public Class MaterializeApiAction
 	Inherits ValmeZo.EngineAction
     Implements IHasDataProperty
 
-    Public Property Data As Sql.IQueryStatement
+    Public Property Data As Sql.IQueryStatement Implements IHasDataProperty.Data
     Public Property ParallelExecution As Boolean = False Implements IHasDataProperty.ParallelExecution
     Public Property MaxDegreeOfParallelism As Integer = 10 Implements IHasDataProperty.MaxDegreeOfParallelism
     Public Property ServiceLocation As String
@@ -54,7 +54,7 @@ Public Class MaterializeApiAction
         ' Only the root action loads the service and writes openapi.json. Child actions skip
         ' straight to their own path.
         If ParentMaterilizeAction Is Nothing Then
-            Dim serviceLocationFile As FileLocation = PathToFileLocation(ServiceLocation, SourceLocation)
+            Dim serviceLocationFile As FileLocation = Me.GetFileLocation(ServiceLocation, engine)
             Service = serviceLocationFile.SydadexDeserialize(Of ApiService)()
             Service.Cacheable = False
 

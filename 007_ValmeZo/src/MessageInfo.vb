@@ -72,9 +72,8 @@ Public Class LogMessage
 
     ''' <summary>
     ''' Ends the message without touching style. Changed fires only if it had not ended yet.
-    ''' This does not implement IDisposable.
     ''' </summary>
-    Public Sub Dispose()
+    Public Sub Dispose() Implements IDisposable.Dispose
 
         If Not _EndDate.HasValue Then
             _EndDate = DateTime.Now

@@ -268,7 +268,7 @@ Public Class MetadataApiService
 	''' </summary>
 	Public Iterator Function AllDirectoryDatas() As IEnumerable(Of ApiData)
 		For Each rec In AllResources()
-			For Each Data In rec.AllDatas()
+			For Each Data As ApiData In rec.AllDatas()
 				If Data.IsDirectory Then Yield Data Else Continue For
 			Next
 		Next

@@ -60,7 +60,7 @@ Public MustInherit Class NeutralForm
     End Function
 
     Public Shared Function ToNeutralForm(obj As Object) As String
-        Return Language.ToNeutralForm(obj)
+        Return Sydadex.Sql.Language.ToNeutralForm(obj)
     End Function
 
 End Class

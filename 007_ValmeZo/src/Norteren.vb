@@ -34,7 +34,7 @@ Public Class Norteren
 
 	Public Function ValidateToken(token As String) As String
 		Dim client As New NorterenClient(token)
-		Return client.ValidateToken()
+		Return client.ValidateToken(token)?.Message
 	End Function
 
 	Public Function DeleteEvent(token As String, ev As [Event]) As JsonMessage

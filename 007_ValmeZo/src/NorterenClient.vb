@@ -3,6 +3,7 @@ Imports Sydadex.API.Norteren
 Imports Sydadex.Sql
 
 Public Class NorterenClient
+    Inherits NorterenControllerClientBase
     Public ReadOnly Property NorterenToken As String
     Public Property AuthorizationHeader As String
 
@@ -105,14 +106,14 @@ Public Class NorterenClient
         Return Uris.ApiNorterenUri.CombineUrl(path)
     End Function
 
-    Private Function [Get](Of T)(path As String) As T
+    Public Overrides Function [Get](Of T)(path As String) As T
         Return GetUrl(path).HttpGet(Of T)(AuthorizationHeader)
     End Function
 
     ''' <summary>
     ''' Unlike Get, the response body is read as text and then deserialized as T.
     ''' </summary>
-    Private Function Delete(Of T)(path As String) As T
+    Public Overrides Function Delete(Of T)(path As String) As T
         Return GetUrl(path).HttpDelete(AuthorizationHeader).JsonDeserialize(Of T)
     End Function
 
@@ -120,11 +121,11 @@ Public Class NorterenClient
     ''' A null obj sends a null body because obj?.JsonSerialize yields Nothing, and the response is
     ''' deserialized as T2.
     ''' </summary>
-    Private Function Post(Of T1, T2)(path As String, Optional obj As T1 = Nothing) As T2
+    Public Overrides Function Post(Of T1, T2)(path As String, Optional obj As T1 = Nothing) As T2
         Return GetUrl(path).HttpPost(obj?.JsonSerialize, MimeType.ApplicationJson, AuthorizationHeader).JsonDeserialize(Of T2)
     End Function
 
-    Private Function Put(Of T1, T2)(path As String, Optional obj As T1 = Nothing) As T2
+    Public Overrides Function Put(Of T1, T2)(path As String, Optional obj As T1 = Nothing) As T2
         Return GetUrl(path).HttpPut(obj?.JsonSerialize, MimeType.ApplicationJson, AuthorizationHeader).JsonDeserialize(Of T2)
     End Function
 End Class

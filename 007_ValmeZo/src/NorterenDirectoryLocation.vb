@@ -96,7 +96,7 @@ Public Class NorterenDirectoryLocation
     End Function
 
     Public Shared Sub CleanAuthorizationsCache()
-        CleanAuthorizationCacheEndpoint.DownloadString(Nothing)
+        CleanAuthorizationCacheEndpoint.DownloadString(CType(Nothing, HttpClientOptions))
     End Sub
 
     Public Property Owner As String Implements INorterenDirectoryLocation.Owner

@@ -70,7 +70,7 @@ Public Class NorterenFileLocation
     End Sub
     Public Overrides Sub WriteStream(stream As IO.Stream)
         ' The whole stream is buffered in memory before it is posted.
-        WriteBytes(stream.ReadAllBytes)
+        WriteBytes(stream.ToByteArray)
     End Sub
     Public Overrides Sub Delete()
         ' The body is an empty string; the endpoint alone selects the action.

@@ -6,4 +6,6 @@ Public Enum OutputFormats
     Json
     Xml
     Dataset
+    Bytes
+    BytesOptimized
 End Enum

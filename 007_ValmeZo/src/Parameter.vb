@@ -74,6 +74,15 @@ Public Class Parameter
     Private _Description As String
     Private Catalogo As ICommonCatalog
 
+    ''' <summary>
+    ''' A parameter is assigned once it holds a value.
+    ''' </summary>
+    Public ReadOnly Property IsAssigned As Boolean
+        Get
+            Return Value IsNot Nothing
+        End Get
+    End Property
+
     Public ReadOnly Property IsConstant As Boolean
         Get
             Return Value IsNot Nothing AndAlso Value.IsConstant

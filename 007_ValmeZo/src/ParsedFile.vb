@@ -14,12 +14,12 @@ Public NotInheritable Class ParsedFile
 
     Private Sub New([file] As IO.FileInfo, path As String, statements As List(Of IStatement), models As List(Of ProjectModel),
                     problem As String, workflow As WorkflowFile)
-        MyClass.File = [file]
-        MyClass.Path = path
-        MyClass.Statements = statements
-        MyClass.Models = models
-        MyClass.Problem = problem
-        MyClass.Workflow = workflow
+        Me.File = [file]
+        Me.Path = path
+        Me.Statements = statements
+        Me.Models = models
+        Me.Problem = problem
+        Me.Workflow = workflow
     End Sub
 
     Public Shared Function Parse([file] As IO.FileInfo, path As String) As ParsedFile

@@ -1,7 +1,6 @@
 Imports System.Collections.Generic
 Imports System.Linq
 Imports ValmeZo.Language
-Imports ValmeZo.Language.Literals
 Imports Sydadex.Sql
 
 Public Class Predicados
@@ -112,7 +111,7 @@ Public Class MultiPredicate
     Public Shadows Function RenreVoThatAppliesTo(consultaFiltrada As Query) As String
         ' The null check is done here because the iterator below is lazy and would not fail until
         ' it is enumerated.
-        If consultaFiltrada Is Nothing Then Throw New NullReferenceException(NullQueryParameterExceptionMessage)
+        If consultaFiltrada Is Nothing Then Throw New NullReferenceException(Literals.NullQueryParameterExceptionMessage)
         Return UnionType.ConcatFilters(PredicatesCompatiblesWith(consultaFiltrada))
     End Function
 
@@ -161,7 +160,7 @@ Public Class MultiPredicate
             predicadosLegibles = predicadosLegibles.Select(Function(p) $"({p})").ToList
         End If
 
-        Dim operador As String = If(UnionType = TiposUnionFiltros.And, AndLowerCase, OrLowerCase)
+        Dim operador As String = If(UnionType = TiposUnionFiltros.And, Literals.AndLowerCase, Literals.OrLowerCase)
         Return String.Join($" {operador} ", predicadosLegibles)
     End Function
 

@@ -46,10 +46,10 @@ Partial Public NotInheritable Class ProjectParseResult
     Private ReadOnly _DefinedNames As Lazy(Of HashSet(Of String))
 
     Public Sub New(root As IO.DirectoryInfo, files As IEnumerable(Of ParsedFile))
-        MyClass.Root = root
+        Me.Root = root
         ' ToList forces the parse of every file here, once. The Select passed in by Parse would
         ' otherwise re-parse on each enumeration.
-        MyClass.Files = files.ToList
+        Me.Files = files.ToList
 
         _ModelStatements = New Lazy(Of List(Of ProjectModel))(Function() ModelStatementsCronoView.Sorted(Me.Files.SelectMany(Function(f) f.Models)))
         ' Keys and columns read ModelStatements, so first access to either also builds the sorted
@@ -69,10 +69,23 @@ Partial Public NotInheritable Class ProjectParseResult
         Return New ProjectParseResult(root, files.Select(Function(f) ParsedFile.Parse(f, IO.Path.GetRelativePath(root.FullName, f.FullName))))
     End Function
 
+    ''' <summary>
+    ''' The names the project's models define (their Name and ProcedureName, any case): a workflow's table or
+    ''' procedure step must name one of them (WorkflowsCronoView.IsUndefinedStep).
+    ''' </summary>
+    Private Shared Function DefinedNamesOf(files As IEnumerable(Of ParsedFile)) As HashSet(Of String)
+        Dim names As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase)
+        For Each projectModel As ProjectModel In files.SelectMany(Function(f) f.Models.EmptyIfNull)
+            If projectModel.Name IsNot Nothing Then names.Add(projectModel.Name)
+            If projectModel.ProcedureName IsNot Nothing Then names.Add(projectModel.ProcedureName)
+        Next
+        Return names
+    End Function
+
     Public Shared Function ProjectCode(root As IO.DirectoryInfo) As List(Of IO.FileInfo)
         ' Ordering by relative path, ignoring case, keeps the file order, and with it the
         ' statements view's row order, the same between runs.
-        Return root.EnumerateProjectFiles(False, root.ReadExcludedDirectories).
+        Return root.EnumerateProjectFiles(False, EtlConfig.ReadExcludedDirectories(root)).
                     Where(Function(f) f.IsScriptOrJob).
                     OrderBy(Function(f) IO.Path.GetRelativePath(root.FullName, f.FullName), StringComparer.OrdinalIgnoreCase).ToList
     End Function

@@ -64,14 +64,14 @@ Public Class PublishNorterenAction
 
   Protected Overrides Sub Invoke(engine As EngineContext, logger As CronoLogger)
     Connection = Connection.IfIsNull(engine.Connection)
-    Dim url = CalendarQueue.NorterenApi
+    Dim url = Uris.ApiNorterenUri
     ' The request is serialized once, so the same text is posted or queued. The query runs here,
     ' outside the Try, so a query failure throws and nothing is queued.
     Dim request = Me.Request.JsonSerialize
 
     logger.WriteLine($"Posting into {url} ({request.Length}) bytes")
     Try
-      url.Post(request)
+      url.HttpPost(request)
       logger.WriteLine("Posted")
     Catch ex As Exception
       logger.WriteLine(ex.Message)

@@ -213,7 +213,7 @@ Public Class Query
     Private _UpdatingFinalFilter As Boolean
 
     Private _FinalFilter As FinalFilter
-    Public Property FinalFilter As FinalFilter
+    Public Property FinalFilter As FinalFilter Implements IQuery.FinalFilter
         Get
             ' Pending renames are applied on the next read. While they are applied, the flag keeps
             ' OnFinalFilterChanged from raising anything it is reached by.

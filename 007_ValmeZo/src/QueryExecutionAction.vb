@@ -158,7 +158,7 @@ Public Class QueryExecutionAction
         Dim partialResults As Boolean = False
         ' A reader handler takes over the whole reader, so the table keeps no columns or rows.
         If req.DataReaderHandler IsNot Nothing Then
-            req.DataReaderHandler(reader, engine)
+            req.DataReaderHandler.Invoke(reader, engine)
         ElseIf Not mr.HasValue AndAlso req.RowDataReaderHandler Is Nothing Then
             dt.AssignDataSet()
             ' Bulk load is used only when there is no row limit and no row handler. Load can

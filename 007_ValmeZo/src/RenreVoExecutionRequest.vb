@@ -143,7 +143,7 @@ Public Class RenreVoExecutionRequest
         TranspilingContext.ParseOptions.SchemaOnly = Me.ReadOnlySchema
         TranspilingContext.ParseOptions.SqlDialect = sqlDialect
         For Each sentence As IStatement In Me.Sentences.EmptyIfNull
-            Dim statement As IStatement = TranspilingContext.ApplyValues(sentence)
+            Dim statement As IStatement = sentence.ApplyValues(TranspilingContext)
             For Each sqlText As String In statement.Transpile(TranspilingContext)
                 Dim req As New SqlExecutionRequest(Me, sqlText, sqlDialect)
                 code.Add(req)

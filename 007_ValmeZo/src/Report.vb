@@ -7,7 +7,7 @@ Imports Sydadex.Sql
 <Image(Images16.Report)>
 Public Class Report
     Inherits ReportBase
-    Implements IReport
+    Implements IReport, ICommonReport
 #Region " -- CONSTRUCTORES -- "
     Public Sub New()
         Predicados = New MultiPredicate With {.ParameterDependent = Me.Dashboard}
@@ -83,7 +83,7 @@ Public Class Report
     End Property
 
 #Region " NOMBRE DEL REPORTE "
-    Public Overrides Property Name As String
+    Public Overrides Property Name As String Implements ICommonReport.Name
 #End Region
 
 #Region " PREDICADOS SOBRE LA CONSULTA RENREVO "
@@ -92,7 +92,7 @@ Public Class Report
     ''' <summary>
     ''' Proxy para extraer o setear los filtros de este report. Undefined para migrar gradualmente.
     ''' </summary>
-    Public Property Predicates As ISydadexConsulta
+    Public Property Predicates As ISydadexConsulta Implements IReport.Predicates
         Get
             Return Nothing 'Undefined
         End Get
@@ -110,7 +110,7 @@ Public Class Report
     ''' </summary>
     Private Property ReportPredicates As IEnumerable(Of IQueryPredicateBase) Implements IReport.ReportPredicates
         Get
-            Return Predicados.Predicates
+            Return Predicados.SubPredicates
         End Get
         Set(value As IEnumerable(Of IQueryPredicateBase))
             Predicados = New MultiPredicate(value) With {.ParameterDependent = Me.Dashboard, .Catalog = Catalog}
@@ -131,7 +131,7 @@ Public Class Report
 
 #Region " COLECCIÓN DE HOJAS "
     Private WithEvents _Sheets As ObservableCollection(Of Sheet)
-    Public Property Sheets As ObservableCollection(Of Sheet)
+    Public Property Sheets As ObservableCollection(Of Sheet) Implements IReport.Sheets
         Get
             Return _Sheets
         End Get
@@ -144,7 +144,7 @@ Public Class Report
     End Property
 
     Private _IsVisible As Boolean
-    Public Property IsVisible As Boolean
+    Public Property IsVisible As Boolean Implements IReport.IsVisible
         Get
             Return _IsVisible
         End Get
@@ -225,8 +225,22 @@ Public Class Report
     End Sub
 
     Friend Sub ChangeRememberRenreVoSeed()
-        RememberRenreVoSeed = Guid.NewGuid
+        RememberRenreVoSeed = System.Guid.NewGuid
     End Sub
+
+    ''' <summary>
+    ''' Changes whenever the report must forget what its panels remembered of their RenreVo.
+    ''' </summary>
+    Public Property RememberRenreVoSeed As System.Guid
+
+    ''' <summary>
+    ''' The catalog parameters the queries of the report's panels use.
+    ''' </summary>
+    Public ReadOnly Property ParametersUsed As IEnumerable(Of Parameter)
+        Get
+            Return Me.Panels.SelectMany(Function(p) p.ParametersUsed.EmptyIfNull).Distinct.ToList
+        End Get
+    End Property
 
     Friend Sub ForgetColumnExpresionsInformation()
         Dim columns As IEnumerable(Of SydadexQueryColumn) = Me.Panels.SelectMany(Function(p) p.Consulta?.Columns.Cast(Of SydadexQueryColumn)())
@@ -249,7 +263,7 @@ Public Class Report
         If CanExecute() Then
             ChangeRememberRenreVoSeed()
             Me.Dashboard.RaisePreguntarParametrosSiDebe(Me)
-            Me.Panels.ExecutePending()
+            Me.Dashboard.ExecutePendingPanels(Me.Panels)
         End If
     End Sub
 
@@ -275,18 +289,18 @@ Public Class Report
         ' The counter only grows, so numbers are not reused after a sheet is removed. For
         ' example, create three sheets, delete one, and the next is still number 4.
         NumHojasCreadas += 1
-        Return New Sheet(Me) With {.Nombre = String.Format(Language.Literals.SheetParameter, NumHojasCreadas)}
+        Return New Sheet(Me) With {.Name = String.Format(Language.Literals.SheetParameter, NumHojasCreadas)}
     End Function
 
     ''' <summary>
     ''' Crea una nueva hoja en este reporte.
     ''' </summary>
-    Public Function InsertNewSheet(index As Integer) As Sheet
+    Public Function InsertNewSheet(index As Integer) As Sheet Implements IReport.InsertNewSheet
         Dim sheet As Sheet = CreateSheet()
         Sheets.Insert(index, sheet)
         Return sheet
     End Function
-    Public Function NewSheet() As Sheet
+    Public Function NewSheet() As Sheet Implements IReport.NewSheet
         Dim sheet As Sheet = CreateSheet()
         Sheets.Add(sheet)
         Return sheet
@@ -358,7 +372,7 @@ Public Class Report
 #End Region
 
 #Region " EVENTOS "
-    Private Sub Predicados_SolicitudActualizarEvent(sender As Object, e As EventArgs) Handles Predicados.SolicitudActualizarEvent
+    Private Sub Predicados_SolicitudActualizarEvent(sender As Object, e As EventArgs) Handles Predicados.RequestUpdateEvent
         Me.ExecutePendingPanels()
     End Sub
 #End Region
@@ -370,7 +384,7 @@ Public Class Report
         Return Sheets.Any(Function(sheet) sheet.IsDocumented)
     End Function
 
-    Public Overloads Function DocumentationItems() As IEnumerable(Of IDocumentableTreeItem)
+    Public Overloads Function DocumentationItems() As IEnumerable(Of IDocumentableTreeItem) Implements IDocumentableTreeItemContainer.DocumentationItems
         Return Sheets
     End Function
 #End Region

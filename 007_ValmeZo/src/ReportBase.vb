@@ -2,7 +2,9 @@ Imports ValmeZo
 Public MustInherit Class ReportBase
     Implements IReportBase
 
-    Public Overridable Property Dashboard As Dashboard
+    Friend MustOverride Sub Initialize(dashboard As Dashboard)
+
+    Public Overridable Property Dashboard As Dashboard Implements IReportBase.Dashboard
 
     Public Property [Guid] As String Implements IReportBase.Guid
     Public Overridable Property Name As String Implements IReportBase.Name
@@ -10,7 +12,7 @@ Public MustInherit Class ReportBase
     ''' <summary>
     ''' Description of what is this report view
     ''' </summary>
-    Public Property Documentation As String Implements IDocumentable.Documentation
+    Public Property Documentation As String
     ''' <summary>
     ''' Returns the stored text unchanged, including Nothing.
     ''' </summary>
@@ -20,7 +22,7 @@ Public MustInherit Class ReportBase
     Sub WriteDocumentation(text As String) Implements IDocumentable.WriteDocumentation
         Documentation = text
     End Sub
-    Function DocumentationParent() As IDocumentableTreeItemContainer Implements IDocumentable.DocumentationParent
+    Function DocumentationParent() As IDocumentableTreeItemContainer Implements IDocumentableTreeItem.DocumentationParent
         ' Dashboard is Nothing until the report is initialized, so calling this earlier throws.
         Return Dashboard.FindParentOf(Me)
     End Function

@@ -190,30 +190,31 @@ Partial Public Class ReportCatalog
     Public Sub OnParametersUpdated(updatedParameters As IEnumerable(Of Parameter)) Implements ICommonCatalog.OnParametersUpdated
     End Sub
 
-    Public Function DocumentationItems() As IEnumerable(Of IDocumentableTreeItem) Implements IDocumentableTreeItem.DocumentationItems
+    Public Function DocumentationItems() As IEnumerable(Of IDocumentableTreeItem) Implements IDocumentableTreeItemContainer.DocumentationItems
         ' Cast runs lazily and throws only when enumeration reaches an item that is not an
         ' ICommonBusinessItem.
         Return Me.Items.Cast(Of ICommonBusinessItem)
     End Function
-    Public Function DocumentationParent() As IDocumentableTreeItemContainer Implements IDocumentable.DocumentationParent
+    Public Function DocumentationParent() As IDocumentableTreeItemContainer Implements IDocumentableTreeItem.DocumentationParent
         ' The catalog is the root of the documentation tree, so it has no parent.
         Return Nothing
     End Function
     Public Function IsDocumented() As Boolean Implements IDocumentable.IsDocumented
         ' Documentation on the catalog itself or on any item counts; the item check is skipped
         ' when the catalog has its own.
-        Return ExistsDocumentation(Me) OrElse Me.AllItems.Any(Function(item) DirectCast(item, ICommonBusinessItem).IsDocumented)
+        Return Me.ExistsDocumentation() OrElse Me.AllItems.Any(Function(item) DirectCast(item, ICommonBusinessItem).IsDocumented)
     End Function
 
     Private originalCatalog As ICommonCatalog
+    Public ReadOnly Property Dashboard As Dashboard
     Public Function ReadDocumentation() As String Implements IDocumentable.ReadDocumentation
-        ' The wrapper is passed as both arguments, so its documentation is read through it rather
+        ' The wrapper is passed as the item, so its documentation is read through it rather
         ' than through the original catalog.
-        Return ReadDocumentationOf(Me, Me)
+        Return Me.ReadDocumentationOf(Me)
     End Function
 
     Public Sub WriteDocumentation(text As String) Implements IDocumentable.WriteDocumentation
-        WriteDocumentationFor(Me, Me, text)
+        Me.WriteDocumentationFor(Me, text)
     End Sub
     Public Property LocalAuthenticationMode As SydadexAuthenticationMode Implements ICommonCatalog.LocalAuthenticationMode
     Public Property ShowWarningMessage As Boolean Implements ICommonCatalog.ShowWarningMessage

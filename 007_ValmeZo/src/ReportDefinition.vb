@@ -38,6 +38,12 @@ Public Class ReportDefinition
     Public Property DeleteUrl As Uri
 
     <JsonIgnore>
+    Private ReadOnly Property IReportDefinition_Localizator As String Implements IReportDefinition.Localizator
+        Get
+            Return Location?.Localizator
+        End Get
+    End Property
+
     Public Overrides ReadOnly Property IsReadOnly As Boolean Implements IReportDefinition.IsReadOnly
         Get
             ' A file location decides read-only by itself. Any other location is writable only

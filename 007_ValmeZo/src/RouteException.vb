@@ -10,9 +10,9 @@ Public Class RouteException : Inherits Sql.CronoException
     ''' the bad-segment message.
     ''' </summary>
     Public Sub New(r As RouteString)
-        MyBase.New(BadRouteDefinitionColonParameter.ToFormatDotNet(r.ToString))
+        MyBase.New(Literals.BadRouteDefinitionColonParameter.ToFormatDotNet(r.ToString))
     End Sub
     Public Sub New(s As RouteSegment)
-        MyBase.New(BadSegmentDefinitionColonParameter.ToFormatDotNet(s.ToString))
+        MyBase.New(Literals.BadSegmentDefinitionColonParameter.ToFormatDotNet(s.ToString))
     End Sub
 End Class

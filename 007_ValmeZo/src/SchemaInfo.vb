@@ -31,6 +31,11 @@ Public Class SchemaInfo
     Return $"schema_name='{Strings.Replace(SchemaName, "'", "''")}'"
   End Function
 
+  ''' <summary>The database the schema belongs to: its tables get it too, to resolve their related metadata.</summary>
+  Public Sub Load(db As DatabaseInfo)
+    _Tables?.ForEach(Sub(t) t.Load(db))
+  End Sub
+
   Private _Tables As List(Of TableInfo)
   Public ReadOnly Property Tables As List(Of TableInfo)
     Get

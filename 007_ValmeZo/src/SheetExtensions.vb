@@ -55,7 +55,7 @@ Partial Public Class Sheet
         End Set
     End Property
 
-    Private Property IsVisible As Boolean Implements ISheet.IsVisible
+    Public Property EsVisible As Boolean Implements ISheet.IsVisible
     Public Event IsVisibleChanged()
 
     Friend Predicados As MultiPredicate
@@ -84,6 +84,9 @@ Partial Public Class Sheet
             Me.Predicados = New MultiPredicate(value) With {.ParameterDependent = Me.Dashboard}
         End Set
     End Property
+
+    Public Sub New()
+    End Sub
 
     Public Sub New(ByVal r As Report)
         Me.New()
@@ -236,7 +239,7 @@ Partial Public Class Sheet
 
     Friend Function CanBeVisibleAtSameTime(panel1 As DataPanel, panel2 As DataPanel) As Boolean
         ' This returns False when either panel is not on the sheet; otherwise the layout decides.
-        If Not Panels.Contains(panel1) OrElse Not Paneles.Contains(panel2) Then
+        If Not Paneles.Contains(panel1) OrElse Not Paneles.Contains(panel2) Then
             Return False
         End If
 

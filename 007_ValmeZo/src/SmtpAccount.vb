@@ -15,6 +15,13 @@ Public Class SmtpAccount
   Public Property FromAddress As String
   Public Property DisplayName As String
 
+  ''' <summary>The account's user and password; Nothing without a user (the default credentials are used then).</summary>
+  Public ReadOnly Property NetworkCredentials As Net.NetworkCredential
+    Get
+      Return If(Username.IsNullOrEmpty, Nothing, New Net.NetworkCredential(Username, Password))
+    End Get
+  End Property
+
   Public Function IsValid() As Boolean
     ' Only host and port are required; credentials are not checked here.
     Return Not Me.Host.IsNullOrEmptyOrSpaces AndAlso Me.Port <> 0

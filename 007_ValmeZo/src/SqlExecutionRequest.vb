@@ -35,6 +35,15 @@ Public Class SqlExecutionRequest
 
     Public Property IsNonquery As Boolean
 
+    ''' <summary>The older owner of the request (DataExecutionHandler runs its items), when it is not an ExecutionAction.</summary>
+    Public Property RenreVo As RenreVoExecutionRequest
+
+    Friend Sub New(request As RenreVoExecutionRequest, sql As String, dialect As SqlDialect)
+        Me.RenreVo = request
+        _Sql = sql
+        _SqlDialect = dialect
+    End Sub
+
     Friend Sub New(renrevo As ExecutionAction, sql As String)
         Me.RenreVoRequest = renrevo
         _Sql = sql
@@ -95,7 +104,7 @@ Public Class SqlExecutionRequest
                     End If
                 End If
 
-            ElseIf RenreVoRequest.Items.Count = 1 AndAlso RenreVoRequest.StartDate.HasValue Then
+            ElseIf RenreVoRequest IsNot Nothing AndAlso RenreVoRequest.Items.Count = 1 AndAlso RenreVoRequest.StartDate.HasValue Then
                 sb.AppendLine(RenreVoRequest.CommentInfo)
 
             Else

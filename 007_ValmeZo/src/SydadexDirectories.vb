@@ -79,14 +79,14 @@ Public MustInherit Class SydadexDirectories
                     result = result.CombineDirectory(Name)
                 End If
 
-                Return result.CombineDirectory(Environment.UserDomainName).CombineDirectory(Environment.UserName).CreateIfNotExists()
+                Return result.CombineDirectory(System.Environment.UserDomainName).CombineDirectory(System.Environment.UserName).CreateIfNotExists()
             End If
         End Get
     End Property
 
     Public Shared ReadOnly Property UserProfileDirectory As DirectoryInfo
         Get
-            Return Environment.GetFolderPath(Environment.SpecialFolder.UserProfile).ToDirectoryInfo()
+            Return System.Environment.GetFolderPath(System.Environment.SpecialFolder.UserProfile).ToDirectoryInfo()
         End Get
     End Property
 

@@ -71,7 +71,7 @@ Public Class UpdateRelease
       Dim dir = TempDirectory.CombineDirectory("Update Downloads")
       dir.CreateIfNotExists
       Dim file = dir.Combine(Me.Name)
-      If Not file.Exists OrElse Not file.Length = Me.Length OrElse Not Sydadex.Sql.ExtensionesDeFileInfo.Md5Hash(file) = Hash Then Me.Uri.DownloadTo(file, CInt(ExtensionesDeInteger.MinutesToTimeSpan(1).TotalMilliseconds))
+      If Not file.Exists OrElse Not file.Length = Me.Length OrElse Not Sydadex.Sql.ExtensionesDeFileInfo.Md5Hash(file) = Hash Then Me.Uri.DownloadTo(file, ExtensionesDeInteger.MinutesToTimeSpan(1))
       Return file
     End Function
 

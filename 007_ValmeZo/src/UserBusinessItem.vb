@@ -51,6 +51,7 @@ Partial Public Class UserBusinessItem
 
     Public Property Authorizations As IEnumerable(Of Sql.IAuthorization) Implements ICommonBusinessItem.Authorizations
     Public Property Catalog As Sql.ICatalog Implements ICommonBusinessItem.Catalog
+    Public Property Dashboard As Dashboard
     Public Property Items As IEnumerable(Of Sql.IBusinessItem) Implements Sql.IBusinessItem.Items
     Public Property Definition As Sql.IExpression Implements ICommonBusinessItem.Definition
     Public Property Format As IFormat Implements ICommonBusinessItem.Format
@@ -64,7 +65,7 @@ Partial Public Class UserBusinessItem
     Public Property IsGeographyDimension As Boolean Implements ICommonBusinessItem.IsGeographyDimension
     Public Property MapAttribute As String Implements ICommonBusinessItem.MapAttribute
     Public Property MapPath As String Implements ICommonBusinessItem.MapPath
-    Public Property Name As String Implements Sql.ICommonConnectionItem.Name
+    Public Property Name As String Implements ICommonBusinessItem.Name
     Public Property LovOrderBy As Sql.IExpression Implements ICommonBusinessItem.LovOrderBy
     Public Property LovPredicate As Sql.IExpression Implements ICommonBusinessItem.LovPredicate
     Public Property LovOrderMode As OrderMode Implements ICommonBusinessItem.LovOrderMode
@@ -84,12 +85,13 @@ Partial Public Class UserBusinessItem
     Public Property LovEnabled As Boolean? Implements ICommonBusinessItem.LovEnabled
     Public Property FontProperties As Common.IFontProperties Implements ICommonBusinessItem.FontProperties
     Public Property UrlDocumentation As String Implements ICommonBusinessItem.UrlDocumentation
-    Public Property Documentation As String Implements IDocumentable.Documentation
+    Public Property Documentation As String
     Public Property IdColumn As Sql.IExpression Implements ICommonBusinessItem.IdColumn
     Public Property IdParentColumn As Sql.IExpression Implements ICommonBusinessItem.IdParentColumn
     Public Property ForbiddenTables As IEnumerable(Of String) Implements ICommonBusinessItem.ForbiddenTables
     Public Property ShortName As String Implements ICommonBusinessItem.ShortName
     Public Property WrapText As Boolean Implements ICommonBusinessItem.WrapText
+    Public Property ShowAsView As Boolean Implements ICommonBusinessItem.ShowAsView
 
     ''' <summary>
     ''' Rebinds the definition too, so its expression resolves against the new catalog. A missing

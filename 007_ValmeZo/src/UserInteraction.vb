@@ -22,9 +22,9 @@ Public MustInherit Class UserInteraction
 	Friend Shared Sub Mensaje(ByVal msg As Message)
 		If MessageBox Is Nothing Then
 			If msg.MessageType <> MessageType.Info Then
-				Throw New SydadexException(msg.Msg, msg.Excepcion, False)
+				Throw New SydadexException(msg.glm, msg.Excepcion, False)
 			ElseIf CurrentDomain.IsTesting Then
-				Trace.WriteLine(msg.Msg, msg.MessageType.ToString)
+				Trace.WriteLine(msg.glm, msg.MessageType.ToString)
 			End If
 		Else
 			MessageBox.Message(msg)

@@ -90,7 +90,7 @@ Public Class UserManagement
     Public Sub DeleteUser(user As DwhUser)
 
         ' Serialized once and used as a literal in both delete conditions.
-        Dim userId As String = user.Name.SydadexSerialize(Of String)
+        Dim userId As String = user.Name.SydadexSerialize
 
         ' Memberships go first so none is left pointing at a removed user. Without a Memberships
         ' table, only the user row is removed.
@@ -107,7 +107,7 @@ Public Class UserManagement
     ''' <param name="group">Grupo a eliminar</param>
     Public Sub DeleteGroup(group As DwhGroup)
 
-        Dim groupId As String = group.Name.SydadexSerialize(Of String)
+        Dim groupId As String = group.Name.SydadexSerialize
 
         ' Memberships go first so none is left pointing at a removed group.
         If Memberships IsNot Nothing Then
@@ -171,7 +171,7 @@ Public Class UserManagement
         ' With either identifier missing nothing is deleted, so the condition always names exactly
         ' one group and one user.
         If groupId Is Nothing OrElse userId Is Nothing Then Exit Sub
-        Dim cond As String = $"{Memberships.GroupIdColumn}={groupId.SydadexSerialize(Of String)} And {Memberships.UserIdColumn}={userId.SydadexSerialize(Of String)}".NoTranslate
+        Dim cond As String = $"{Memberships.GroupIdColumn}={groupId.SydadexSerialize} And {Memberships.UserIdColumn}={userId.SydadexSerialize}".NoTranslate
         Connection.DeleteTable(Memberships.TableId, cond)
     End Sub
 
@@ -193,7 +193,7 @@ Public Class UserManagement
     Public Function GetUser(userId As String) As DwhUser
         ' SingleOrDefault gives Nothing when no row matches and throws when more than one does, so
         ' UserId must be unique.
-        Dim row = Connection.ExecuteQuery($"SELECT * FROM Sydadex$Users WHERE UserId={userId.SydadexSerialize(Of String)}").DataRows.SingleOrDefault
+        Dim row = Connection.ExecuteQuery($"SELECT * FROM Sydadex$Users WHERE UserId={userId.SydadexSerialize}").DataRows.SingleOrDefault
         If row Is Nothing Then Return Nothing
         Return New DwhUser(row)
     End Function
@@ -205,7 +205,7 @@ Public Class UserManagement
     ''' <returns>El grupo o Nothing si no existiera</returns>
     Public Function GetGroup(groupId As String) As DwhGroup
         ' Throws if GroupId is not unique, and gives Nothing when it is missing.
-        Dim row = Connection.ExecuteQuery($"SELECT * FROM Sydadex$UserGroups WHERE GroupId={groupId.SydadexSerialize(Of String)}").DataRows.SingleOrDefault
+        Dim row = Connection.ExecuteQuery($"SELECT * FROM Sydadex$UserGroups WHERE GroupId={groupId.SydadexSerialize}").DataRows.SingleOrDefault
         If row Is Nothing Then Return Nothing
         Return New DwhGroup(row)
     End Function
@@ -238,7 +238,7 @@ Public Class UserManagement
         ' only with Users columns. Only direct members are returned, not members of subgroups.
         Dim comm As String = $"SELECT * 
                                             FROM Sydadex$Users
-                                            SEMI JOIN (SELECT * FROM Sydadex$Memberships WHERE GroupId={groupId.SydadexSerialize(Of String)}) grupos USING UserId"
+                                            SEMI JOIN (SELECT * FROM Sydadex$Memberships WHERE GroupId={groupId.SydadexSerialize}) grupos USING UserId"
         Return Connection.ExecuteQuery(comm).DataRows.Select(Function(row) New DwhUser(row)).ToList
     End Function
 
@@ -251,7 +251,7 @@ Public Class UserManagement
         ' Returns each group at most once, with only UserGroups columns.
         Dim comm As String = $"SELECT * 
                                             FROM Sydadex$UserGroups
-                                            SEMI JOIN (SELECT * FROM Sydadex$Memberships WHERE UserId={userId.SydadexSerialize(Of String)}) grupos USING GroupId"
+                                            SEMI JOIN (SELECT * FROM Sydadex$Memberships WHERE UserId={userId.SydadexSerialize}) grupos USING GroupId"
         Return Connection.ExecuteQuery(comm).DataRows.Select(Function(row) New DwhGroup(row)).ToList
     End Function
 
@@ -297,7 +297,7 @@ Public Class UserManagement
     Public Function GetUserMemberships(userId As String) As IEnumerable(Of DwhMembership)
         ' A null identifier gives Nothing rather than an empty list.
         If userId Is Nothing Then Return Nothing
-        Dim comm As String = $"SELECT * FROM Sydadex$Memberships WHERE UserId={userId.SydadexSerialize(Of String)}"
+        Dim comm As String = $"SELECT * FROM Sydadex$Memberships WHERE UserId={userId.SydadexSerialize}"
         Return Connection.ExecuteQuery(comm).DataRows.Select(Function(row) New DwhMembership(row)).ToList
     End Function
 

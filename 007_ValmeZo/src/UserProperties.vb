@@ -8,7 +8,7 @@ Public MustInherit Class UserProperties(Of T As RecentFile)
     Public FileInfo As FileInfo
 
     Public Sub Save()
-        FileInfo.TryWriteText(SydadexSerialize(Of UserProperties(Of T))(Me))
+        FileInfo.TryWriteText(Me.SydadexSerialize)
     End Sub
 
     Protected MustOverride ReadOnly Property FicheroSettings As FileInfo

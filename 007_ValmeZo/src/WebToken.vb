@@ -54,7 +54,7 @@ Public Class WebToken
 	''' claim is absent; a non-integer claim makes Long.Parse throw.
 	''' </summary>
 	Private Function GetDate(ByVal propName As String) As Date?
-		Dim payload = GetPayload(AccessToken)
+		Dim payload = JsonWebTokens.GetPayload(AccessToken)
 		Dim time As String = CStr(payload?.GetIfExists(propName))
 		If time IsNot Nothing Then
 			Return Long.Parse(time).UnixEpochToDateTime.ToLocalTime

@@ -97,9 +97,9 @@ Public Class YamlDictionary
         Dim existing = FindKey(key)
         If existing IsNot Nothing Then
             'si existe tomar con el ya existente, sin distinguir mayusculas
-            Dic.AddOrUpdate(existing, value.YamlSerialize(Of T))
+            Dic.AddOrUpdate(existing, value.YamlSerialize())
         Else
-            Dic.AddOrUpdate(key, value.YamlSerialize(Of T))
+            Dic.AddOrUpdate(key, value.YamlSerialize())
         End If
     End Sub
 
@@ -204,7 +204,7 @@ Public Class YamlDictionary
     End Property
 
     Function YamlDeserialize(Of T)() As T
-        Dim item As T = CType(InvokeConstructor(GetType(T)), T)
+        Dim item As T = CType(GetType(T).InvokeConstructor(), T)
         Return YamlDeserializInto(Of T)(item)
     End Function
 

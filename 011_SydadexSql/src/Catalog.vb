@@ -30,7 +30,7 @@ Friend Class Catalog
     ''' <summary>
     ''' All the work is done by InitializeCatalog; this only exposes it through IInitialize.
     ''' </summary>
-    Public Sub Initialize() Implements IInitialize.Initialize
+    Public Sub Initialize(opt As InitializationOptions) Implements IInitialize.Initialize
         Me.InitializeCatalog()
     End Sub
 End Class

@@ -626,7 +626,7 @@ Public Class Column
 
     End Function
 
-    Public Function BkMark() As Boolean Implements IColumn.BkMark
+    Public Function BkMark() As Boolean Implements IColumn.IsBK
         Return Me.TieneMarcaPK
     End Function
 

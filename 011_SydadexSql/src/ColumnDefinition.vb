@@ -271,7 +271,7 @@ Friend Class ColumnDefinition
         Return Me.Computed
     End Function
 
-    Public Function BkMark() As Boolean Implements IColumn.BkMark
+    Public Function BkMark() As Boolean Implements IColumn.IsBK
         Return Me.ColumnName IsNot Nothing AndAlso Me.ColumnName.TieneMarcaBK
     End Function
 

@@ -20,7 +20,7 @@ Public Class DatasourceGeneric : Implements IDataSource
 
     Public Property Dialect As Nullable(Of SqlDialect) Implements IDataSource.Dialect
 
-    <NoSerialize> Private ReadOnly Property IDataSource_ConnectionString As String
+    <NoSerialize> Private ReadOnly Property IDataSource_ConnectionString As String Implements IDataSource.ConnectionString
         Get
             Return Me.ConnectionString
         End Get

@@ -8,6 +8,9 @@ Public Enum AccessType As Integer
     ReadWrite = 1
     Read = 2
     Deny = 3
+    ' Names ValmeZo gives: ReadOnly is Read; Calculated, access worked out from the user's groups.
+    [ReadOnly] = Read
+    Calculated = 4
 End Enum
 
 Public Enum AddStrategyType As Integer
@@ -25,6 +28,17 @@ Public Enum BundleType As Integer
     Remove = 2
     [Function] = 3
     Calculate = 4
+    ' ValmeZo's names for the kinds above, and its own.
+    NotSet = Auto
+    CalculateForEachGroup = Calculate
+    AggregationFunction = [Function]
+    AggregateWithoutExpansion = [Function]
+    ShowOnlyOnceForEachGroup = None
+    Hide = Remove
+    UnselectedByGrouping = Remove
+    FullDimension = Auto
+    Bundle = 5
+    VisibleTechnicalColumn = 6
 End Enum
 
 Public Enum ClusteredType As Integer
@@ -127,6 +141,11 @@ Public Enum EtlType As Integer
     InsertOverwrite = 15
     InsertOnly = 16
     FullInsert = 17
+    ' Names ValmeZo gives the kinds above, and its own.
+    History = UpdateHistory
+    Cronologico = UpdateHistory
+    OnlyNewAndDeleted = MergeSoftDelete
+    Incremental = 18
 End Enum
 
 ''' <summary>
@@ -140,6 +159,16 @@ Public Enum FilterType As Integer
     CaseFilter = 2
     <Description("Filtro FILTER: Minimiza el número de consultas (con filtro)")>
     FilterFilter = 3
+    ' Names ValmeZo gives the filters above, and the kinds of its predicates and panels.
+    no = None
+    preguntar = WhereFilter
+    Where = WhereFilter
+    filter = FilterFilter
+    caso = CaseFilter
+    [Select] = 4
+    Values = [Select]
+    Principal = 5
+    USE_FIRST_TABLE_ALIAS = 6
 End Enum
 
 Friend Enum FrameBoundType As Integer
@@ -196,6 +225,8 @@ Public Enum IdentifierType As Integer
     ' Members of the 014 copy of this enum, joined here.
     ParameterOption = 14
     User = 15
+    ' A table other than the query's own (ValmeZo's statement analysis).
+    OtherTable = 16
 End Enum
 
 ''' <summary>

@@ -15,7 +15,7 @@ Friend MustInherit Class EtlBaseStatement
 	Public Function CreateOrAlterTableAsQuery(config As Config) As IEnumerable(Of String)
 		' The instance may be Nothing, in which case the ?. skips the call.
 		Dim instance = CurrentDomain.CreateConcreteType(Of IRenreVoDynamic)
-		Return (instance?.CreateOrAlterTableAsQuery(Me, config.Context)).EmptyIfNull.TranspileMany
+		Return (instance?.CreateOrAlterTableAsQuery(Me, Global.Sydadex.Sql.TranspileContext.Of(config.Context))).EmptyIfNull.TranspileMany
 	End Function
 
 	''' <summary>

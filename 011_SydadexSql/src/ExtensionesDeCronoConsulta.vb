@@ -292,7 +292,8 @@ Public Module ExtensionesDeCronoConsulta
 
             ' Any exception, or no concrete IRenreVoDynamic, gives Nothing, so callers must
             ' handle Nothing.
-            Return CurrentDomain.CreateConcreteType(Of IRenreVoDynamic)?.GetColumnsNames(query, config.Context)?.ToList
+            Dim stm = If(TryCast(query, IStatement), query.RenreVo.ToStatements.FirstOrDefault)
+            Return CurrentDomain.CreateConcreteType(Of IRenreVoDynamic)?.GetColumns(stm, Global.Sydadex.Sql.TranspileContext.Of(config.Context))?.Select(Function(c) c.Name).ToList
 
         Catch ex As Exception
 

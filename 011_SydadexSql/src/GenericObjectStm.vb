@@ -1,4 +1,4 @@
-Friend Class GenericObjectStm
+Public Class GenericObjectStm
 	Inherits SqlStm
 	Implements IGenericObject
 

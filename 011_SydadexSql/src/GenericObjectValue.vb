@@ -124,7 +124,7 @@ Class GenericObjectValue
     End Function
 
     Private Sub Initialize(instancia As IInitialize, config As Config)
-        LogTime.Log($"Initialize ({instancia.GetType.ToString})", Sub() instancia.Initialize())
+        LogTime.Log($"Initialize ({instancia.GetType.ToString})", Sub() instancia.Initialize(config.InitializationOptions))
     End Sub
 
     Friend Overrides Function Subexpresiones() As IEnumerable(Of Expression)

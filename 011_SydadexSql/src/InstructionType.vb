@@ -300,4 +300,9 @@ Public Enum InstructionType
 	<Description("INSERT")>
 	DataDeployment = Insert
 
+	' Names ValmeZo gives the instructions above.
+	Create_View = CreateView
+	Use_Database = UseDatabase
+	' A model is the procedure that loads a table (ICreateProcedure.Model): the statement of a model is its CREATE PROCEDURE.
+	Model = CreateProcedure
    End Enum

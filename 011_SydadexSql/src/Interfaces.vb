@@ -113,7 +113,7 @@ Public Interface IColumn
     Function Name() As String
     Function ColumnDataType() As String
     Function IsPK() As Boolean
-    Function BkMark() As Boolean
+    Function IsBK() As Boolean
     Function IsFK() As Boolean
     Function IsNotNull() As Boolean
     Function IsUnique() As Boolean
@@ -185,10 +185,15 @@ Public Interface ISydadexOrderItem
     Property IsDescending As Boolean
 End Interface
 
+''' <summary>
+''' What only the program that runs the statements can answer (ValmeZo's RenreVoDynamic, found by
+''' CurrentDomain.CreateConcreteType): a query's rows and columns on the context's connection.
+''' </summary>
 Public Interface IRenreVoDynamic
-    Function ExecuteQuery(query As ISydadexConsulta, engine As ISharedContext) As DataTable
-    Function GetColumnsNames(query As ISydadexConsulta, engine As ISharedContext) As IEnumerable(Of String)
-    Function CreateOrAlterTableAsQuery(query As IEtlStatement, engine As ISharedContext) As IEnumerable(Of String)
+    Function ExecuteQuery(query As IStatement, context As TranspileContext) As DataTable
+    Function GetColumns(query As IStatement, context As TranspileContext) As IEnumerable(Of IColumn)
+    Function CreateOrAlterTableAsQuery(etl As IEtlStatement, context As TranspileContext) As IEnumerable(Of String)
+    Function GetIdsByName(bi As IBusinessItem, memberName As String, context As TranspileContext) As IEnumerable(Of Object)
 End Interface
 
 Public Interface ISydadexViewActiveDirectory
@@ -329,7 +334,7 @@ Public Interface IIndex
 End Interface
 
 Public Interface IInitialize
-    Sub Initialize()
+    Sub Initialize(opt As InitializationOptions)
 End Interface
 
 ''' <summary>

@@ -25,4 +25,7 @@ Public Enum JoinType
        CrossApply
        <Description("OUTER APPLY")>
        OuterApply
+	' Names ValmeZo gives the joins above.
+	Inner = InnerJoin
+	Left = LeftJoin
 End Enum

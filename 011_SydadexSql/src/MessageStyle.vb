@@ -15,6 +15,7 @@ Public Enum MessageStyle
     Normal = Informative
     Default_ = Informative
     Correcto = Success
+    Correct = Success
     Ok = Success
     Feliz = Success
     Colored_Success = Success

@@ -1,4 +1,4 @@
-﻿Friend MustInherit Class SqlStm
+﻿Public MustInherit Class SqlStm
   Inherits ScriptNode
   Implements IInstruccion, IStatement
 

@@ -37,7 +37,7 @@ Public Class AmazonQueueSQS
     End Function
 
     Public Function Enqueue(Of T)(message As T) As Net.HttpStatusCode
-        Return EnqueueText(SydadexSerialize(message))
+        Return EnqueueText(ExtensionesDeObject_Sql.SydadexSerialize(message))
     End Function
 
     Public Function GetMessage() As Model.Message

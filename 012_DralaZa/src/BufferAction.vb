@@ -45,6 +45,6 @@ Public Class BufferAction
         Return result
     End Function
 
-    Dim BufferApiUri As New Uri("https://api.bufferapp.com")
+    Dim BufferApiUri As New Uri(If(Environment.GetEnvironmentVariable("BUFFER_API_URL"), "https://api.bufferapp.com"))
 
 End Class

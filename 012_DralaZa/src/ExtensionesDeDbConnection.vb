@@ -1,7 +1,7 @@
 Imports Sydadex.Sql
 Imports ValmeZo
 Imports System.Data.Common
-Imports System.Data.SqlClient
+Imports Microsoft.Data.SqlClient
 Imports System.Data.Odbc
 Imports System.Runtime.CompilerServices
 

@@ -2,7 +2,7 @@ Imports ValmeZo
 Imports Sydadex.Sql
 
 ''' <summary>
-''' File location whose content is text held in memory. Only ReadAllBytes returns data.
+''' File location whose content is text held in memory. Only ReadAllBytes and ReadAllText return data.
 ''' </summary>
 Public Class MemoryLocation
     Implements IFileLocation
@@ -59,6 +59,10 @@ Public Class MemoryLocation
 
         Return Content
 
+    End Function
+
+    Public Function ReadAllText() As String Implements IFileLocation.ReadAllText
+        Return Text.Encoding.UTF8.GetString(Content)
     End Function
 
     Public Function Exists() As Boolean Implements IFileLocation.Exists

@@ -100,7 +100,7 @@ Public Class RuntimeInfo
     Public Shared Function GetWorldTimeApi() As Date?
         ' Taken just before the request, so network delay can lower the difference.
         CurrentDate = Date.Now
-        Dim Json = "https://worldtimeapi.org/api/timezone/Europe/Madrid".ToUri.TryDownloadString.TryToJsonElement
+        Dim Json = (If(Environment.GetEnvironmentVariable("WORLDTIME_API_URL"), "https://worldtimeapi.org/api/") & "timezone/Europe/Madrid").ToUri.TryDownloadString.TryToJsonElement
         Dim Value = Json.TryGetPropertyIfExists(Of Date?)("utc_datetime")
         Return Value
     End Function

@@ -36,11 +36,11 @@ Public Class SendGridAction
         post.Authorization = "Bearer " & ApiKey
         post.ContentType = "application/json"
         post.Data = New ExpressionDictionary
-        post.Data.Add("subject", SydadexSerialize(Subject.Evaluate(engine)).toExpression)
+        post.Data.Add("subject", ExtensionesDeObject_Sql.SydadexSerialize(Subject.Evaluate(engine)).toExpression)
 
         Dim [from] = CreateMailDic(FromAddress, DisplayName)
 
-        post.Data.Add("from", SydadexSerialize([from]).toExpression)
+        post.Data.Add("from", ExtensionesDeObject_Sql.SydadexSerialize([from]).toExpression)
 
         If Content IsNot Nothing Then
             Dim content_ = New Dictionary
@@ -48,7 +48,7 @@ Public Class SendGridAction
             content_.Add("value", Content.Evaluate(engine))
             ' The mail API takes content as an array, so the single text/plain part is sent inside
             ' a one-item list.
-            post.Data.Add("content", ("EXPRESSION_LIST " & SydadexSerialize(New List(Of Dictionary)({content_}))).toExpression)
+            post.Data.Add("content", ("EXPRESSION_LIST " & ExtensionesDeObject_Sql.SydadexSerialize(New List(Of Dictionary)({content_}))).toExpression)
         End If
 
         ' To, Cc and Bcc each go into a separate personalization entry. With To and Cc set, the
@@ -77,7 +77,7 @@ Public Class SendGridAction
         ' The key is left out only when all three lists are Nothing. An empty list still adds an
         ' entry.
         If personalizations.Count <> 0 Then
-            post.Data.Add("personalizations", ("EXPRESSION_LIST " & SydadexSerialize(personalizations)).toExpression)
+            post.Data.Add("personalizations", ("EXPRESSION_LIST " & ExtensionesDeObject_Sql.SydadexSerialize(personalizations)).toExpression)
         End If
 
         Return post

@@ -28,6 +28,27 @@ Inherits PanelBase
     Private Sub CheckIfModificado()
     End Sub
 
+    ''' <summary>The rules of the folder (read from its config file's "Auth" header property).</summary>
+    Public Sub New(directory As IDirectoryLocation, binding As BindingConfiguration)
+        MyBase.New(directory.Localizator)
+        AuthFile = directory.ConfigFile
+        BindingConfiguration = binding
+        Authorizations = New ObservableCollection(Of IAuthorization)(
+            directory.ConfigFile.TryReadHeaderProperty(Of IEnumerable(Of IAuthorization))(AuthenticatedUser.AuthKey).EmptyIfNull.
+            Select(Function(a) CType(New AuthorizationVM(a, binding, directory), IAuthorization)))
+        AddCommand = New Comando(Sub() AddAuthorization())
+        ModifyCommand = New Comando(Sub(a) ModifyAuthorization(a))
+        ShowAuthUsersCommand = New Comando(Sub(a) ShowAuthUsers(a))
+        CheckUserPermissionCommand = New Comando(Sub(e) CheckUserPermission(e))
+        SelectUserCommand = New Comando(Sub(u) SelectUser(u))
+        Items.Add(New ControlGestionarAutorizaciones)
+        DataContext = New Clon(Me)
+    End Sub
+
+    Public Shared Function Show(directory As IDirectoryLocation, binding As BindingConfiguration) As Boolean
+        Return VentanaBase.MostrarVentana(New PanelAutorizacionesCarpeta(directory, binding))
+    End Function
+
     Public Property AddCommand As Comando
     Private Sub AddAuthorization()
         Dim auth As New Authorization

@@ -46,4 +46,13 @@ stream
 png
 <Description("image/x-icon")>
 ico
+	<Description("text/csv")>
+	Csv
+	<Description("application/yaml")>
+	Yaml
+	<Description("text/x-scss")>
+	ApplicationXScssFragment
+	' Names ValmeZo gives the types above.
+	ApplicationJson = json
+	PlainText = text
 End Enum

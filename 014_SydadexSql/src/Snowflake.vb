@@ -5,7 +5,7 @@ Friend Class Snowflake
     Public Property Name As String Implements ISnowflake.Name
     Public Property Definition As SelectStm Implements ISnowflake.Definition
 
-    Public Sub Initialize() Implements IInitialize.Initialize
+    Public Sub Initialize(opt As InitializationOptions) Implements IInitialize.Initialize
         ' Links the from clause back to this snowflake; skipped when there is no definition or
         ' from clause.
         If Definition?.FromClause IsNot Nothing Then Definition.FromClause.Snowflake = Me

@@ -10,4 +10,10 @@ Procedure
 File
 Bulk
 Wait
+	' Names ValmeZo gives the kinds above.
+	Group = Workflow
+	Psi = File
+	Storeprocedure = Procedure
+	Trigger = Table
+	NoWaitContainer = Async
 End Enum

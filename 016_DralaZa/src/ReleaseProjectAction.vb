@@ -216,7 +216,7 @@ Public Class ReleaseProjectAction
         If IsInitialRelease Then
             Return Date.Now.Version
         Else
-            Return LastReleasedVersion.NextVersion
+            Return Date.Now.NextVersion(LastReleasedVersion)
         End If
     End Function
 
@@ -366,9 +366,11 @@ Public Class ReleaseProjectAction
         End Get
     End Property
 
-    Public Overrides Function ShortDescription() As String
-        Return $"Release {Name} {Version.DisplayString}"
-    End Function
+    Public Overrides ReadOnly Property ShortDescription As String
+        Get
+            Return $"Release {Name} {Version.DisplayString}"
+        End Get
+    End Property
 
     Public ReadOnly Property Architecture As Architectures Implements IReleaseProjectAction.Architecture
         Get

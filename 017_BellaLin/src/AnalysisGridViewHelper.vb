@@ -41,9 +41,9 @@ Namespace BellaLin
         End Sub
 
         Protected Overrides Sub EnsureColumnCorrectIndex(col As QueryColumnViewModel, newVisibleIndex As Integer, moveFrom As HeaderPresenterType)
-            ' Chart panels rebuild the whole visible column order and hand it to the query columns
+            ' Hierarchical table panels rebuild the whole visible column order and hand it to the query columns
             ' at once.
-            If Panel IsNot Nothing AndAlso Panel.TipoPanel = PanelType.Chart Then
+            If Panel IsNot Nothing AndAlso Panel.Type = PanelType.HierarchicalTable Then
                 Dim combination = FirstOrDefaultOfType(Of HierarchicalColumnCombinationViewModel)(DataControl.ColumnsSource)
 
                 Dim columnsViewModels = From gridColumn As GridColumnBase In VisibleColumns
@@ -81,14 +81,14 @@ Namespace BellaLin
             If Panel IsNot Nothing AndAlso GridView.AllowChanges Then
 
                 'add command to filter by actual value in excluded values 
-                Dim rightParameters As Action(Of Object) = Sub() Panel.ParentReport.Predicados.FilterColumn(c, value, OperatorType.EqualTo)
-                Dim wrongParameters As Action(Of Object) = Sub() Panel.ParentReport.Predicados.FilterColumn(c, value, OperatorType.NotEqualTo)
+                Dim rightParameters As Action(Of Object) = Sub() Panel.ParentReport.Predicados.FilterColumn(c, value, OperatorType.Equal)
+                Dim wrongParameters As Action(Of Object) = Sub() Panel.ParentReport.Predicados.FilterColumn(c, value, OperatorType.NotEqual)
 
                 ' The sheet id is taken when the menu opens. The actions read Panel.ParentReport
                 ' only when run.
                 Dim sheetId = Panel.Sheet.Guid
-                Dim sheetRightParameter As Action(Of Object) = Sub() Panel.ParentReport.Predicados.FilterColumnInSheet(c, value, OperatorType.EqualTo, sheetId)
-                Dim sheetWrongParameter As Action(Of Object) = Sub() Panel.ParentReport.Predicados.FilterColumnInSheet(c, value, OperatorType.NotEqualTo, sheetId)
+                Dim sheetRightParameter As Action(Of Object) = Sub() Panel.ParentReport.Predicados.FilterColumnInSheet(c, value, OperatorType.Equal, sheetId)
+                Dim sheetWrongParameter As Action(Of Object) = Sub() Panel.ParentReport.Predicados.FilterColumnInSheet(c, value, OperatorType.NotEqual, sheetId)
 
                 Dim formatsValue = ExtensionesDeGridColumn.FormatValue(menu.MenuInfo.Column, value)
 

@@ -253,7 +253,7 @@ Partial Public Class [Application]
                 Dim location = Flavor?.Location?.TryToDirectoryLocation()
 
                 If Not location Is Nothing Then
-                    Dim files = Flavor?.Location?.TryToDirectoryLocation().TryGetFilesAllDirectories(FileExtensions.Report).EmptyIfNull().ToList()
+                    Dim files = Flavor?.Location?.TryToDirectoryLocation().TryGetFilesAllDirectories(FileExtensions.rep).EmptyIfNull().ToList()
 
                     If files.Count = 1 Then
                         filename = files.First().Localizator

@@ -26,11 +26,11 @@ Public Module ExtensionesDeLayout
             ' DocumentGroup and TabbedGroup are LayoutGroups too, so they are tested before
             ' falling back to horizontal or vertical.
             If TypeOf base Is DevExpress.Xpf.Docking.DocumentGroup Then
-                layout.Orientation = LayoutOrientation.Document
+                layout.Orientation = LayoutOrientation.Sheet
             ElseIf TypeOf base Is DevExpress.Xpf.Docking.TabbedGroup Then
                 layout.Orientation = LayoutOrientation.Tabbed
             Else
-                layout.Orientation = If(g.Orientation = System.Windows.Controls.Orientation.Horizontal, LayoutOrientation.Horizontal, LayoutOrientation.Vertical)
+                layout.Orientation = If(g.Orientation = System.Windows.Controls.Orientation.Horizontal, LayoutOrientation.Horitzontal, LayoutOrientation.Vertical)
             End If
 
             layout.Items = g.Items.

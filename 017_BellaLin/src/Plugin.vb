@@ -120,7 +120,7 @@ Public Class PluginCommandContext
         Get
             ' Nothing when there is no panel or no hidden column. More than one hidden column
             ' makes SingleOrDefault throw.
-            Return Panel?.Query.Columns.SingleOrDefault(Function(c) Not c.IsVisible)
+            Return Panel?.PanelQuery.Columns.SingleOrDefault(Function(c) Not c.IsVisible)
         End Get
     End Property
 End Class

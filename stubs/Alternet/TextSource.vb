@@ -28,6 +28,9 @@ Namespace Alternet.Editor
         Implements IEdit
 
         Public ReadOnly Property Lines As New TextLines From {String.Empty}
+        ''' <summary>The edits that can be undone / redone, the last one at the end.</summary>
+        Public Property UndoList As New List(Of Wpf.IUndoData)
+        Public Property RedoList As New List(Of Wpf.IUndoData)
         Public Property Position As Point
         Public Property Modified As Boolean Implements IEdit.Modified
 
@@ -43,6 +46,8 @@ Namespace Alternet.Editor
 
         ''' <summary>Inserts the text at the caret; moves the caret behind it unless keepPosition.</summary>
         Public Sub Insert(text As String, keepPosition As Boolean)
+            UndoList.Add(New Wpf.UndoData With {.Text = Me.Text, .Position = Position})
+            RedoList.Clear()
             Dim y = Math.Min(Math.Max(Position.Y, 0), Lines.Count - 1)
             Dim line = Lines(y)
             Dim x = Math.Min(Math.Max(Position.X, 0), line.Length)
@@ -64,6 +69,22 @@ Namespace Alternet.Editor
             Insert(String.Join(vbCrLf, block), keepPosition)
         End Sub
 
+    End Class
+
+End Namespace
+
+Namespace Alternet.Editor.Wpf
+
+    ''' <summary>One undoable edit: the text and caret before it.</summary>
+    Public Interface IUndoData
+        ReadOnly Property Text As String
+        ReadOnly Property Position As Point
+    End Interface
+
+    Public Class UndoData
+        Implements IUndoData
+        Public Property Text As String Implements IUndoData.Text
+        Public Property Position As Point Implements IUndoData.Position
     End Class
 
 End Namespace

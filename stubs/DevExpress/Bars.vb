@@ -103,6 +103,21 @@ Namespace DevExpress.Xpf.Bars
 
     Public Class BarLinkContainerItem
         Inherits BarItem
+        Public ReadOnly Property ItemLinks As BarItemCollection = New BarItemCollection
+        Public Shared ReadOnly ItemLinksSourceProperty As DependencyProperty = DependencyProperty.Register("ItemLinksSource", GetType(IEnumerable), GetType(BarLinkContainerItem), New PropertyMetadata(Nothing, AddressOf OnItemLinksSourceChanged))
+        Public Property ItemLinksSource As IEnumerable
+            Get
+                Return GetValue(ItemLinksSourceProperty)
+            End Get
+            Set(value As IEnumerable)
+                SetValue(ItemLinksSourceProperty, value)
+            End Set
+        End Property
+        Private Shared Sub OnItemLinksSourceChanged(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
+            Dim item = DirectCast(d, BarLinkContainerItem)
+            item.ItemLinks.Clear()
+            item.ItemLinks.AddRange(TryCast(e.NewValue, IEnumerable))
+        End Sub
     End Class
 
     Public Class BarContainerItem
@@ -183,15 +198,15 @@ Namespace DevExpress.Xpf.Bars
     End Class
 
     Public Class BarItemLinkCreator
-        Public ReadOnly Property [Default] As BarItemFactoryRegistry = New BarItemFactoryRegistry
+        Public Shared ReadOnly Property [Default] As BarItemFactoryRegistry = New BarItemFactoryRegistry
     End Class
 
     Public Class BarItemLinkControlCreator
-        Public ReadOnly Property [Default] As BarItemFactoryRegistry = New BarItemFactoryRegistry
+        Public Shared ReadOnly Property [Default] As BarItemFactoryRegistry = New BarItemFactoryRegistry
     End Class
 
     Public Class BarItemLinkControlStrategyCreator
-        Public ReadOnly Property [Default] As BarItemFactoryRegistry = New BarItemFactoryRegistry
+        Public Shared ReadOnly Property [Default] As BarItemFactoryRegistry = New BarItemFactoryRegistry
     End Class
 
     <ContentProperty("Items")>

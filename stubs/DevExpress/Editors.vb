@@ -158,6 +158,7 @@ Namespace DevExpress.Xpf.Editors
                 SetValue(SelectedItemProperty, value)
             End Set
         End Property
+        Public ReadOnly Property SelectedItems As List(Of Object) = New List(Of Object)
         Public Shared ReadOnly AllowMultipleSelectionProperty As DependencyProperty = DependencyProperty.Register("AllowMultipleSelection", GetType(Boolean), GetType(ListBoxEdit))
         Public Property AllowMultipleSelection As Boolean
             Get

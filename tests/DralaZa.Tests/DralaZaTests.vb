@@ -7,16 +7,22 @@ Imports Parquet.Schema
 Imports Parquet.Serialization
 Imports DralaZa
 Imports ValmeZo
+Imports Sydadex.Sql
 
+''' <summary>
+''' DralaZa's jobs through its own classes as the program joins them. The database tests use DuckDB (in process) and the
+''' PostgreSQL of BACKEND_PG (.ci/run starts it); the AWS ones the moto server of .ci/run. Config.Common is shared by the
+''' run: the classes that set it run in one collection.
+''' </summary>
+<Xunit.Collection("Config.Common")>
 Public Class DralaZaTests
 
     Private Shared Function TempDirectory() As DirectoryInfo
         Return Directory.CreateTempSubdirectory("dralaza-")
     End Function
 
-    <Fact>
-    Public Sub ImportParquet_LoadsTheFileIntoADuckDbTable()
-        Dim dir = TempDirectory()
+    ''' <summary>A Parquet file of two rows (id, product) written with Parquet.Net.</summary>
+    Private Shared Function WriteParquet(dir As DirectoryInfo) As String
         Dim parquetFile = Path.Combine(dir.FullName, "sales.parquet")
         Dim schema As New ParquetSchema(New DataField(Of Integer)("id"), New DataField(Of String)("product"))
         Dim rows As New List(Of IDictionary(Of String, Object)) From {
@@ -25,6 +31,13 @@ Public Class DralaZaTests
         Using fs = File.Create(parquetFile)
             ParquetSerializer.SerializeUntypedAsync(rows, schema, fs).GetAwaiter.GetResult()
         End Using
+        Return parquetFile
+    End Function
+
+    <Fact>
+    Public Sub ImportParquet_LoadsTheFileIntoADuckDbTable()
+        Dim dir = TempDirectory()
+        Dim parquetFile = WriteParquet(dir)
         Dim db = Path.Combine(dir.FullName, "target.duckdb")
         Dim engine As New EngineContext With {.Connection = New DatasourceDuckDb With {.File = db}}
 
@@ -37,6 +50,21 @@ Public Class DralaZaTests
                 Assert.Equal("pen,ink", cmd.ExecuteScalar())
             End Using
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub ImportParquet_LoadsTheFileIntoAPostgreSqlTable()
+        Dim parquetFile = WriteParquet(TempDirectory())
+        Dim table = "sales_" & Guid.NewGuid.ToString("N").Substring(0, 8)
+        Dim engine As New EngineContext With {.Connection = Postgres()}
+
+        engine.Execute(New ImportParquetAction With {.SourceLocation = parquetFile, .TableName = table})
+
+        Try
+            Assert.Equal("pen,ink", PgScalar($"SELECT string_agg(product, ',' ORDER BY id) FROM {table}"))
+        Finally
+            PgScalar($"DROP TABLE IF EXISTS {table}")
+        End Try
     End Sub
 
     <Fact>
@@ -80,22 +108,24 @@ Public Class DralaZaTests
     End Sub
 
     ''' <summary>
-    ''' AWS calls go to the account of the AWS settings: the local moto server (CI starts it and sets
-    ''' AWS_ENDPOINT_URL; 5000 is moto's own port).
+    ''' AWS calls go to the account of the AWS settings: the local moto server .ci/run starts (AWS_ENDPOINT_URL,
+    ''' AWS_ACCESS_KEY_ID/SECRET, AWS_REGION); the same address and test account when they are not set.
     ''' </summary>
     Private Shared Function UseMoto() As String
-        If String.IsNullOrEmpty(Environment.GetEnvironmentVariable("AWS_ENDPOINT_URL")) Then Environment.SetEnvironmentVariable("AWS_ENDPOINT_URL", "http://127.0.0.1:5000")
-        Environment.SetEnvironmentVariable("AWS_ACCESS_KEY_ID", "testing")
-        Environment.SetEnvironmentVariable("AWS_SECRET_ACCESS_KEY", "testing")
-        Environment.SetEnvironmentVariable("AWS_REGION", "us-east-1")
+        For Each setting In {("AWS_ENDPOINT_URL", "http://127.0.0.1:54330"), ("AWS_ACCESS_KEY_ID", "test"), ("AWS_SECRET_ACCESS_KEY", "test"), ("AWS_REGION", "us-east-1")}
+            If String.IsNullOrEmpty(Environment.GetEnvironmentVariable(setting.Item1)) Then Environment.SetEnvironmentVariable(setting.Item1, setting.Item2)
+        Next
         Return Environment.GetEnvironmentVariable("AWS_ENDPOINT_URL")
+    End Function
+
+    Private Shared Function MotoEC2() As AmazonEC2Client
+        Return New AmazonEC2Client(New Amazon.Runtime.BasicAWSCredentials("test", "test"),
+                                   New AmazonEC2Config With {.ServiceURL = UseMoto(), .AuthenticationRegion = "us-east-1"})
     End Function
 
     <Fact>
     Public Sub AwsViews_ListTheVpcsAndTheirTags()
-        Dim endpoint = UseMoto()
-        Dim seed As New AmazonEC2Client(New Amazon.Runtime.BasicAWSCredentials("testing", "testing"),
-                                        New AmazonEC2Config With {.ServiceURL = endpoint, .AuthenticationRegion = "us-east-1"})
+        Dim seed = MotoEC2()
         Dim vpcId = seed.CreateVpcAsync(New CreateVpcRequest With {.CidrBlock = "10.20.0.0/16"}).GetAwaiter.GetResult.Vpc.VpcId
         seed.CreateTagsAsync(New CreateTagsRequest With {.Resources = New List(Of String) From {vpcId},
                                                          .Tags = New List(Of Amazon.EC2.Model.Tag) From {New Amazon.EC2.Model.Tag("team", "data")}}).GetAwaiter.GetResult()
@@ -110,10 +140,10 @@ Public Class DralaZaTests
     <Fact>
     Public Sub SqsQueue_GivesBackTheEnqueuedMessageUntilItIsDeleted()
         Dim endpoint = UseMoto()
-        Dim sqs As New Amazon.SQS.AmazonSQSClient(New Amazon.Runtime.BasicAWSCredentials("testing", "testing"),
+        Dim sqs As New Amazon.SQS.AmazonSQSClient(New Amazon.Runtime.BasicAWSCredentials("test", "test"),
                                                   New Amazon.SQS.AmazonSQSConfig With {.ServiceURL = endpoint, .AuthenticationRegion = "us-east-1"})
         Dim url = sqs.CreateQueueAsync("jobs-" & Guid.NewGuid.ToString("N")).GetAwaiter.GetResult.QueueUrl
-        Dim queue As New AmazonQueueSQS(New Uri(url), New AmazonKey With {.AccessKey = "testing", .SecretKey = "testing"})
+        Dim queue As New AmazonQueueSQS(New Uri(url), New AmazonKey With {.AccessKey = "test", .SecretKey = "test"})
 
         Assert.Equal(Net.HttpStatusCode.OK, queue.EnqueueText("run job 7"))
         Dim message = queue.GetMessage
@@ -121,6 +151,141 @@ Public Class DralaZaTests
         queue.Delete(message)
 
         Assert.Null(queue.GetMessage)
+    End Sub
+
+    ''' <summary>The PostgreSQL of BACKEND_PG (.ci/run: Host=127.0.0.1;Port=54329;Username=postgres;Database=postgres).</summary>
+    Private Shared Function PgConnectionString() As String
+        Dim cs = Environment.GetEnvironmentVariable("BACKEND_PG")
+        Return If(String.IsNullOrEmpty(cs), "Host=127.0.0.1;Port=54329;Username=postgres;Database=postgres", cs)
+    End Function
+
+    Private Shared Function Postgres() As DataSourcePostgreSql
+        Dim b As New Npgsql.NpgsqlConnectionStringBuilder(PgConnectionString())
+        Return New DataSourcePostgreSql With {.Host = b.Host, .Port = b.Port, .Database = b.Database, .Username = b.Username, .Password = b.Password}
+    End Function
+
+    Private Shared Function PgScalar(sql As String) As Object
+        Using cnn As New Npgsql.NpgsqlConnection(PgConnectionString())
+            cnn.Open()
+            Using cmd As New Npgsql.NpgsqlCommand(sql, cnn)
+                Return cmd.ExecuteScalar()
+            End Using
+        End Using
+    End Function
+
+    ''' <summary>
+    ''' The provider of a data source is found by its mark (DataProvider.Create) among the types of the loaded assemblies:
+    ''' DralaZa.dll is loaded first as the program loads a plug-in (FileInfo.LoadAssembly), then the provider runs a
+    ''' statement, bulk-loads two rows and reads them back.
+    ''' </summary>
+    Private Shared Sub QueryAndBulkLoad(ds As Sydadex.Sql.IDataSource, providerName As String)
+        Call New FileInfo(Path.Combine(AppContext.BaseDirectory, "DralaZa.dll")).LoadAssembly()
+        Dim provider = DataProvider.Create(ds)
+        Assert.Equal(providerName, provider.GetType.FullName)
+
+        Dim table = "dz_" & Guid.NewGuid.ToString("N").Substring(0, 8)
+        Dim rows As New DataTable
+        rows.Columns.Add("id", GetType(Integer))
+        rows.Columns.Add("name", GetType(String))
+        rows.Rows.Add(1, "pen")
+        rows.Rows.Add(2, "ink")
+        Using cnn = provider.OpenConnection(), cmd = provider.NewCommand()
+            cmd.Connection = cnn
+            cmd.CommandText = $"CREATE TABLE {table} (id INTEGER, name VARCHAR(20))"
+            cmd.ExecuteNonQuery()
+        End Using
+        Try
+            Dim loaded = provider.ExecuteBulkCopy(rows.CreateDataReader, table.ToIdentifier, 30, New EngineContext With {.Connection = ds})
+
+            Assert.Equal(2L, loaded)
+            Using cnn = provider.OpenConnection(), cmd = provider.NewCommand()
+                cmd.Connection = cnn
+                cmd.CommandText = $"SELECT string_agg(name, ',' ORDER BY id) FROM {table}"
+                Assert.Equal("pen,ink", CStr(cmd.ExecuteScalar()))
+            End Using
+        Finally
+            Using cnn = provider.OpenConnection(), cmd = provider.NewCommand()
+                cmd.Connection = cnn
+                cmd.CommandText = $"DROP TABLE {table}"
+                cmd.ExecuteNonQuery()
+            End Using
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub DuckDbProvider_RunsAQueryAndABulkLoad()
+        QueryAndBulkLoad(New DatasourceDuckDb With {.File = Path.Combine(TempDirectory().FullName, "p.duckdb")}, "DralaZa.DataProviderDuckDb")
+    End Sub
+
+    <Fact>
+    Public Sub PostgreSqlProvider_RunsAQueryAndABulkLoad()
+        QueryAndBulkLoad(Postgres(), "DralaZa.DataProviderPostgreSql")
+    End Sub
+
+    <Fact>
+    Public Sub AwsViews_ListTheInstancesSecurityGroupsAndBuckets()
+        Dim ec2 = MotoEC2()
+        Dim imageId = ec2.DescribeImagesAsync(New DescribeImagesRequest).GetAwaiter.GetResult.Images.First.ImageId
+        Dim instanceId = ec2.RunInstancesAsync(New RunInstancesRequest With {.ImageId = imageId, .MinCount = 1, .MaxCount = 1, .InstanceType = InstanceType.T2Micro}).
+            GetAwaiter.GetResult.Reservation.Instances.Single.InstanceId
+        Dim groupName = "sg-" & Guid.NewGuid.ToString("N").Substring(0, 8)
+        ec2.CreateSecurityGroupAsync(New CreateSecurityGroupRequest With {.GroupName = groupName, .Description = "views"}).GetAwaiter.GetResult()
+        Dim bucket = "dz-" & Guid.NewGuid.ToString("N").Substring(0, 12)
+        Dim s3 As New Amazon.S3.AmazonS3Client(New Amazon.Runtime.BasicAWSCredentials("test", "test"),
+                                               New Amazon.S3.AmazonS3Config With {.ServiceURL = UseMoto(), .ForcePathStyle = True, .AuthenticationRegion = "us-east-1"})
+        s3.PutBucketAsync(bucket).GetAwaiter.GetResult()
+
+        Dim instances = New EC2InstancesSydadexView().Table(Nothing)
+        Dim groups = New EC2SecurityGroupsSydadexView().Table(Nothing)
+        Dim buckets = New S3BucketsCronoView().Table(Nothing)
+
+        Assert.Contains(instances.Rows.Cast(Of DataRow), Function(r) CStr(r("InstanceId")) = instanceId AndAlso CStr(r("StateName")) = "running")
+        Assert.Contains(groups.Rows.Cast(Of DataRow), Function(r) CStr(r("GroupName")) = groupName AndAlso CStr(r("Description")) = "views")
+        Assert.Contains(buckets.Rows.Cast(Of DataRow), Function(r) CStr(r("BucketName")) = bucket)
+    End Sub
+
+    <Fact>
+    Public Sub RdsBackup_BuildsTheRequestOfEachDatabaseBackup()
+        UseMoto()
+        Dim all As New BackupAmazonRdsAction With {.Bucket = "baks", .BakDate = New Date(2026, 3, 5)}
+        Dim path = CStr(all.GetBackupPath("sales"))
+        Dim one As New BackupAmazonRdsDatabaseAction With {.DatabaseName = "sales", .BakLocation = $"s3://baks/{path}"}
+
+        Dim request = one.RenreVo
+
+        Assert.StartsWith("BAKS/AMAZON RDS 202603/", path)
+        Assert.StartsWith("exec msdb.dbo.rds_backup_database ", request)
+        Assert.Contains("@source_db_name='sales'", request)
+        Assert.Contains($"@s3_arn_to_backup_to='arn:aws:s3:::baks/{path}'", request)
+        Assert.Contains("@overwrite_S3_backup_file=", request)
+    End Sub
+
+    ''' <summary>
+    ''' A release in NuGet mode of a small SDK project in a temporary folder: the pipeline plans version, build, combine,
+    ''' package, copy and the two uploads to the company bucket, and its first step writes the version into the project.
+    ''' </summary>
+    <Fact>
+    Public Sub ReleasePipeline_PlansTheStepsAndWritesTheVersionIntoTheProject()
+        UseMoto()
+        Dim dir = TempDirectory()
+        Dim project As New FileInfo(Path.Combine(dir.FullName, "Tiny", "Tiny.vbproj"))
+        project.Directory.Create()
+        File.WriteAllText(project.FullName,
+            "<Project Sdk=""Microsoft.NET.Sdk""><PropertyGroup><AssemblyName>Tiny</AssemblyName><TargetFramework>net10.0</TargetFramework>" &
+            "<Description>Tiny tool</Description></PropertyGroup></Project>")
+        Dim company As New FileInfo(Path.Combine(dir.FullName, "company.sdl"))
+        File.WriteAllText(company.FullName, ExtensionesDeObject_Sql.SydadexSerialize(New CompanyDeployConfiguration With {
+            .BucketName = "releases", .BuildDirectory = dir.CreateSubdirectory("build")}))
+        Dim release As New ReleaseProjectAction With {.ProjectFile = project, .CompanyConfiguration = company, .ReleaseName = "Tiny",
+            .ReleaseMode = ReleaseMode.Nuget, .IsInitialRelease = True, .Version = New System.Version(1, 2, 3)}
+
+        Dim steps = release.SubActions.ToList
+
+        Assert.Equal({"SquirrelVersionAction", "MsBuildAction", "SquirrelVersionAction", "SquirrelCombineAction", "SquirrelNugetAction",
+                      "CopyAction", "SquirrelUploadS3Action", "SquirrelUploadReleasesAction"}, steps.Select(Function(s) s.GetType.Name))
+        Assert.Matches("releases[./].*updates/Tiny/?$", release.UpdatesUri.ToString)
+        Call New EngineContext().Execute(steps.First)
+        Assert.Contains("<Version>1.2.3</Version>", File.ReadAllText(project.FullName))
     End Sub
 
 End Class

@@ -18,7 +18,7 @@ Public Class ObviDexTests
     <Fact>
     Public Sub UserProperties_SaveAndReadBackTheRecentFiles()
         Dim props As New AnalysisUserProperties
-        props.FileInfo = New FileInfo(Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N") & ".config"))
+        props.FileInfo = New FileInfo(Path.Combine(Path.GetTempPath(), System.Guid.NewGuid.ToString("N") & ".config"))
         Dim report As New FileInfo(Path.Combine(Path.GetTempPath(), "sales.rep"))
         Dim entry As New AnalysisRecentFile With {.Location = report.ToFileLocation}
         props.RecentFiles.Add(entry)

@@ -69,7 +69,7 @@ while @n < 10 set @n = @n + 1
 
     <Fact>
     Public Sub Script_IsTranspiledToEachDialect()
-        Dim sql = [Enum].GetValues(Of SqlDialect).Distinct().ToDictionary(Function(d) d, Function(d) Lf(String.Join(vbLf, Script.Transpile(d))))
+        Dim sql = [Enum].GetValues(Of SqlDialect).Distinct.ToDictionary(Function(d) d, Function(d) Lf(String.Join(vbLf, Script.Transpile(d))))
         ' The declared object gives no SQL: ten statements, in script order.
         Assert.Equal(10, Script.Transpile(SqlDialect.SQLServer).Count)
 

@@ -2,7 +2,7 @@
 ''' ValmeZo's texts (Inherits) and the keys only DralaZa reads (their texts in Literals.resx, DralaZa.Literals). DralaZa's
 ''' files read them as Literals.X (Imports ValmeZo.Language) or Language.Literals.X, which below stays DralaZa's.
 ''' </summary>
-Public Class Literals
+Friend Class Literals
     Inherits ValmeZo.Language.Literals
 
     Private Shared ReadOnly Texts As New Global.System.Resources.ResourceManager("DralaZa.Literals", GetType(Literals).Assembly)
@@ -367,17 +367,14 @@ Public Class Literals
         End Get
     End Property
 
-    Public Shared ReadOnly Property resx As String
-        Get
-            Return Texts.GetString("resx", Culture)
-        End Get
-    End Property
-
 End Class
 
-Namespace Language
-    ''' <summary>With Imports Sydadex.Sql, Language.X would name Sydadex.Sql's class Language: DralaZa's namespace Language takes the name first.</summary>
-    Public Class Literals
+''' <summary>
+''' With Imports Sydadex.Sql, Language.X would name Sydadex.Sql's class Language: DralaZa's own Language takes the name
+''' first. Both are Friend, so the programs that import DralaZa and ValmeZo.Language still see one Literals.
+''' </summary>
+Friend Class Language
+    Friend Class Literals
         Inherits Global.DralaZa.Literals
     End Class
-End Namespace
+End Class

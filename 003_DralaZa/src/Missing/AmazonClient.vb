@@ -58,7 +58,7 @@ Public Class AmazonClient
         ElseIf credentials.Mode = AmazonCredentialsMode.AwsProfile Then
             Dim profileCredentials As AWSCredentials = Nothing
             If Not New CredentialProfileStoreChain().TryGetAWSCredentials(credentials.ProfileName, profileCredentials) Then
-                Throw New SydadexException($"AWS profile ""{credentials.ProfileName}"" not found.")
+                Throw New Sydadex.Sql.SydadexException($"AWS profile ""{credentials.ProfileName}"" not found.")
             End If
             Me.Credentials = profileCredentials
         Else

@@ -216,7 +216,7 @@ Public Class AmazonS3DirectoryLocation
         Me.New(New Uri(path))
     End Sub
 
-    Public ReadOnly Property DirectoryName As String Implements ILocation.Name
+    Public ReadOnly Property DirectoryName As String Implements IDirectoryLocation.DirectoryName
         Get
             Return If(IsRoot, Bucket.BucketName, Key.TrimEnd("/"c).Split("/"c).Last)
         End Get

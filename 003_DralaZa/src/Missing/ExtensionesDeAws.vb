@@ -33,6 +33,13 @@ Public Module ExtensionesDeAws
         Return sb.ToString
     End Function
 
+    ''' <summary>An S3 key under this folder key: "a/b" and "c.txt" give "a/b/c.txt" (SyncS3Action).</summary>
+    <System.Runtime.CompilerServices.Extension>
+    Public Function Combine(folderKey As String, key As String) As String
+        If String.IsNullOrEmpty(folderKey) Then Return key
+        Return folderKey.TrimEnd("/"c) & "/" & key.TrimStart("/"c)
+    End Function
+
 End Module
 
 Public Module ExtensionesDeLibGit2Sharp

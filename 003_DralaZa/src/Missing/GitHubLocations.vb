@@ -66,7 +66,7 @@ Public Class GitHubDirectoryLocation
         End Get
     End Property
 
-    Public ReadOnly Property DirectoryName As String Implements ILocation.Name
+    Public ReadOnly Property DirectoryName As String Implements IDirectoryLocation.DirectoryName
         Get
             Return If(Path = "", RepositoryName, Path.Split("/"c).Last)
         End Get

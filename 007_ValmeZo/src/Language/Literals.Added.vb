@@ -562,5 +562,59 @@ Partial Public Class Literals
         End Get
     End Property
 
+    Public Shared ReadOnly Property StockChartsNeedOneDimensionAndThreeOrFourIndicators() As String
+        Get
+            Return ResourceManager.GetString("StockChartsNeedOneDimensionAndThreeOrFourIndicators", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property TheAttributeToLinkParameterWithTheMapHasNotBeenSpecifiedInTheCatalog() As String
+        Get
+            Return ResourceManager.GetString("TheAttributeToLinkParameterWithTheMapHasNotBeenSpecifiedInTheCatalog", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property TheCalendarNeedsADateDimension() As String
+        Get
+            Return ResourceManager.GetString("TheCalendarNeedsADateDimension", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property TheCalendarRequiresAnyDataToShowInAdditionToTheDate() As String
+        Get
+            Return ResourceManager.GetString("TheCalendarRequiresAnyDataToShowInAdditionToTheDate", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property That() As String
+        Get
+            Return ResourceManager.GetString("That", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property ThatNot() As String
+        Get
+            Return ResourceManager.GetString("ThatNot", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property StartsWith() As String
+        Get
+            Return ResourceManager.GetString("StartsWith", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property BadRouteDefinitionColonParameter() As String
+        Get
+            Return ResourceManager.GetString("BadRouteDefinitionColonParameter", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property BadSegmentDefinitionColonParameter() As String
+        Get
+            Return ResourceManager.GetString("BadSegmentDefinitionColonParameter", resourceCulture)
+        End Get
+    End Property
+
 End Class
 End Namespace

@@ -95,6 +95,75 @@ Partial Public Module ExtensionesDeString
         Return New MemoryStream(System.Text.Encoding.UTF8.GetBytes(If(text, String.Empty)))
     End Function
 
+    ''' <summary>A number taken from the MD5 hash of the text (its first four bytes): the same text, the same number.</summary>
+    <Extension> Public Function Md5Integer(text As String) As Integer
+        Return BitConverter.ToInt32(System.Security.Cryptography.MD5.HashData(System.Text.Encoding.UTF8.GetBytes(If(text, String.Empty))), 0)
+    End Function
+
+    ''' <summary>The first character as text; empty for an empty text.</summary>
+    <Extension> Public Function FirstCharacter(text As String) As String
+        Return If(String.IsNullOrEmpty(text), String.Empty, text.Substring(0, 1))
+    End Function
+
+    ''' <summary>The last character as text; empty for an empty text.</summary>
+    <Extension> Public Function LastCharacter(text As String) As String
+        Return If(String.IsNullOrEmpty(text), String.Empty, text.Substring(text.Length - 1))
+    End Function
+
+    ''' <summary>The first character that is not white space, as text; empty when there is none.</summary>
+    <Extension> Public Function FirstVisibleChar(text As String) As String
+        Return If(text?.TrimStart, String.Empty).FirstCharacter
+    End Function
+
+    ''' <summary>The UTF-8 bytes of the text, byte order mark first.</summary>
+    <Extension> Public Function GetBytesUTF8WithBom(text As String) As Byte()
+        Dim utf8 As New System.Text.UTF8Encoding(True)
+        Return utf8.GetPreamble.Concat(utf8.GetBytes(If(text, String.Empty))).ToArray
+    End Function
+
+    ''' <summary>The bytes of the text in that encoding (UTF-8 without byte order mark when Nothing).</summary>
+    <Extension> Public Function GetBytes(text As String, encoding As System.Text.Encoding) As Byte()
+        Return If(encoding, New System.Text.UTF8Encoding(False)).GetBytes(If(text, String.Empty))
+    End Function
+
+    ''' <summary>A one-character text that is one of the characters of the set ("(" in "(,+").</summary>
+    <Extension> Public Function IsContainedIn(text As String, characters As String) As Boolean
+        Return Not String.IsNullOrEmpty(text) AndAlso characters IsNot Nothing AndAlso characters.Contains(text)
+    End Function
+
+    <Extension> Public Function IsInInsensitive(text As String, items As IEnumerable(Of String)) As Boolean
+        Return items IsNot Nothing AndAlso items.Any(Function(i) String.Equals(i, text, StringComparison.OrdinalIgnoreCase))
+    End Function
+
+    <Extension> Public Function ContainsInsensitive(text As String, value As String) As Boolean
+        Return text IsNot Nothing AndAlso value IsNot Nothing AndAlso text.IndexOf(value, StringComparison.OrdinalIgnoreCase) >= 0
+    End Function
+
+    <Extension> Public Function AreAllDigits(text As String) As Boolean
+        Return Not String.IsNullOrEmpty(text) AndAlso text.All(Function(c) Char.IsDigit(c))
+    End Function
+
+    ''' <summary>The text between double quotes, for messages.</summary>
+    <Extension> Public Function Quoted(text As String) As String
+        Return ChrW(34) & text & ChrW(34)
+    End Function
+
+    ''' <summary>The text without that ending, when it has it ("App32".TrimFinal("32") gives "App").</summary>
+    <Extension> Public Function TrimFinal(text As String, ending As String) As String
+        If text Is Nothing OrElse String.IsNullOrEmpty(ending) OrElse Not text.EndsWith(ending) Then Return text
+        Return text.Substring(0, text.Length - ending.Length)
+    End Function
+
+    ''' <summary>The text as the plain content of an HTTP request.</summary>
+    <Extension> Public Function ToStringContent(text As String) As Net.Http.StringContent
+        Return New Net.Http.StringContent(If(text, String.Empty))
+    End Function
+
+    ''' <summary>A text that can be a (schema-qualified, maybe bracketed) procedure name: no spaces or other signs.</summary>
+    <Extension> Public Function MayBeProcedureName(text As String) As Boolean
+        Return Not String.IsNullOrWhiteSpace(text) AndAlso Regex.IsMatch(text, "^[\w\.\[\]""]+$")
+    End Function
+
     ''' <summary>"Canción" gives "Cancion": the letters without their diacritics.</summary>
     <Extension> Public Function RemoveAccents(text As String) As String
         If text Is Nothing Then Return Nothing
@@ -137,12 +206,6 @@ Partial Public Module ExtensionesDeString
         Return System.Text.Encoding.UTF8.GetString(Convert.FromBase64String(base64))
     End Function
 
-    ''' <summary>A word starting with "#"; with a list given, only those of the list (without the "#").</summary>
-    <Extension> Public Function IsHashtag(word As String, Optional hashtags As IEnumerable(Of String) = Nothing) As Boolean
-        If word Is Nothing OrElse Not word.StartsWith("#") OrElse word.Length < 2 Then Return False
-        Return hashtags Is Nothing OrElse hashtags.Any(Function(h) String.Equals(h.TrimStart("#"c), word.Substring(1), StringComparison.OrdinalIgnoreCase))
-    End Function
-
     ''' <summary>The number as culture-neutral text ("1234.5").</summary>
     <Extension> Public Function ToNeutralFormat(number As Double) As String
         Return number.ToString(Globalization.CultureInfo.InvariantCulture)
@@ -157,6 +220,11 @@ End Module
 Partial Public Module ExtensionesDeDate
 
     ''' <summary>The date without its time of day.</summary>
+    ''' <summary>The date rounded to the nearest second.</summary>
+    <Extension> Public Function RoundToSeconds(d As Date) As Date
+        Return New Date((d.Ticks + TimeSpan.TicksPerSecond \ 2) \ TimeSpan.TicksPerSecond * TimeSpan.TicksPerSecond, d.Kind)
+    End Function
+
     <Extension> Public Function TruncateTime(d As Date) As Date
         Return d.Date
     End Function
@@ -216,6 +284,16 @@ End Module
 
 Partial Public Module ExtensionesDeEnumerable
 
+    ''' <summary>The items' texts one after another ("Order", "Id" give "OrderId").</summary>
+    <Extension> Public Function Join(Of T)(items As IEnumerable(Of T)) As String
+        Return String.Concat(items)
+    End Function
+
+    ''' <summary>The conditions one per line, joined by AND.</summary>
+    <Extension> Public Function JoinANDLines(items As IEnumerable(Of String)) As String
+        Return String.Join(vbCrLf & "AND ", items)
+    End Function
+
     <Extension> Public Function IsNotNullOrEmpty(Of T)(items As IEnumerable(Of T)) As Boolean
         Return items IsNot Nothing AndAlso items.Any
     End Function
@@ -238,6 +316,12 @@ Partial Public Module ExtensionesDeEnumerable
 End Module
 
 Public Module ExtensionesDeStringBuilder
+
+    ''' <summary>The text and a line of equal signs as long as it under it.</summary>
+    <Extension> Public Sub AppendTitleLine(sb As Text.StringBuilder, text As String)
+        sb.AppendLine(text)
+        sb.AppendLine(New String("="c, If(text?.Length, 0)))
+    End Sub
 
     ''' <summary>The text, a line of hyphens as long as it under it, then a line break.</summary>
     <Extension> Public Sub AppendLineUnderlined(sb As Text.StringBuilder, text As String)
@@ -271,6 +355,26 @@ Partial Public Module ExtensionesDeDataTable
         Return row.RowState = DataRowState.Deleted
     End Function
 
+    ''' <summary>The value kept under that name in the table's ExtendedProperties; the default when there is none.
+    ''' (The TableExtendeProperties forms of ExtensionesDeDataTable store and read through these.)</summary>
+    <Extension> Public Function GetExtendedProperty(Of T)(dt As DataTable, name As String, Optional defaultValue As T = Nothing) As T
+        If dt Is Nothing OrElse Not dt.ExtendedProperties.ContainsKey(name) OrElse dt.ExtendedProperties(name) Is Nothing Then Return defaultValue
+        Return CType(dt.ExtendedProperties(name), T)
+    End Function
+
+    <Extension> Public Sub SetExtendedProperty(Of T)(dt As DataTable, name As String, value As T)
+        dt.ExtendedProperties(name) = value
+    End Sub
+
+    <Extension> Public Function GetExtendedProperty(Of T)(dc As DataColumn, name As String, Optional defaultValue As T = Nothing) As T
+        If dc Is Nothing OrElse Not dc.ExtendedProperties.ContainsKey(name) OrElse dc.ExtendedProperties(name) Is Nothing Then Return defaultValue
+        Return CType(dc.ExtendedProperties(name), T)
+    End Function
+
+    <Extension> Public Sub SetExtendedProperty(Of T)(dc As DataColumn, name As String, value As T)
+        dc.ExtendedProperties(name) = value
+    End Sub
+
     ''' <summary>The header line a table read from a CSV file keeps (ExtendedProperties "CsvHeader"); Nothing when none.</summary>
     <Extension> Public Function GetCsvHeader(dt As DataTable) As String
         Return TryCast(dt.ExtendedProperties("CsvHeader"), String)
@@ -282,6 +386,14 @@ Public Module ExtensionesDeReflection
 
     <Extension> Public Function NotNullableType(type As Type) As Type
         Return If(Nullable.GetUnderlyingType(type), type)
+    End Function
+
+    ''' <summary>The property's name, then its older SDL names (ObsoleteName): ActionPropertiesCronoView lists the second.</summary>
+    <Extension> Public Iterator Function AlternativeNames(prop As PropertyInfo) As IEnumerable(Of String)
+        Yield prop.Name
+        For Each att As ObsoleteNameAttribute In prop.GetCustomAttributes(Of ObsoleteNameAttribute)()
+            Yield att.Name
+        Next
     End Function
 
     <Extension> Public Function IsStatic(prop As PropertyInfo) As Boolean
@@ -319,6 +431,11 @@ End Module
 
 Partial Public Module ExtensionesDeUri
 
+    ''' <summary>The nuget/Squirrel view of an updates folder (UpdatesBucket reads its RELEASES file).</summary>
+    <Extension> Public Function ToNugetUrl(uri As Uri) As NugetUrl
+        Return New NugetUrl(uri)
+    End Function
+
     <Extension> Public Function IsRelativeUri(uri As Uri) As Boolean
         Return Not uri.IsAbsoluteUri
     End Function
@@ -340,6 +457,65 @@ Partial Public Module ExtensionesDeDataRow
     ''' <summary>The value of the row in that column, as Sql's GetItem by the column's name.</summary>
     <Extension> Public Function GetItem(Of T)(row As DataRow, column As DataColumn) As T
         Return Global.Sydadex.Sql.ExtensionesDeDataRow.GetItem(Of T)(row, column.ColumnName)
+    End Function
+
+End Module
+
+Partial Public Module ExtensionesDeFileLocation
+
+    ''' <summary>The dataset the file holds (a local file as FileInfo.ReadDataset reads it, zipped or not).</summary>
+    <Extension> Public Function ReadDataset(location As FileLocation, engine As EngineContext) As DataSet
+        If TypeOf location Is FileInfoLocation Then Return CType(location, FileInfoLocation).File.ReadDataset
+        Using stream = location.ReadStream()
+            Return stream.ReadDataset
+        End Using
+    End Function
+
+End Module
+
+Partial Public Module ExtensionesDeFileInfo
+
+    ''' <summary>Writes the dataset as XML with its schema (ReadDataset reads it back); a .zip file holds that XML as its one entry.</summary>
+    <Extension> Public Sub SaveDataset(file As FileInfo, ds As DataSet)
+        If file.FileExtension = FileExtensions.zip Then
+            Dim xml = TempDirectory.GetTempFile(FileExtensions.xml)
+            ds.WriteXml(xml.FullName, XmlWriteMode.WriteSchema)
+            file.DeleteIfExists()
+            file.CreateZipArchive({xml})
+            xml.Delete()
+        Else
+            ds.WriteXml(file.FullName, XmlWriteMode.WriteSchema)
+        End If
+    End Sub
+
+    ''' <summary>The dataset of an XML file, its schema read from the schema file when one is given.</summary>
+    <Extension> Public Function InferDataset(file As FileInfo, schema As FileInfo) As DataSet
+        Using stream = file.OpenRead
+            Return stream.InferDataset(schema)
+        End Using
+    End Function
+
+End Module
+
+Partial Public Module ExtensionesDeObject
+
+    ''' <summary>The SDL text of the object; Nothing when it can not be written.</summary>
+    <Extension> Public Function TrySydadexSerialize(value As Object) As String
+        Try
+            Return Global.Sydadex.Sql.ExtensionesDeObject_Sql.SydadexSerialize(value)
+        Catch ex As Exception
+            Return Nothing
+        End Try
+    End Function
+
+End Module
+
+
+Partial Public Module ExtensionesDeDataSource
+
+    ''' <summary>The rows of the table (SELECT count(*) through SelectCountAction); BULK ODBC skips an empty source table with it.</summary>
+    Public Function TableOrQueryRowsCount(ds As Sydadex.Sql.IDataSource, tableOrQuery As String, engine As EngineContext) As Long
+        Return SelectCountAction.Execute(ds, tableOrQuery, engine)
     End Function
 
 End Module

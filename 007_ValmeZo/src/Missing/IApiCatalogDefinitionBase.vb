@@ -4,4 +4,5 @@ Imports Sydadex.Sql
 ''' Members read off the classes that implement it.
 ''' </summary>
 Public Interface IApiCatalogDefinitionBase
+    Property Name As String
 End Interface

@@ -5,7 +5,7 @@ Imports Sydadex.Sql
 ''' settings those classes implement as ICommonCatalog members.
 ''' </summary>
 Public Interface ICommonCatalog
-    Inherits ICatalog
+    Inherits ICatalog, IDocumentableTreeItemContainer
 
     Property DefaultFilterTypeForColumns As FilterType
     Property TableFilter As String

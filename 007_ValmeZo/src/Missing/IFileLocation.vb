@@ -8,4 +8,5 @@ Public Interface IFileLocation
     Sub WriteBytes(bytes() As Byte)
     Sub UpdateReadOnlyState()
     Function ReadAllBytes() As Byte()
+    Function ReadAllText() As String
 End Interface

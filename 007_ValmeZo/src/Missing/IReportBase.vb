@@ -1,3 +1,5 @@
+Imports Sydadex.Sql
+
 ''' <summary>
 ''' A report or a folder of reports inside a dashboard (ReportBase).
 ''' </summary>
@@ -5,12 +7,12 @@ Public Interface IReportBase
     Inherits IDocumentableTreeItem
     Property Guid As String
     Property Name As String
+    Property Dashboard As Dashboard
 End Interface
 
 ''' <summary>
 ''' A folder of reports (ReportContainer).
 ''' </summary>
 Public Interface IReportContainer
-    Inherits IReportBase
-    Property Items As IEnumerable(Of IReportBase)
+    Inherits IReportBase, IDocumentableTreeItemContainer, IContainer(Of IReportBase)
 End Interface

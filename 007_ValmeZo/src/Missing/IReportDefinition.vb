@@ -4,5 +4,7 @@ Imports Sydadex.Sql
 ''' Members read off the classes that implement it.
 ''' </summary>
 Public Interface IReportDefinition
+    Inherits IFileDefinition, IWithItems(Of IReportDefinition)
+    ReadOnly Property Localizator As String
     ReadOnly Property IsReadOnly As Boolean
 End Interface

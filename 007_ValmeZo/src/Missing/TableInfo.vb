@@ -109,6 +109,19 @@ Public Class TableInfo
         Return _Indexes
     End Function
 
+    Public ReadOnly Property Columns As List(Of ColumnInfo)
+        Get
+            Return GetColumns()
+        End Get
+    End Property
+
+    ''' <summary>The names of the primary key's columns, in column order.</summary>
+    Public ReadOnly Property PrimaryKeys As IEnumerable(Of String)
+        Get
+            Return GetColumns().Where(Function(c) c.IsPrimaryKey).Select(Function(c) c.Name).ToList
+        End Get
+    End Property
+
     Public ReadOnly Property Indexes As List(Of IndexInfo)
         Get
             Return GetIndexes()
@@ -142,8 +155,8 @@ Public Class TableInfo
     ''' <summary>
     ''' Foreign keys of other tables that point at this one.
     ''' </summary>
-    Public Function GetReferencedForeignKeys() As IEnumerable(Of ForeignKeyInfo)
-        Return DataSource.GetReferencedForeignKeysMetadata(Identifier)
+    Public Function GetReferencedForeignKeys() As IEnumerable(Of ForeignKey)
+        Return DataSource.GetReferencedForeignKeysMetadata(Identifier).Select(Function(fk) New ForeignKey(fk))
     End Function
 
     Public Function GetConstraints(Optional logger As Logger = Nothing) As List(Of ConstraintInfo)

@@ -52,6 +52,8 @@ Namespace View
             Texto = user.Name
             Icono = Recursos.BitmapImage("/Resources/img/16x16/user1.png")
             MostrarComoPadre = False
+            ' A site user (IUser) is edited on double click.
+            If TypeOf user Is IUser Then ComandoDobleClick = New Comando(Sub() If PanelUser.Show(DirectCast(user, IUser)) Then Texto = user.Name)
         End Sub
 
         Public ReadOnly Property User As IUserBase

@@ -100,7 +100,7 @@ Public Class Diagram
     End Property
 End Class
 
-Friend Module ExtensionesDeCatalogoSql
+Public Module ExtensionesDeCatalogoSql
 
     ''' <summary>
     ''' Links tables and joins to the catalog and gives each table its diagram.
@@ -122,7 +122,7 @@ Friend Module ExtensionesDeCatalogoSql
     ''' <summary>
     ''' The joins that leave the table, by priority.
     ''' </summary>
-    <Extension> Friend Function JoinsFrom(cat As ICatalog, table As ITable) As IEnumerable(Of IJoin)
+    <Extension> Public Function JoinsFrom(cat As ICatalog, table As ITable) As IEnumerable(Of IJoin)
         If cat?.Joins Is Nothing Then Return {}
         Return cat.Joins.Where(Function(j) j.Table1 Is table).OrderBy(Function(j) j.Priority).ToList
     End Function
@@ -195,7 +195,7 @@ Friend Module ExtensionesDeCatalogoSql
     ''' <summary>
     ''' alias.column of a table column.
     ''' </summary>
-    <Extension> Friend Function FullName(column As ITableColumn) As String
+    <Extension> Public Function FullName(column As ITableColumn) As String
         If column.Table Is Nothing Then Return column.Name.EncorchetaSiToca
         Return $"{column.Table.TableAlias.EncorchetaSiToca}.{column.Name.EncorchetaSiToca}"
     End Function

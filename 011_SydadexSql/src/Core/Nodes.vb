@@ -197,7 +197,7 @@ End Class
 ''' <summary>
 ''' A named constraint or index of a CREATE TABLE, or one written from its finished text.
 ''' </summary>
-Friend Class TableConstraint
+Public Class TableConstraint
     Inherits ScriptNode
     Implements ICreateColumn
     Friend ReadOnly ConstraintType As ConstraintType
@@ -206,7 +206,7 @@ Friend Class TableConstraint
     Private ReadOnly Text As String
     Private ReadOnly TextName As String
 
-    Sub New(type As ConstraintType, name As ConstraintName, constraint As Constraint)
+    Friend Sub New(type As ConstraintType, name As ConstraintName, constraint As Constraint)
         Me.ConstraintType = type
         Me.Name = name
         Me.Constraint = constraint
@@ -857,7 +857,7 @@ End Class
 ''' <summary>
 ''' Options of a parse that reach the nodes as they are built.
 ''' </summary>
-Friend Class InitializationOptions
+Public Class InitializationOptions
 End Class
 
 ''' <summary>

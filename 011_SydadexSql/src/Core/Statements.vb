@@ -127,11 +127,11 @@ End Class
 ''' <summary>
 ''' ! object: declares a generic object.
 ''' </summary>
-Friend Class DeclareObjectStm
+Public Class DeclareObjectStm
     Inherits SqlStm
     Friend ReadOnly GenericObject As GenericObjectValue
 
-    Sub New(obj As GenericObjectValue)
+    Friend Sub New(obj As GenericObjectValue)
         MyBase.New(InstructionType.DeclareObject)
         Me.GenericObject = obj
     End Sub

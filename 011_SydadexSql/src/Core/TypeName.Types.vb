@@ -52,7 +52,7 @@ Partial Public Class TypeName
     Public Shared Function Create(dialect As SqlDialect, typeName As String) As TypeName
         Dim nombre = typeName.Trim.ToLowerInvariant
         Dim tipo = Tipos.FirstOrDefault(Function(t) t.Name = nombre OrElse t.Aliases.Contains(nombre))
-        Return New TypeName(If(tipo?.Name, nombre))
+        Return Created(tipo, nombre)
     End Function
 
     ''' <summary>

@@ -24,6 +24,15 @@ Public Class DescriptionAttribute
         Me.ResourceName = resourceName
     End Sub
 
+    ''' <summary>A member stored under a code (a culture code such as "es"), described by a resource.</summary>
+    Public Sub New(code As String, resourceType As Type, resourceName As String)
+        Me.New(resourceType, resourceName)
+        Me.Code = code
+    End Sub
+
+    ''' <summary>The code the member is stored under (ExtensionesDeEnum.CodeAttribute), or Nothing.</summary>
+    Public ReadOnly Property Code As String
+
     Public Overrides ReadOnly Property Description As String
         Get
             If ResourceType Is Nothing Then Return MyBase.Description
@@ -47,4 +56,13 @@ Public Class CategoryAttribute
         MyBase.New(category)
     End Sub
 
+End Class
+
+''' <summary>
+''' Marks the property that holds an object's body: the items written inside it (the actions of an IF
+''' or FOR EACH action), as opposed to its named properties.
+''' </summary>
+<AttributeUsage(AttributeTargets.Property)>
+Public Class ContentAttribute
+    Inherits Attribute
 End Class

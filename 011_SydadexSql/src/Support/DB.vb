@@ -16,7 +16,7 @@ End Class
 ''' The table shape of the entity types (classes or interfaces marked with TableNameAttribute):
 ''' their type, their primary key and the filter that finds one row by its key.
 ''' </summary>
-Public Module DB
+Partial Public Module DB
 
     ''' <summary>The type that declares the entity's table: the nearest of the type, its bases and interfaces with TableNameAttribute.</summary>
     Public Function EntityTypeOf(type As Type) As Type

@@ -239,14 +239,16 @@ Partial Public Module ExtensionesDeString
         Return renreVo.Transpile(context).Single
     End Function
 
-    ''' <summary>The text as an expression; Nothing when it is none.</summary>
-    <Extension> Public Function ToExpression(text As String, Optional baseDirectory As GenericPathString = Nothing) As IExpression
-        Return ExpressionSerializer.ToExpression(text)
+    ''' <summary>The text as an expression, read against the catalog given (its business items); Nothing when it is none.</summary>
+    <Extension> Public Function ToExpression(text As String, Optional catalog As ICatalog = Nothing) As IExpression
+        Dim expr = ExpressionSerializer.ToExpression(text)
+        If expr IsNot Nothing AndAlso catalog IsNot Nothing Then expr.Catalog = catalog
+        Return expr
     End Function
 
-    <Extension> Public Function TryToExpression(text As String) As IExpression
+    <Extension> Public Function TryToExpression(text As String, Optional catalog As ICatalog = Nothing) As IExpression
         Try
-            Return ExpressionSerializer.ToExpression(text)
+            Return text.ToExpression(catalog)
         Catch ex As Exception
             Return Nothing
         End Try

@@ -145,12 +145,14 @@ Public Module ExtensionesDeEnum
     End Function
 
     ''' <summary>
-    ''' The code an enum member is stored under instead of its name. No enum of the program
-    ''' declares one (there is no code attribute), so members are always written by name.
+    ''' The code an enum member is stored under instead of its name: the Code of its
+    ''' Description(code, type, key) (the culture codes of ValmeZo's Languages); Nothing when it has none.
     ''' </summary>
     <Extension>
     Public Function CodeAttribute(value As [Enum]) As String
-        Return Nothing
+        If value Is Nothing Then Return Nothing
+        Dim field = value.GetType.GetField(value.ToString)
+        Return field?.GetCustomAttributes(GetType(DescriptionAttribute), False).Cast(Of DescriptionAttribute).FirstOrDefault?.Code
     End Function
 
 End Module

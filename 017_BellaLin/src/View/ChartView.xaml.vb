@@ -30,7 +30,7 @@ Partial Public Class ChartView
 
     Public Shared ReadOnly DiagramProperty As DependencyProperty = _
         DependencyProperty.Register("Diagram", _
-                                    GetType(Diagram), _
+                                    GetType(DevExpress.Xpf.Charts.Diagram), _
                                     GetType(ChartView))
 
     Public Shared ReadOnly PanelTypeProperty As DependencyProperty = _
@@ -125,11 +125,11 @@ Partial Public Class ChartView
             SetValue(DataTableProperty, value)
         End Set
     End Property
-    Public Property Diagram() As Diagram
+    Public Property Diagram() As DevExpress.Xpf.Charts.Diagram
         Get
             Return GetValue(DiagramProperty)
         End Get
-        Set(ByVal value As Diagram)
+        Set(ByVal value As DevExpress.Xpf.Charts.Diagram)
             SetValue(DiagramProperty, value)
         End Set
     End Property
@@ -317,7 +317,7 @@ Partial Public Class ChartView
 
     Public Sub ClearSelection() Implements DorsaVel.Reports.IControlConSeleccion.ClearSelection
         If grafico.SelectedItems IsNot Nothing Then
-            chartView.grafico.SelectedItems.Clear()
+            grafico.SelectedItems.Clear()
         End If
     End Sub
 
@@ -412,7 +412,7 @@ Partial Public Class ChartView
                     ConstruirGraficoDeDosDimensiones()
                 ElseIf PanelType.EsDeDispersion Then
                     ConstruirGraficoDispersion()
-                ElseIf PanelType.SuperType = PanelSuperType.StockCharts Then
+                ElseIf PanelType.SuperType = PanelSuperType.Stock Then
                     ConstruirGraficoStock()
                 Else
                     ConstruirGraficoDeNIndicadores()
@@ -470,9 +470,9 @@ Partial Public Class ChartView
 
         Dim bubbleSerie = DirectCast(ChartFactory.CreateSeriesInstanceByPanelType(Me.PanelType), BubbleSeries2D)
 
-        Dim aliasX = colXActual.AliasInterno
-        Dim aliasY = colYActual.AliasInterno
-        Dim aliasDimension = colPrimeraDimension.AliasInterno
+        Dim aliasX = colXActual.FieldName
+        Dim aliasY = colYActual.FieldName
+        Dim aliasDimension = colPrimeraDimension.FieldName
 
         Dim aliasSize As String = Nothing
         Dim columnaSize As QueryColumn
@@ -487,8 +487,8 @@ Partial Public Class ChartView
 
         If IndicadoresActuales.Count = 3 Then
             columnaSize = IndicadoresActuales.ElementAt(2)
-            aliasSize = columnaSize.AliasInterno
-            Dim Moda = DataTable.Avg(colXActual.AliasInterno)
+            aliasSize = columnaSize.FieldName
+            Dim Moda = DataTable.Avg(colXActual.FieldName)
             Dim ModaEntero = CInt(Moda).ToString.Count
             ' MaxSize is Moda divided by the digit count of its integer part, and MinSize is a
             ' quarter of that. A minus sign counts as a digit. Example: Moda 250 has 3 digits, so
@@ -497,20 +497,20 @@ Partial Public Class ChartView
             MinSize = Moda / (4 * ModaEntero)
             hintPattern = $"{colXActual.Alias} : {{A:{colXActual.StringFormat}}} {vbCrLf}{colYActual.Alias} : {{V:{colYActual.StringFormat}}} {vbCrLf}{columnaSize.Alias} : {{W:{columnaSize.StringFormat}}}"
         Else
-            aliasSize = colYActual.AliasInterno
-            If PanelType = PanelType.ChartBurbujasPorDimension Then
+            aliasSize = colYActual.FieldName
+            If PanelType = PanelType.Bubble Then
                 XYDiagram2D.EstablecerFormatoEjeX(colPrimeraDimension)
                 XYDiagram2D.EstablecerTituloEjeX(Nothing)
                 XYDiagram2D.EstablecerFormatoYTituloEjeY(colXActual)
                 bubbleSerie.LegendTextPattern = "{A}"
                 bubbleSerie.Label.TextPattern = "{A}"
-                aliasX = colPrimeraDimension.AliasInterno
-                aliasY = colXActual.AliasInterno
+                aliasX = colPrimeraDimension.FieldName
+                aliasY = colXActual.FieldName
                 MaxSize = 0.9
                 MinSize = 0.6 / 2
                 hintPattern = $"{{A}} {vbCrLf}{colXActual.Alias} : {{V:{colXActual.StringFormat}}} {vbCrLf}{colYActual.Alias} : {{W:{colYActual.StringFormat}}}"
             Else
-                Dim maximo = DataTable.MaxValue(colXActual.AliasInterno)
+                Dim maximo = DataTable.MaxValue(colXActual.FieldName)
                 Dim maximoEntero = CInt(maximo).ToString.Count
                 ' Example: maximum 1200 has 4 digits, so MaxSize = MinSize = 1200 / 28 ≈ 42.86.
                 MaxSize = maximo / (maximoEntero * 7)
@@ -572,10 +572,10 @@ Partial Public Class ChartView
 
         Dim financialSerie = DirectCast(ChartFactory.CreateSeriesInstanceByPanelType(Me.PanelType), FinancialSeries2D)
 
-        Dim aliasX = firstDimension.AliasInterno
-        Dim aliasLow = colXActual.AliasInterno
-        Dim aliasHigh = colYActual.AliasInterno
-        Dim aliasOpen = colWActual.AliasInterno
+        Dim aliasX = firstDimension.FieldName
+        Dim aliasLow = colXActual.FieldName
+        Dim aliasHigh = colYActual.FieldName
+        Dim aliasOpen = colWActual.FieldName
 
         Dim aliasClose As String = Nothing
 
@@ -583,7 +583,7 @@ Partial Public Class ChartView
             aliasClose = aliasOpen
 
         ElseIf IndicadoresActuales.Count = 4 Then
-            aliasClose = IndicadoresActuales.ElementAt(3).AliasInterno
+            aliasClose = IndicadoresActuales.ElementAt(3).FieldName
         End If
 
 
@@ -622,18 +622,18 @@ Partial Public Class ChartView
         Dim dimensionAliasY As String
 
         If ArgumentosIntercambiados Then
-            dimensionAliasX = colSegundaDimension.AliasInterno
-            dimensionAliasY = colPrimeraDimension.AliasInterno
+            dimensionAliasX = colSegundaDimension.FieldName
+            dimensionAliasY = colPrimeraDimension.FieldName
         Else
-            dimensionAliasX = colPrimeraDimension.AliasInterno
-            dimensionAliasY = colSegundaDimension.AliasInterno
+            dimensionAliasX = colPrimeraDimension.FieldName
+            dimensionAliasY = colSegundaDimension.FieldName
         End If
 
         Dim seriesDict = New Dictionary(Of String, Series)
 
         Dim pattern As String = $"{{S}} - {{A}} : {{V:{colIndicador.StringFormat}}} ({{VP:##.##%}})"
 
-        Dim aliasY = colIndicador.AliasInterno
+        Dim aliasY = colIndicador.FieldName
 
         Dim stringFormat = IndicadoresActuales.First.StringFormat
         Dim indicadorPattern As String = $"{{V:{stringFormat}}}"
@@ -700,7 +700,7 @@ Partial Public Class ChartView
         Dim indicadoresPreString = "{0}"
         Dim crosshairPattern As String = "{{S}} : {{V:{0}}}"
 
-        If DimensionesActuales.Count = 0 AndAlso PanelType = PanelType.ChartFunnel Then
+        If DimensionesActuales.Count = 0 AndAlso PanelType = PanelType.Funnel Then
             ' Selection is switched off for this branch. ActualizarGrafico sets it back to
             ' Multiple before the next build.
             grafico.SelectionMode = ElementSelectionMode.None
@@ -803,7 +803,7 @@ Partial Public Class ChartView
                     Dim col = kv.Key
                     Dim s = kv.Value
 
-                    Dim firstValue = row(firstDimension.AliasInterno)
+                    Dim firstValue = row(firstDimension.FieldName)
 
                     ' A repeated argument is passed to CombineValue on the existing point instead
                     ' of becoming a second point. This keeps at most one point per argument in
@@ -811,9 +811,9 @@ Partial Public Class ChartView
                     Dim point = s.Points.SingleOrDefault(Function(p) ChartFactory.IsUsingArgument(p, firstValue))
 
                     If point Is Nothing Then
-                        s.Points.Add(NewSeriesPoint(firstValue, row(col.AliasInterno), row))
+                        s.Points.Add(NewSeriesPoint(firstValue, row(col.FieldName), row))
                     Else
-                        ChartFactory.CombineValue(point, EnsureNumber(row(col.AliasInterno)))
+                        ChartFactory.CombineValue(point, EnsureNumber(row(col.FieldName)))
                     End If
                 Next
             Next
@@ -837,7 +837,7 @@ Partial Public Class ChartView
 
             For Each row As DataRow In RowsOrdenadas()
                 For Each kv In seriesByColumn
-                    kv.Value.Points.Add(NewSeriesPoint(row(firstDimension.AliasInterno), row(kv.Key), row))
+                    kv.Value.Points.Add(NewSeriesPoint(row(firstDimension.FieldName), row(kv.Key), row))
                 Next
             Next
             Diagram.Series.AddRange(seriesByColumn.IteratorValues(Of Series)())
@@ -903,7 +903,7 @@ Partial Public Class ChartView
     End Function
 
     Private Function EsCustomBubbleChart()
-        Return IndicadoresActuales.Count = 3 Or PanelType = PanelType.ChartMapConBurbujas
+        Return IndicadoresActuales.Count = 3 Or PanelType = PanelType.MapCircular
     End Function
 
     ''' <summary>
@@ -920,7 +920,7 @@ Partial Public Class ChartView
     ''' one only with swapped arguments and no second dimension.
     ''' </summary>
     Private Function ShouldCustomLegend() As Boolean
-        If PanelType.SuperType = PanelSuperType.ChartsConBurbujas Then
+        If PanelType = PanelType.Bubble Then
             Return EsCustomBubbleChart()
         ElseIf Not EsGraficoDosDimensiones AndAlso ArgumentosIntercambiados Then
             Return True
@@ -950,9 +950,9 @@ Partial Public Class ChartView
         ' the groups are ranked by that sum, ascending. Rows then sort by their group's rank and
         ' by their own order value. Example: argument A with values 3 and 7 (sum 10) and argument
         ' B with 4 put the B rows before the A rows.
-        If dimensiones.Count > 1 AndAlso firstOrden IsNot Nothing AndAlso firstOrden.EsIndicador Then
-            Dim aliasEjeX = colEjeX.AliasInterno
-            Dim aliasOrden = firstOrden.AliasInterno
+        If dimensiones.Count > 1 AndAlso firstOrden IsNot Nothing AndAlso firstOrden.IsMeasure Then
+            Dim aliasEjeX = colEjeX.FieldName
+            Dim aliasOrden = firstOrden.FieldName
 
             Dim ordenEntreSeries = (From r As DataRow In DataTable.Rows
                                     Group r By Key = r(aliasEjeX) Into Group
@@ -973,7 +973,7 @@ Partial Public Class ChartView
 
             ' Descending reverses the whole ascending sequence, which flips both the group ranking
             ' and the order inside each group.
-            OrderedRows = If(firstOrden.ModoOrden = OrderMode.Descending,
+            OrderedRows = If(firstOrden.ModoOrden = OrderMode.Desc,
                              argumentOrden.Reverse,
                              argumentOrden)
         ElseIf columnasOrden.Count > 0 Then
@@ -1024,15 +1024,15 @@ Partial Public Class ChartView
             ' A map bubble chart turns qualitative when its hints carry a time but all fall on one
             ' date. It reverses the X axis for a descending order on the argument column, and then
             ' skips the general rules below.
-            If PanelType = PanelType.ChartMapConBurbujas Then
+            If PanelType = PanelType.MapCircular Then
                 If (From p In firstSerie.Points Where TypeOf p.ToolTipHint Is DateTime AndAlso CDate(p.ToolTipHint).IsDateWithTime).Any AndAlso
                     (From p In firstSerie.Points Let d = CDate(p.ToolTipHint) Select d.Date).Distinct.Count <= 1 Then
 
                     Diagram.Series.ToList.ForEach(Sub(s) ChartFactory.SetQualitative(s, argumentPattern))
                 End If
 
-                If col IsNot Nothing AndAlso col.AliasInterno = firstSerie.ArgumentDataMember AndAlso
-                    col.ModoOrden = OrderMode.Descending Then
+                If col IsNot Nothing AndAlso col.FieldName = firstSerie.ArgumentDataMember AndAlso
+                    col.ModoOrden = OrderMode.Desc Then
                     XYDiagram2D.ActualAxisX.Reverse = True
                 End If
 
@@ -1048,9 +1048,9 @@ Partial Public Class ChartView
                 ' An indicator order does not follow argument values, so the series go through
                 ' SetQualitative, keeping the format only for dates. A descending dimension order
                 ' reverses the axis instead, and LimpiarGrafico resets that before each build.
-                If col.EsIndicador Then
+                If col.IsMeasure Then
                     Diagram.Series.ToList.ForEach(Sub(s) ChartFactory.SetQualitative(s, If(isData, argumentPattern, Nothing)))
-                ElseIf col.ModoOrden = OrderMode.Descending Then
+                ElseIf col.ModoOrden = OrderMode.Desc Then
                     XYDiagram2D.ActualAxisX.Reverse = True
                 End If
             End If
@@ -1094,13 +1094,13 @@ Partial Public Class ChartView
     ''' keep their label.
     ''' </summary>
     Private Sub CustomizarLeyendaDePunto(e As CustomDrawSeriesPointEventArgs)
-        If PanelType.SuperType = PanelSuperType.ChartsConBurbujas Then
+        If PanelType = PanelType.Bubble Then
 
             Dim s = DirectCast(e.Series, BubbleSeries2D)
             e.LegendText = e.SeriesPoint.ToolTipHint
             e.LabelText = e.LegendText
         Else
-            Dim col = IndicadoresActuales.SingleOrDefault(Function(c) c.AliasInterno.Equals(e.SeriesPoint.Argument))
+            Dim col = IndicadoresActuales.SingleOrDefault(Function(c) c.FieldName.Equals(e.SeriesPoint.Argument))
             If col IsNot Nothing Then
                 Dim stringFormat = $"{{0:{col.StringFormat}}}"
                 e.LabelText = String.Format(stringFormat, e.SeriesPoint.Value)
@@ -1135,7 +1135,7 @@ Partial Public Class ChartView
     Private Sub grafico_CustomDrawCrosshair(sender As Object, e As CustomDrawCrosshairEventArgs)
         Try
             If e.CrosshairElementGroups.Count = 1 Then
-                If PanelType.SuperType = PanelSuperType.ChartsConBurbujas Then
+                If PanelType = PanelType.Bubble Then
                     Dim elem = e.CrosshairElementGroups.Single.CrosshairElements.Single
 
                     If EsCustomBubbleChart() AndAlso Not String.isNullOrEmpty(elem.SeriesPoint.ToolTipHint) Then
@@ -1143,7 +1143,7 @@ Partial Public Class ChartView
                     End If
 
                 ElseIf ArgumentosIntercambiados AndAlso EsDiagramaXY() AndAlso DimensionesActuales.count = 1 Then
-                    Dim col = IndicadoresActuales.SingleOrDefault(Function(ind) ind.AliasInterno.Equals(e.CrosshairElementGroups.Single.HeaderElement.Text))
+                    Dim col = IndicadoresActuales.SingleOrDefault(Function(ind) ind.FieldName.Equals(e.CrosshairElementGroups.Single.HeaderElement.Text))
                     If col IsNot Nothing Then
                         For Each iserie In e.CrosshairElementGroups.Single.CrosshairElements
                             DirectCast(iserie.Series, XYSeries2D).CrosshairLabelPattern = $"{{S}} : {{V:{col.StringFormat}}}"
@@ -1206,9 +1206,9 @@ Partial Public Class ChartView
 
     Private Class OrderRowsByColumnSelector
         Public Sub New(col As QueryColumn)
-            Me.Field = col.AliasInterno
-            Me.UseValueList = col.TieneListaValores()
-            Me.IsDescending = (col.ModoOrden = OrderMode.Descending)
+            Me.Field = col.FieldName
+            Me.UseValueList = col.HasListOfValues
+            Me.IsDescending = (col.ModoOrden = OrderMode.Desc)
             Me.ValueList = col.ListOfValues()
         End Sub
         Public Field As String

@@ -69,7 +69,7 @@ Class MainWindow
 
     Private Sub OnLoaded() Handles Me.Loaded
         Activate()
-        SessionInformation.Add(Literals.WpfApplicationLoaded)
+        SessionInformation.Add(ValmeZo.Language.Literals.WpfApplicationLoaded)
     End Sub
 
     Protected Overrides Sub OnContentRendered(e As EventArgs)
@@ -108,7 +108,7 @@ Class MainWindow
                               ' Only the main window shows dialogs; in any other case the event is
                               ' still marked as handled without prompting.
                               If SydadexApplication.Current.MainWindow Is Me Then
-                                  Dim lComandoVolver = New Comando(Literals.ChangeCatalog, Sub() ExtensionesDeReport.ChangeCatalog(dashboard), Nothing) With {.Icono = Wpf.Recursos.BitmapImage("/Resources/img/16x16/recycle.png")}
+                                  Dim lComandoVolver = New Comando(ValmeZo.Language.Literals.ChangeCatalog, Sub() ExtensionesDeReport.ChangeCatalog(dashboard), Nothing) With {.Icono = Wpf.Recursos.BitmapImage("/Resources/img/16x16/recycle.png")}
                                   If ex.IsSydadexAuthenticatedNeededException Then
                                       Dim lToken = WebToken.Current
                                       Dim isAnswered = False
@@ -116,7 +116,7 @@ Class MainWindow
                                       ' replaced or the message box returns Cancel or None.
                                       Do While lToken Is WebToken.Current AndAlso Not isAnswered
                                           GlobalApplicationViewModel.SignIn()
-                                          isAnswered = DorsaVelMessajeBox.Show(New Message(Literals.YouMustSignInToAccessTheCatalog, MessageType.Question) With {.Excepcion = ex, .EsCancelable = True}, {lComandoVolver.ToDorsaVelMessageBoxComandInfo(True)}).IsIn(MessageBoxResult.Cancel, MessageBoxResult.None)
+                                          isAnswered = DorsaVelMessajeBox.Show(New Message(ValmeZo.Language.Literals.YouMustSignInToAccessTheCatalog, MessageType.Question) With {.Excepcion = ex, .EsCancelable = True}, {lComandoVolver.ToDorsaVelMessageBoxComandInfo(True)}).IsIn(MessageBoxResult.Cancel, MessageBoxResult.None)
                                       Loop
                                       ' Compares by reference, so only a new token instance counts
                                       ' as changed credentials.
@@ -134,8 +134,8 @@ Class MainWindow
     Private Sub OnReportDefinitionAskPaswword(def As ReportDefinition, e As AskPasswordEventArgs)
         Dispatcher.Invoke(Sub()
                               Dim Resultado = Wpf.Paneles.PanelPasswordField.Show(New Wpf.Paneles.PanelPasswordFieldOptions With {
-                                                                               .WindowTitle = Literals.DocumentPassword,
-                                                                               .Information = Literals.ThisDocumentIsProtectedWithPassword})
+                                                                               .WindowTitle = ValmeZo.Language.Literals.DocumentPassword,
+                                                                               .Information = ValmeZo.Language.Literals.ThisDocumentIsProtectedWithPassword})
                               If Resultado.IsAccepted Then
                                   e.Password = Resultado.Value
                               Else

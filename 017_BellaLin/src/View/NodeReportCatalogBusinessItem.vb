@@ -1,4 +1,4 @@
-Imports Sydadex.Sql.ExtensionesDeBusinessItem
+Imports ValmeZo.ExtensionesDeBusinessItem
 Imports ValmeZo.ExtensionesDeEnumerable
 Namespace BellaLin.View
 ''' <summary>

@@ -39,7 +39,7 @@ Public MustInherit Class NodeReportContainer
     End Sub
     Private Sub ImportReport()
         Dim options As New OpenFileDialogOptions With {
-            .Extensions = {FileExtensions.SydadexReport},
+            .Extensions = {FileExtensions.rep},
            .InitialDirectory = TryCast(Dashboard?.ReportDefinition?.Location, FileInfoLocation)?.File?.Directory
         }
         options.Title = Literals.SelectTheFileFromWhichWantImportTheReport
@@ -245,7 +245,7 @@ Public Class NodeReportFolder
     ''' </summary>
     Public Overrides Iterator Function Commands() As IEnumerable(Of Comando)
         Yield ShowPropertiesCommand
-        For Each command In MyBase.Commands()
+        For Each command As Comando In MyBase.Commands()
             Yield command
         Next
 

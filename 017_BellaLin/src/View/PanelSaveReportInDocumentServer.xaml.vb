@@ -14,6 +14,27 @@ Partial Public Class PanelSaveReportInDocumentServer
     Private ReadOnly OriginalServer As DocumentServer
     Private ReadOnly Dashboard As Dashboard
 
+    ''' <summary>
+    ''' Save as of a dashboard into a document server: the servers that take it, the one whose report
+    ''' tree holds the dashboard selected first, and the dashboard's place in it.
+    ''' </summary>
+    Public Sub New(dashboard As Dashboard)
+        MyBase.New(Common.Language.Literals.SaveAs)
+        Me.Dashboard = dashboard
+        InitializeComponent()
+        UpdateServers()
+        Dim root As ServerFileDefinition = dashboard.ReportDefinition
+        Do While root?.Parent IsNot Nothing
+            root = root.Parent
+        Loop
+        OriginalServer = AvailableServers.FirstOrDefault(Function(s) root IsNot Nothing AndAlso s.Reports Is root)
+        SelectedServer = If(OriginalServer, AvailableServers.FirstOrDefault())
+        If OriginalServer IsNot Nothing Then SelectedReportDefinition = dashboard.ReportDefinition
+        AddHandler Config.AvailableDocumentServersChanged, AddressOf OnAvailableDocumentServerChanged
+        AddHandler Unloaded, Sub() RemoveHandler Config.AvailableDocumentServersChanged, AddressOf OnAvailableDocumentServerChanged
+        EstablecerViewModel(Me, False)
+    End Sub
+
     Public Property SelectedServer As DocumentServer
 
     Public Property SelectedReportDefinition As ReportDefinition
@@ -47,7 +68,7 @@ Partial Public Class PanelSaveReportInDocumentServer
     Public Function FullSelectedPath() As String
         ' For example, FileName "Sales" with FilePath "Q1/Reports" gives "Q1/Reports/Sales" plus
         ' the default REPT extension. With an empty FilePath the result is just the file name.
-        Dim fullFileName As String = If(Me.FileName.MatchWildCards(FileExtensions.REPT.Patterns), Me.FileName, Me.FileName & FileExtensions.REPT.DefaultExtension)
+        Dim fullFileName As String = If(Me.FileName.MatchWildCards(FileExtensions.rep.Patterns), Me.FileName, Me.FileName & FileExtensions.rep.DefaultExtension)
         Dim pathInServerStructure As String = If(FilePath.IsNullOrEmpty, fullFileName, $"{FilePath}/{fullFileName}")
         Return pathInServerStructure
     End Function
@@ -109,10 +130,10 @@ Partial Public Class PanelSaveReportInDocumentServer
         If Me.FileName.IsNullOrEmpty Then
             Call UserInteraction.Box(Common.Language.Literals.YouMustSpecifyFileName)
             Return False
-        ElseIf Not Me.FileName.MatchWildCards(FileExtensions.REPT.Patterns) Then
+        ElseIf Not Me.FileName.MatchWildCards(FileExtensions.rep.Patterns) Then
             ' The extension goes onto FileName itself, so FullSelectedPath and FileLocation below
             ' use the completed name.
-            Me.FileName &= FileExtensions.REPT.DefaultExtension
+            Me.FileName &= FileExtensions.rep.DefaultExtension
         End If
         Dim existsSameServerFilename As Boolean = False
         If SelectedServer.IsSydadexServer Then

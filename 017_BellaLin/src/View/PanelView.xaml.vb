@@ -456,7 +456,7 @@ Partial Public Class PanelView
         ElseIf Not Device.IsControlKeyDown AndAlso
             DataPanelControl.CanDropToPredicatesArea(obj) Then
 
-            If Panel.MostrarFiltros Then
+            If Panel.ShowFilters Then
 
                 DataPanelControl.HighlightPredicatesContainer()
                 UnhighlightHeader()

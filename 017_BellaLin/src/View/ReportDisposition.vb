@@ -179,7 +179,7 @@ Public Class ReportDisposition
     ''' </summary>
     Private Shared Sub OnReportChanged(rd As ReportDisposition, e As DependencyPropertyChangedEventArgs)
 
-        Sql.SessionInformation.Add($"OnReportChanged ({rd?.Report?.Name})",
+        Sydadex.Sql.SessionInformation.Add($"OnReportChanged ({rd?.Report?.Name})",
             Sub() rd.LoadSheetViews()
         )
 

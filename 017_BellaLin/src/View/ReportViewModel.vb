@@ -109,7 +109,7 @@ Namespace BellaLin.View
             Get
                 ' A missing or empty filter list yields 0 without evaluating any filter. With no
                 ' sheet selected, AppliesTo receives Nothing.
-                If Not If(Predicates?.Predicates.IsNotNullOrEmpty, False) Then Return 0
+                If Not If(Predicates?.Predicados.IsNotNullOrEmpty, False) Then Return 0
                 Return Predicates.Predicados.Where(Function(p) p.AppliesTo(SelectedSheetView?.Sheet)).Count
             End Get
         End Property

@@ -89,7 +89,7 @@ Partial Public Class SheetView
         RaiseEvent SelectedPanelViewChanged(Me, EventArgs.Empty)
     End Sub
 
-    Public ReadOnly Property ClearSelectionCommand As New Comando(AddressOf ClearSelection, Function() Sheet.Paneles.Any(Function(p) p.TieneSeleccion))
+    Public ReadOnly Property ClearSelectionCommand As New Comando(Sub() ClearSelection(), Function() Sheet.Paneles.Any(Function(p) p.TieneSeleccion))
 
 #End Region
 
@@ -263,8 +263,8 @@ Partial Public Class SheetView
         If Not IsContentLoaded Then
             If cat Is Sheet.Dashboard?.Catalogo Then
                 For Each bp In Sheet.Paneles
-                    If bp.Query IsNot Nothing Then
-                        bp.Query.Columns.OfType(Of QueryColumn).ForgetAutomaticColumnsNames()
+                    If bp.PanelQuery IsNot Nothing Then
+                        bp.PanelQuery.Columns.OfType(Of QueryColumn).ForgetAutomaticColumnsNames()
                     End If
                 Next
             End If

@@ -103,6 +103,20 @@ Namespace BellaLin.View
         Private WithEvents ReportViewModel As ReportViewModel
         Private ReadOnly DuplicateCommand As DorsaVel.Comando
 
+        ''' <summary>
+        ''' The node of a report of the dashboard tree: its sheets below it, a double click opens it.
+        ''' </summary>
+        Public Sub New(report As IReportBase, wc As WindowContent)
+            MyBase.New(report, wc.Dashboard, wc)
+            ReportViewModel = wc.ReportViewModelFromReport(CType(report, Report))
+            DuplicateCommand = New DorsaVel.Comando(Literals.DuplicateReport, Sub() Duplicate(), Function() Not GlobalViewModel.Singleton.IsReadOnly(Dashboard))
+            RefreshView()
+            Comandos = Commands().ToList()
+            ComandoDobleClick = New DorsaVel.Comando(Sub() wc.OpenReport(CType(report, Report)))
+            ObtenedorHijos = Function() CType(report, Report).Sheets
+            ConstructorNodos = Function(sheet) New NodeSheet(CType(sheet, Sheet), ReportViewModel)
+        End Sub
+
         Private Sub RefreshView()
             If Item.Icon16 IsNot Nothing Then
                 Icono = Item.Icon16.ToImageSource

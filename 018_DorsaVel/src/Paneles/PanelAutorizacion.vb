@@ -44,7 +44,7 @@ Namespace Paneles
         ''' <summary>
         ''' The constructor is private, so instances are created only through Show.
         ''' </summary>
-        Private Sub New(ByVal auth As IAuthorization, ByVal userManager As IUserAuthorizationsManager)
+        Protected Sub New(ByVal auth As IAuthorization, ByVal userManager As IUserAuthorizationsManager)
             MyBase.New(Literals.Authorization)
             Me.SelectionCommand = New Comando(AddressOf SeleccionarUsuario)
             Authorization = auth

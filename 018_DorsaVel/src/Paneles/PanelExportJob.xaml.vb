@@ -35,6 +35,8 @@ Namespace Paneles
             Source = If(job.Source Is Nothing, New ExportSource(), job.Source.CronoClone)
             ' Catalog edits stay in this collection until GuardarCambios copies them back.
             Catalogs = New ObservableCollection(Of ICatalogDefinition)(EmptyIfNull(Source.Catalogs))
+            ' The queries tree: the root node is the source, so NewQuery finds a container with nothing selected.
+            TreeViewQueries.NodoPadre = New NodeExportSource(Source)
             AcceptIconVisible = True
         End Sub
 

@@ -25,7 +25,7 @@ Public Class PanelGitHubToken : Inherits PanelBase
         ' An empty token is accepted without a check, so clearing the token is always allowed; a
         ' non-empty one must have been checked with an Ok status.
         If GitHubToken.Token.IsNotNullOrEmpty Then
-            If githubControl.TokenInfo Is Nothing OrElse githubControl.TokenInfo.Status <> ExecutionStatus.Ok Then
+            If githubControl.TokenInfo Is Nothing OrElse githubControl.TokenInfo.Status <> ExecutionStatus.Correct Then
                 UserInteraction.Box(ValmeZo.Language.Literals.InvalidToken)
                 Return False
             End If

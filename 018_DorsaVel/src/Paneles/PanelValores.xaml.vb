@@ -52,7 +52,7 @@ Partial Public Class PanelValores
         Return ShowDialog(New PanelValuesOptions With {.EngineContext = cat.EngineContext, .RenreVo = cat.TranspileSelect(renreVo)})
     End Function
 
-    Public Shared Function ShowDialog(ByVal options As PanelValuesOptions) As DataRow
+    Public Overloads Shared Function ShowDialog(ByVal options As PanelValuesOptions) As DataRow
         Dim p As New PanelValores(options)
         ' Cancelling returns Nothing, even if a row was selected.
         If p.ShowDialog Then

@@ -190,6 +190,33 @@ Partial Public Class PanelSeleccionCatalogo
         Me.New(catalogPath?.ToCatalogDefinition, True, catalogGuid)
     End Sub
 
+    ''' <summary>
+    ''' The catalogs of the document servers and the recently used ones (only those of the catalog
+    ''' guid given, when one is given), the given catalog selected first. allowCubes enables the new
+    ''' cube command (Ctrl on accept).
+    ''' </summary>
+    Public Sub New(ByVal catalogDefinition As CatalogDefinition, ByVal allowCubes As Boolean, ByVal catalogGuid As String)
+        MyBase.New(ValmeZo.Language.Literals.SelectCatalog)
+        InitializeComponent()
+        CatalogGuidFilter = catalogGuid
+        SelectNewCubeCommand = New Comando(Sub() SelectNewCube(), Function() allowCubes AndAlso CatalogDefinitionSeleccionado IsNot Nothing)
+        SeleccionarLocalCommand = New Comando(Sub() SeleccionarLocal())
+        RefreshDocumentServers()
+        _CatalogosRecientes = RecentCatalog.RecentlyUsedCatalogs().
+            Where(Function(rc) ShowInRecentList(rc) AndAlso (catalogGuid.IsNullOrEmpty OrElse catalogGuid.EsIgualA(rc.CatalogGuid))).
+            OrderByDescending(Function(rc) rc.Date).ToList()
+        RecentCollectionView = CType(CollectionViewSource.GetDefaultView(_CatalogosRecientes), CollectionView)
+        RecentCollectionView.Filter = AddressOf FilterRecent
+        If catalogDefinition IsNot Nothing Then
+            SelectedServer = DocumentServers.EmptyIfNull().FirstOrDefault(Function(ds) ds.Catalogs IsNot Nothing AndAlso ds.Catalogs.AllCatalogs.Any(Function(c) c.Localizator = catalogDefinition.Localizator))
+        End If
+        CatalogDefinitionSeleccionado = catalogDefinition
+        AddHandler Loaded, Sub() OnPanelLoaded()
+        AddHandler Config.AvailableDocumentServersChanged, AddressOf OnAvailableDocumentServersChanged
+        AddHandler Unloaded, Sub() RemoveHandler Config.AvailableDocumentServersChanged, AddressOf OnAvailableDocumentServersChanged
+        EstablecerViewModel(Me, False)
+    End Sub
+
     Private Sub OnPanelLoaded()
         If SelectedServer IsNot Nothing Then
             VistaSeleccionada = VistasSeleccionCatalogo.Server

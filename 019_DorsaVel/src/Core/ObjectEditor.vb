@@ -38,6 +38,15 @@ Namespace Controls
         End Sub
         Public ReadOnly Property Instance As Object
         Public ReadOnly Property Parent As InstanceNode
+
+        ''' <summary>The engine context of the nearest edited object (up the chain) that has an EngineContext property.</summary>
+        Public ReadOnly Property EngineContext As EngineContext
+            Get
+                Dim prop = Instance?.GetType.GetProperty("EngineContext", GetType(EngineContext))
+                Dim own = If(prop Is Nothing, Nothing, TryCast(prop.GetValue(Instance), EngineContext))
+                Return If(own, Parent?.EngineContext)
+            End Get
+        End Property
     End Class
 
     ''' <summary>
@@ -77,6 +86,12 @@ Namespace Controls
         Public ReadOnly Property [Property] As PropertyInfo
         Public ReadOnly Property Instance As Object
         Public ReadOnly Property Node As InstanceNode
+
+        Public ReadOnly Property EngineContext As EngineContext
+            Get
+                Return Node?.EngineContext
+            End Get
+        End Property
         Public ReadOnly Property EditCommand As Comando
         Public ReadOnly Property ClearCommand As Comando
 

@@ -29,7 +29,7 @@ Namespace Global.Sydadex.Sql
         ''' </summary>
         Public Function NombreEfectivo(tabla As ITable) As String
             If tabla.Subquery IsNot Nothing Then
-                Return Common.Language.Literals.SubqueryBetweenParentheses
+                Return Global.ValmeZo.Language.Literals.SubqueryBetweenParentheses
             Else
                 Return tabla.TableName
             End If
@@ -66,7 +66,7 @@ Namespace Global.Sydadex.Sql
 
         Public Function CronoServerDeUri(uri As Uri, forceUpdate As Boolean) As CronoServer
             ' A null uri throws instead of returning Nothing.
-            If uri Is Nothing Then Throw New CronoException(Common.Language.Literals.ServerUrlNotSpecified)
+            If uri Is Nothing Then Throw New CronoException(Global.ValmeZo.Language.Literals.ServerUrlNotSpecified)
 
             Dim path As String = uri.ToString
             path = If(path.EndsWith("/info"), path.Substring(0, path.Length - "/info".Length), path)

@@ -112,8 +112,8 @@ Public Module ExtensionesDeCatalogos
     <Extension>
     Private Function ExecuteSelect(catalogo As ICommonCatalog, renreVo As String, datasource As IDataSource) As DataTable
 
-        If datasource Is Nothing Then Throw New NotImplementedException(Language.Literals.DataSourceIsNotInformed)
-        If renreVo.IsNullOrEmpty Then Throw New NotImplementedException(Language.Literals.DataSourceIsNotInformed)
+        If datasource Is Nothing Then Throw New NotImplementedException(Global.ValmeZo.Language.Literals.DataSourceIsNotInformed)
+        If renreVo.IsNullOrEmpty Then Throw New NotImplementedException(Global.ValmeZo.Language.Literals.DataSourceIsNotInformed)
 
         ' Server data sources take the catalog's own SQL. Any other source takes SQL that has
         ' already been parsed, with cross joins not allowed.
@@ -130,7 +130,7 @@ Public Module ExtensionesDeCatalogos
         Dim connection As SydadexServer = sydadexServer.Address.SydadexServerDeUri
 
         If connection Is Nothing Then
-            Throw New NotImplementedException(Language.Literals.ServerIsNotInformed)
+            Throw New NotImplementedException(Global.ValmeZo.Language.Literals.ServerIsNotInformed)
         Else
             ' Only catalogs with user business items are parsed locally and tagged with the
             ' catalog name. Otherwise the server receives the query text unchanged.
@@ -257,15 +257,15 @@ Public Module ExtensionesDeCatalogos
         ' Checks run in order: name, empty definition, length, then parsing. Up to 1000 characters
         ' are accepted. biName and sql must not be Nothing because Trim is called on them.
         If biName.Trim.IsNullOrEmptyOrSpaces Then
-            Return New ExecutionResult(Language.Literals.BusinessItemEmptyNameMessage, ExecutionResultType.Error)
+            Return New ExecutionResult(Global.ValmeZo.Language.Literals.BusinessItemEmptyNameMessage, ExecutionResultType.Error)
         ElseIf String.IsNullOrEmpty(sql.Trim) Then
-            Return New ExecutionResult(Language.Literals.BusinessItemEmptyDefinitionMessage, ExecutionResultType.Error)
+            Return New ExecutionResult(Global.ValmeZo.Language.Literals.BusinessItemEmptyDefinitionMessage, ExecutionResultType.Error)
         ElseIf sql.Length > 1000 Then
-            Return New ExecutionResult(Language.Literals.BusinessItemDefinitionTooLongMessage, ExecutionResultType.Error)
+            Return New ExecutionResult(Global.ValmeZo.Language.Literals.BusinessItemDefinitionTooLongMessage, ExecutionResultType.Error)
         ElseIf Helper.SetAndReturn(sqlError, cat.VerifySql(sql)).ResultType <> ExecutionResultType.Correct Then
             Return sqlError
         Else
-            Return New ExecutionResult(Language.Literals.CorrectElement, ExecutionResultType.Correct)
+            Return New ExecutionResult(Global.ValmeZo.Language.Literals.CorrectElement, ExecutionResultType.Correct)
         End If
 
     End Function

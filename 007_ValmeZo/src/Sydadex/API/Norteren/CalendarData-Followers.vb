@@ -15,7 +15,7 @@ Namespace Global.Sydadex.API.Norteren
 		Property SupportUrl As String
 		Property Server As String
 		Property RepositoryLocation As String
-		Property LastEvent As HomeData_Projects_LastEvent
+		Property LastEvent As ProjectData_LastEvents
 	End Class
 
 	''' <summary>
@@ -54,7 +54,7 @@ Namespace Global.Sydadex.API.Norteren
 		Property OwnerId As String
 		Property IsOwned As Boolean
 		Property IsFollowed As Boolean
-		Property Followers As IEnumerable(Of CalendarData_Followers)
+		Property Followers As IEnumerable(Of ProjectData_Followers)
 		Property Events As IEnumerable(Of CalendarData_Events)
 	End Class
 

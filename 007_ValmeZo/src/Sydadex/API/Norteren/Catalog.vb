@@ -23,24 +23,24 @@ Public Class CatalogUserApiService
   ''' <summary>
   ''' The token travels in the request path, not in a body.
   ''' </summary>
-  Public Function GetUserByToken(token As String, Optional filter As Object = Nothing) As UserByToken
-    Return GetObject(Of UserByToken)($"Users/get-by-token/{token}", filter)
+  Public Function GetUserByToken(token As String, Optional filter As Object = Nothing) As NorterenUser
+    Return GetObject(Of NorterenUser)($"Users/get-by-token/{token}", filter)
   End Function
 
-  Public Function GetUserData(username As String, Optional filter As Object = Nothing) As UserData
-    Return GetObject(Of UserData)($"Users/{username}", filter)
+  Public Function GetUserData(username As String, Optional filter As Object = Nothing) As NorterenUser
+    Return GetObject(Of NorterenUser)($"Users/{username}", filter)
   End Function
 
   ''' <summary>
   ''' Insert and Update use the same path and differ only in verb (Post versus Put), so swapping the
   ''' calls changes the operation.
   ''' </summary>
-  Public Function InsertUserData(username As String, obj As UserData) As String
-    Return Post(Of UserData)($"Users/{username}", obj)
+  Public Function InsertUserData(username As String, obj As NorterenUser) As String
+    Return Post(Of NorterenUser)($"Users/{username}", obj)
   End Function
 
-  Public Function UpdateUserData(username As String, obj As UserData) As String
-    Return Put(Of UserData)($"Users/{username}", obj)
+  Public Function UpdateUserData(username As String, obj As NorterenUser) As String
+    Return Put(Of NorterenUser)($"Users/{username}", obj)
   End Function
 
   Public Function DeleteUserData(username As String) As String
