@@ -23,7 +23,7 @@ Public Class DropMultipleTablesAction
         ' cannot block the table drops.
         Dim fk = Me.TableList.SelectMany(Function(t) t.GetReferencedForeignKeys).ToList
         For Each f In fk
-            Yield New ExecuteNonQueryAction(f.DropSql, Nothing)
+            Yield New ExecuteNonQueryAction(f.DropSentence, Nothing)
         Next
         For Each t In TableList
             Yield New ExecuteNonQueryAction(t.DropSql, Nothing)

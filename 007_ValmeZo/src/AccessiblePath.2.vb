@@ -1,8 +1,8 @@
 Imports Sydadex.Sql
 <SDL("AccessiblePath")>
-Partial Public Class AccessiblePath : Implements IContainer(Of AccessiblePath)
+Partial Public Class AccessiblePath : Implements IContainer(Of AccessiblePath), INamed
     'Para treeviews...
-    Public Property Path As String Implements IItem.Name
+    Public Property Path As String Implements INamed.Name
     Public Property IsFile As Boolean
     Public Property IsAllowed As Boolean
     Public Property Items As IEnumerable(Of AccessiblePath) Implements IContainer(Of AccessiblePath).Items

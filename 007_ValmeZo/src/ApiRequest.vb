@@ -115,7 +115,7 @@ Public Class ApiRequest
         ElseIf type Is GetType(String) Then
             Return Me.Body.ReadString
         ElseIf type Is GetType(Byte()) Then
-            Return Body.ReadAllBytes
+            Dim bytes As New MemoryStream : Body.CopyTo(bytes) : Return bytes.ToArray()
         Else
             Return Me.Body.ReadString.JsonDeserializeOf(type)
         End If

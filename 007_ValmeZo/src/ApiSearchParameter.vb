@@ -12,7 +12,7 @@ Public Class ApiSearchParameter
         End Get
     End Property
     Public Property [DataType] As ScalarDataType = ScalarDataType.String
-    Public Property DefaultOperator As OperatorType = OperatorType.Equals
+    Public Property DefaultOperator As OperatorType = OperatorType.Equal
 
     ''' <summary>
     ''' Obtiene la expresión que filtra por el parámetro. Si no hay valores que aplicar al filtro, devuelve nothing

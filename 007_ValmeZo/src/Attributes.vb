@@ -9,7 +9,7 @@ Imports Sydadex.Sql
 Public Class JsonEncryptedAttribute
     Inherits JsonConverterAttribute
 
-    Public Overrides Function CreateConverter(typeToConvert As Type) As JsonConverter
+    Public Overrides Function CreateConverter(typeToConvert As Type) As System.Text.Json.Serialization.JsonConverter
         Return New JsonEncryptedConverter
     End Function
 

@@ -15,7 +15,7 @@ Public Sub New(issuer As Uri)
     Me.PublicKeyUri = openId.JwksUri.ToUri
     ' Keys are kept for the life of this instance, so keys the provider rotates later are not
     ' seen.
-    Me._PublicKey = New JsonWebKeySet(ExtensionesDeUriHttp.DownloadString(Me.PublicKeyUri, Nothing))
+    Me._PublicKey = New JsonWebKeySet(ExtensionesDeUriHttp.DownloadString(Me.PublicKeyUri))
     ' The userinfo endpoint is optional in OpenID Connect discovery, so this may be Nothing.
     Me._UserinfoEndpoint = CType(openId.UserinfoEndpoint?.ToUri, Uri)
 End Sub

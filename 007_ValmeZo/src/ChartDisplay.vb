@@ -46,7 +46,7 @@ Public Class ChartDisplay
             {"series", validSeries},
             {"dataSource", Me.DxDataSource}
         }
-        Return JsonSerialize(data).ToJsonElement
+        Return data.JsonSerialize.ToJsonElement
     End Function
 
 End Class

@@ -8,8 +8,8 @@ Public Class CommonCatalog
 #Region "Configuration at SydadexAdmin"
 
   Public Property DefaultFilterTypeForColumns As Sydadex.Sql.FilterType Implements ICommonCatalog.DefaultFilterTypeForColumns
-  Public Overridable Property Name As String Implements IDataModel.Name, ICatalog.Name
-  Public Property Guid As String Implements ICatalog.Guid
+  Public Overridable Property Name As String Implements IDataModel.Name, ICatalog.Name, IAICatalog.Name
+  Public Property Guid As String Implements ICatalog.Guid, IAICatalog.Guid
 
   Public Property DataSource As Sydadex.Sql.IDataSource Implements ICatalog.DataSource
     Get

@@ -2,7 +2,7 @@ Imports Sydadex.Sql
 
 Public Class ColumnInfo
     Inherits ItemInfo
-    Implements ICommonTableColumn
+    Implements ICommonTableColumn, ITableColumn
 
     ''' <summary>
     ''' Written in place of the SQL type for identity columns.
@@ -15,7 +15,7 @@ Public Class ColumnInfo
     Public Property TableName As String Implements ITableColumn.TableName
 
     Private _ColumnName As String
-    Public Property Name As String Implements ICommonTableColumn.Name
+    Public Property Name As String Implements ICommonTableColumn.Name, ITableColumn.Name
         Get
             Return _ColumnName
         End Get

@@ -12,7 +12,7 @@ Public Class ContentTypeString
             Dim mainTypeText = MainType()
             ' Matches the description text exactly, so case or spacing differences fall back to
             ' the default value.
-            Return GetType(MimeType).GetEnumerationValues.Select(Function(mime) CType(mime, MimeType)).Where(Function(mime) mime.DescriptionAttribute = mainTypeText).FirstOrDefault.IfIsNull(Of MimeType)(Nothing)
+            Return GetType(MimeType).GetEnumerationValues.Select(Function(mime) CType(mime, MimeType)).Where(Function(mime) mime.DescriptionAttribute = mainTypeText).FirstOrDefault.IfIsNull(CType(Nothing, MimeType))
         End Get
     End Property
 

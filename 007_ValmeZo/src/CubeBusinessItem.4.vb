@@ -2,7 +2,7 @@
 Public Interface ChatThreadPublic
 	Property ThreadId As String
 	Property AssistantGuid As String
-	ReadOnly Property History As IEnumerable(Of ChatMessagePublic)
+	ReadOnly Property History As IEnumerable(Of ChatMessage) ' ChatMessagePublic exists nowhere: the JSON message itself
 End Interface
 
 ''' <summary>

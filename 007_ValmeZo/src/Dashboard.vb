@@ -43,6 +43,8 @@ Partial Public Class Dashboard
     Public Property CustomActions As IEnumerable(Of CustomDashboardAction) Implements IDashboard.CustomActions
     Public Property DefaultChartPalete As ChartPalette = ChartPalette.Office Implements IDashboard.DefaultChartPalete
     Public Property Timeout As Integer = 60 Implements IDashboard.Timeout
+    ''' <summary>The MaxRows of new dashboards (Nothing: no limit); the host may set it.</summary>
+    Public Shared DefaultMaxRows As Integer? = Nothing
     Public Property MaxRows As Integer? = DefaultMaxRows Implements IDashboard.MaxRows
     Public Property ShowFiltersAsButtons As Boolean = True Implements IDashboard.ShowFiltersAsButtons
     Public NumReports As Integer = 0
@@ -355,7 +357,6 @@ Partial Public Class Dashboard
         End If
     End Sub
 
-    <NonSerialized>
     <IgnoreDataMember>
     Private _IsInitialized As Boolean
 
@@ -525,7 +526,7 @@ Partial Public Class Dashboard
         End Get
     End Property
 
-    Public Overridable Function HasToInitialize() As Boolean Implements IInitialize.HasToInitialize
+    Public Overridable Function HasToInitialize() As Boolean
         Return True
     End Function
 
@@ -562,6 +563,21 @@ Partial Public Class Dashboard
                     End Sub)
             End Sub)
         End If
+    End Sub
+
+    Private Sub InitializeChildren()
+        If _IsInitialized Then Return
+        ' Without a catalog only the parents are set and the dashboard stays uninitialized, so
+        ' assigning the catalog later initializes it.
+        If Catalog Is Nothing Then
+            Reports.SetParents(Me)
+            Return
+        End If
+        ' Numbering continues after the loaded reports (with 2, the next CreateReport names the third).
+        NumReports = ActualReports.Count
+        Reports.Initialize(Me)
+        _IsInitialized = True
+        If EjecutarAlInicializar AndAlso ActualReports.Count = 1 Then ActualReports.Single.ExecutePendingPanels()
     End Sub
 
     Public Property ShowCatalog As Boolean = True Implements IDashboard.ShowCatalog
@@ -625,9 +641,9 @@ Partial Public Class Dashboard
     End Sub
 
     Public Function AllUserBusinessItems() As List(Of UserBusinessItem)
-        Return NotNullUserBusinessItems.
-            AllRecursive(Of UserBusinessItem)(Function(bi As ICommonBusinessItem) bi.Items).
-            ToList
+        Return NotNullUserBusinessItems.Cast(Of ICommonBusinessItem).
+            AllRecursive(Function(bi As ICommonBusinessItem) bi.Items.OfType(Of ICommonBusinessItem)).
+            OfType(Of UserBusinessItem).ToList
     End Function
 
     Public Sub RemoveIfExistsUserBusinessItem(userBusinessItem As UserBusinessItem)

@@ -31,7 +31,7 @@ Public MustInherit Class DataSourceBase
     <NoSerialize>
     Public MustOverride ReadOnly Property ConnectionString As String Implements IDataSource.ConnectionString
 
-    Public Overridable Property Dialect As SqlDialect Implements IDataSource.Dialect
+    Public Overridable Property Dialect As SqlDialect? Implements IDataSource.Dialect
 
     ''' <summary>
     ''' Picks the DataProvider subclass in DataProvider.Create, so it is excluded from JSON.

@@ -47,11 +47,11 @@ Public Class DatasourceGeneric
     Public Property UseInformationSchemaMetadata As Boolean
 
     <Required>
-    Public Overrides Property Dialect As SqlDialect
+    Public Overrides Property Dialect As SqlDialect?
         Get
             Return MyBase.Dialect
         End Get
-        Set(ByVal value As SqlDialect)
+        Set(ByVal value As SqlDialect?)
             MyBase.Dialect = value
         End Set
     End Property

@@ -30,7 +30,7 @@ Public Class DatasourceNamed
     ''' <summary>
     ''' The setter discards assigned values, so the dialect always follows the referenced source.
     ''' </summary>
-    Public Overrides Property Dialect As SqlDialect
+    Public Overrides Property Dialect As SqlDialect?
         Get
             Return Me.ActualDatasource.Dialect
         End Get

@@ -81,8 +81,8 @@ Public Class DevExpressColumn
 
     Public ReadOnly Property ChartType As ChartSerieSubtype?
         Get
-            ' None yields Nothing rather than a chart subtype.
-            If Column.ChartSerieType = Common.ChartSerieType.None Then
+            ' Undefined yields Nothing rather than a chart subtype.
+            If Column.ChartSerieType = PanelType.Undefined Then
                 Return Nothing
             End If
             Return Column.ChartSerieType.ToChartSerieSubtype()

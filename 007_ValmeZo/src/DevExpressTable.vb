@@ -80,7 +80,7 @@ Public Class DevExpressTable
             ' Added last; it may add nothing when page variables are present.
             AddJsonData(json)
 
-            Return JsonSerialize(json).ToJsonElement
+            Return json.JsonSerialize.ToJsonElement
         End Get
     End Property
 

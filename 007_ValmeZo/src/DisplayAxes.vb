@@ -23,7 +23,7 @@ Public Class ChartLegend
 
     Public Function FullPosition() As ItemFullPosition
         ' An unset Position means RightTop.
-        Return Position.IfIsNull(Of ItemFullPosition?)(ItemFullPosition.RightTop).Value
+        Return Position.IfIsNull(New ItemFullPosition?(ItemFullPosition.RightTop)).Value
     End Function
 End Class
 

@@ -21,7 +21,7 @@ Public Class DisplaySourceJsonEndpoint
         ' The endpoint is fetched here only to infer the column list; ExecuteQuery fetches it
         ' again on every call.
         Dim json = Me.EndpointUrl.JsonDeserialize(Of JsonElement)()
-        Dim rowPaths = ExtensionesDeJsonElement.RowsPaths({json})
+        Dim rowPaths = ExtensionesDeJsonElement.RowsPaths({json}, String.Empty)
         ' If no row path is found, the panel starts with no columns.
         If Not rowPaths.IsNullOrEmpty Then
             For Each nodeProp As JsonProperty In rowPaths.FirstOrDefault.Element.Properties.EmptyIfNull

@@ -19,7 +19,7 @@ Partial Public Class EntityType
     Public Sub New(type As Type)
         ' Without a TableName attribute, DatabaseType is Nothing and the Relations lookup below
         ' throws.
-        DatabaseType = GetAttribute(Of TableNameAttribute)(type)?.DatabaseType
+        DatabaseType = Sydadex.Sql.ExtensionesDeType.GetAttribute(Of TableNameAttribute)(type)?.DatabaseType
         Me.eType = type
         InterfaceType = DB.EntityTypeOf(type)
         Properties = InterfaceType.GetProperties.ToList()
@@ -69,7 +69,7 @@ Partial Public Class EntityType
     Public Function DbFilter(primaryKeyValues As IEnumerable(Of Object)) As String
         ' Values are paired with PrimaryKeyColumns by position, so they must come in the same
         ' order.
-        Return PrimaryKeyColumns.JoinAND(primaryKeyValues)
+        Return PrimaryKeyColumns.Zip(primaryKeyValues, Function(col, value) $"{col.EncorchetaSiToca} = {value.SydadexSerialize}").JoinAND
     End Function
 
 End Class

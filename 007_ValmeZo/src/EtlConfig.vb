@@ -202,7 +202,7 @@ End Class
 Public Class EtlEnvironment
   Implements IEtlEnvironment
   Public Property Name As String
-  Public Property DefaultConnectionName As String
+  Public Property DefaultConnectionName As String Implements IEtlEnvironment.DefaultConnectionName
 
   <JsonIgnore>
   Public ReadOnly Property DefaultConnection As IDataSource
@@ -212,7 +212,7 @@ Public Class EtlEnvironment
   End Property
 
   <JsonIgnore>
-  Public Property Connections As New List(Of IDataSource)
+  Public Property Connections As New List(Of IDataSource) Implements IEtlEnvironment.Connections
 
   ''' <summary>
   ''' Connections are serialized as DataSourceBase, so every connection must derive from it or this
@@ -229,7 +229,7 @@ Public Class EtlEnvironment
     End Set
   End Property
 
-  Public Property Replacements As List(Of Replacement)
+  Public Property Replacements As List(Of Replacement) Implements IEtlEnvironment.Replacements
   Public Property FileStores As List(Of FileStore)
 
   Public Property Credentials As List(Of IVendorCredentials)

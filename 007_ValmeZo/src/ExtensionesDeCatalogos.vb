@@ -70,9 +70,9 @@ Public Module ExtensionesDeCatalogos
     Public Function TodosLosIdiomasDelCatalogo(cat As ICommonCatalog) As IEnumerable(Of Languages)
         Dim defaultLanguage = cat.DefaultLanguage
         ' The default language comes first, then the secondary ones. Except also drops duplicates
-        ' and NotDefined; for example, default Spanish with secondary {English, Spanish} gives
+        ' and SystemLanguage (the unset value); for example, default Spanish with secondary {English, Spanish} gives
         ' {Spanish, English}.
-        Return {defaultLanguage}.Concat(cat.SecondaryLanguages.EmptyIfNull).Except({Languages.NotDefined})
+        Return {defaultLanguage}.Concat(cat.SecondaryLanguages.EmptyIfNull).Except({Languages.SystemLanguage})
     End Function
 
     <Extension> _
@@ -278,7 +278,7 @@ Public Module ExtensionesDeCatalogos
         Dim result As ExecutionResult = Nothing
 
         ' biName and sql must not be Nothing, since Trim is called on them.
-        If biName.Trim().IsNullOrWhiteSpace Then
+        If String.IsNullOrWhiteSpace(biName.Trim()) Then
             Return New ExecutionResult(Literals.BusinessItemEmptyNameMessage, MessageStyle.Error)
         End If
 

@@ -29,7 +29,7 @@ Public Module ExtensionesDeCronoConsulta
     <Extension> Public Sub ReplaceColumns(query As ICronoConsulta, columnsRenreVo As IEnumerable(Of String))
         ' Replaces the columns rather than appending. Empty input leaves the query with no
         ' columns.
-        query.Columns.Clear()
+        query.Columns = New List(Of ISydadexColumn)
         For Each columna In columnsRenreVo
             query.AddColumn(columna.ToExpression(Nothing))
         Next

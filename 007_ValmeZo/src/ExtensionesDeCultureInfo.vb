@@ -18,7 +18,7 @@ Public Module ExtensionesDeCultureInfo
 
         If Not _DicPalabrasAcentuadas.ContainsKey(languageKey) Then
             Dim dic = New StringDictionary(Of String)
-            Dim lemario = ValmeZo.Lemario(language)
+            Dim lemario = ExtensionesDeCultureInfo.Lemario(language)
             For Each palabra In lemario
                 Dim palabraSinAcentos = palabra.SoloLetrasSinAcentos
                 ' Skips a stripped form that is itself a word in the list, so a real word is never

@@ -107,7 +107,7 @@ Public Module ExtensionesDeObject_Common
         ElseIf TypeOf (obj) Is String Then
             Return obj.ToString.ToStringContent
         Else
-            Return obj.JsonSerialize.ToStringContent(MimeType.Application.Json)
+            Return obj.JsonSerialize.ToStringContent(MimeType.Json)
         End If
     End Function
 

@@ -28,7 +28,7 @@ Partial Public Module ExtensionesDePropertyInfo
     ''' Falls back to the property name. The result is the key GetBusinessItem looks up.
     ''' </summary>
     <Extension> Public Function GetDescription(prop As PropertyInfo) As String
-        Return (GetAttribute(Of DescriptionAttribute)(prop)?.Description).IfIsNull(prop.Name)
+        Return (Sydadex.Sql.ExtensionesDeType.GetAttribute(Of DescriptionAttribute)(prop)?.Description).IfIsNull(prop.Name)
     End Function
 
     <Extension> Public Function GetUnderlyingItem(prop As PropertyInfo, instance As Object) As Object
@@ -87,7 +87,7 @@ Partial Public Module ExtensionesDePropertyInfo
         End If
 
         If biList.Count = 0 Then
-            biList = cat.AllBusinessItems.Where(Function(obj) obj.Name.EsEquivalente(firstarg)).ToList
+            biList = cat.AllBusinessItems.Where(Function(obj) obj.Name.EsEquivalente(firstarg)).Cast(Of IBusinessItem).ToList
         End If
 
         ' Ambiguous matches are not resolved and throw.

@@ -121,7 +121,7 @@ Public Module ExtensionesParaTranspilar
 
     <Runtime.CompilerServices.Extension()>
     Public Function TranspileWithVariables(consulta As ISydadexConsulta, vars As IEnumerable(Of ISqlVariable), Optional dialect As SqlDialect = FallbackDialect) As String
-        Dim options As New ParseOptions(vars)
+        Dim options As New ParseOptions With {.Variables = vars}
         ' This engine has no connection, so only the variables and the dialect shape the output.
         Dim engine As New EngineContext With {.ParseOptions = options}
         Dim result = (New TranspileContext With {.EngineContext = engine, .FallbackSqlDialect = dialect}).Transpile(consulta.ToQueryStatement)

@@ -188,6 +188,14 @@ Public MustInherit Class Files
         End Get
     End Property
 
+    ''' <summary>Squirrel's Update.exe in the launcher's folder (SydadexDirectories.SquirrelRoot); Nothing when it is not there.</summary>
+    Public Shared ReadOnly Property UpdateExe As IO.FileInfo
+        Get
+            Dim file = SydadexDirectories.SquirrelRoot?.Combine("Update.exe")
+            Return If(file IsNot Nothing AndAlso file.Exists, file, Nothing)
+        End Get
+    End Property
+
     Public Shared ReadOnly Property SquirrelLauncher As IO.FileInfo
         Get
             Dim entry = EntryAssembly.File

@@ -93,7 +93,7 @@ Public Class ForeignKey
       ' ParentRow is overwritten for every child; with no parents it becomes Nothing.
       son.ParentRow = parents.FirstOrDefault(
       Function(p) Range(listColumnNames.Count, 0).All(
-        Function(index) IsEqual(son.Row(listColumnNames(index)), p.Row(listReferencedColumns(index)))))
+        Function(index) Global.ValmeZo.ExtensionesDeObject.IsEqual(son.Row(listColumnNames(index)), p.Row(listReferencedColumns(index)))))
     Next
   End Sub
 

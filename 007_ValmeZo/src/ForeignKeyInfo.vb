@@ -82,7 +82,7 @@ Public Class ForeignKeyInfo
     If goalfk Is Nothing Then Return False
 
     Dim goalFkName As String = goalfk.GetForeignKeyName(table.Identifier, goalColumn.Name)
-    Dim goalOnDelete = goalFkName.ForeignKey_OnDeleteOption(database:=Nothing)
+    Dim goalOnDelete = goalfk.OnDeleteOption
     ' An unspecified goal rule counts as NO ACTION. An existing key whose rule maps to 0
     ' therefore always differs from the goal.
     If goalOnDelete = 0 Then goalOnDelete = OnDeleteOptions.NoAction

@@ -150,7 +150,7 @@ Public Class HierarchicalValue
 
     Public ReadOnly Property Filter As String
         Get
-            Return $"{BusinessItem.IdColumn.RenreVo()} IN ({AllIds.Select(Function(s) Sydadex.Sql.ExtensionesDeObject.SydadexSerialize(s)).JoinComma()})"
+            Return $"{BusinessItem.IdColumn.RenreVo()} IN ({AllIds.Select(Function(s) s.SydadexSerialize).JoinComma()})"
         End Get
     End Property
 

@@ -18,6 +18,9 @@ Public Interface IQuery
     <DontSerializeEmpty>
     Property Predicates As IEnumerable(Of IQueryPredicateBase)
 
+    ''' <summary>The query is a bundle of others (DataPanel reads it on its PanelQuery).</summary>
+    Property IsBundled As Boolean
+
     '>OBSOLETEEN2015
 
 End Interface

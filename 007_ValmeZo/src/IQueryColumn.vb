@@ -68,7 +68,7 @@ Public Interface IQueryColumn
     ''' <summary>
     ''' The declared default is Nothing, so a column without a bundle matches the default.
     ''' </summary>
-    <DefaultValue(Nothing), DontSerializeDefaultValue>
+    <DefaultValue(CType(Nothing, Object)), DontSerializeDefaultValue>
     Property Bundle As BundleColumn
 
 

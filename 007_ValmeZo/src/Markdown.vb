@@ -126,7 +126,7 @@ Public Class ContainerElement
             If GridTemplateColumns IsNot Nothing Then
                 Return GridTemplateColumns
             ElseIf IsIntegerString(Columns) Then
-                Return Repeat("auto", ToInt(Columns)).JoinSpace()
+                Return Enumerable.Repeat("auto", CInt(Columns)).JoinSpace()
             ElseIf Not Columns.IsNullOrEmpty() Then
                 Return Columns
             Else
@@ -140,7 +140,7 @@ Public Class ContainerElement
             If GridTemplateRows IsNot Nothing Then
                 Return GridTemplateRows
             ElseIf Rows > 0 Then
-                Return Repeat("auto", Rows).JoinSpace()
+                Return Enumerable.Repeat("auto", Rows).JoinSpace()
             Else
                 Return Nothing
             End If

@@ -34,12 +34,15 @@ Public Class LogMessage
 
     Public Property IsImportant As Boolean = False
 
-    Overridable ReadOnly Property IsTimed As Boolean
+    Overridable ReadOnly Property IsTimed As Boolean Implements ILogMessage.IsTimed
         Get
             Return _IsTimed
         End Get
     End Property
     Dim _IsTimed As Boolean
+
+    ''' <summary>Nothing here; ErrorLogMessage gives the exception it was made with.</summary>
+    Overridable ReadOnly Property Exception As Exception Implements ILogMessage.Exception
 
     Overridable ReadOnly Property EndDate As Date? Implements ILogMessage.EndDate
         Get
@@ -59,7 +62,7 @@ Public Class LogMessage
     ''' Marks the message done. EndDate is kept if already set, style becomes Success and text
     ''' is replaced only when given. Fields are set directly so Changed fires once.
     ''' </summary>
-    Public Sub Finish(Optional text As String = Nothing)
+    Public Sub Finish(Optional text As String = Nothing) Implements ILogMessage.Finish
 
         If Not _EndDate.HasValue Then
             _EndDate = DateTime.Now
@@ -100,7 +103,7 @@ Public Class ErrorLogMessage
         _Exception = ex
     End Sub
 
-    ReadOnly Property Exception As Exception
+    Overrides ReadOnly Property Exception As Exception
         Get
             Return _Exception
         End Get

@@ -30,7 +30,7 @@ Public Class NamedColor
         ' Alpha is fixed at 255, so with two hex digits per byte (255, 0, 128) gives "#FFFF0080".
         ' CByte throws OverflowException for values outside 0 to 255.
         Dim bytes As Byte() = {255, CByte(r), CByte(g), CByte(b)}
-        Me.Name = "#" & bytes.ToHexString.ToUpper
+        Me.Name = "#" & Convert.ToHexString(bytes).ToUpper
     End Sub
 
     Public Function IsWhite() As Boolean

@@ -25,7 +25,7 @@ Public Class NetworkProxy
     Public Shared Sub ConfigureProxy()
         Dim proxy = Config.Common.Proxy
         ' Without configuration, the operating system's proxy settings are used.
-        If proxy Is Nothing OrElse proxy.ProxyType = ProxyTypes.Automatic Then
+        If proxy Is Nothing OrElse proxy.ProxyType = ProxyTypes.Auto Then
             WebRequest.DefaultWebProxy = WebRequest.GetSystemWebProxy()
         ElseIf proxy.ProxyType = ProxyTypes.Proxy Then
             Dim addr = proxy.Address & ":" & proxy.Port
@@ -45,7 +45,7 @@ Public Class NetworkProxy
 
     Public Shared Function CurrentProxyDescription() As String
         Dim proxy = Config.Common.Proxy
-        If proxy Is Nothing OrElse proxy.ProxyType = ProxyTypes.Automatic Then
+        If proxy Is Nothing OrElse proxy.ProxyType = ProxyTypes.Auto Then
             Dim checkUri = SydadexServerAnalysisInfo.DemoServerUri
             Dim proxyUri As Uri = Nothing
             If WebRequest.DefaultWebProxy IsNot Nothing Then

@@ -58,7 +58,7 @@ Public Class OpenIdConfiguration
 	Public Shared Function Read(ByVal issuerUrl As Uri) As OpenIdConfiguration
         Dim configurationUrl = OpenIdUrl(issuerUrl)
         If configurationUrl Is Nothing Then Return Nothing
-		Return JsonDeserialize(Of OpenIdConfiguration)(configurationUrl)
+		Return configurationUrl.JsonDeserialize(Of OpenIdConfiguration)()
 	End Function
 
     ''' <summary>

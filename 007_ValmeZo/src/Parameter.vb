@@ -114,7 +114,7 @@ Public Class Parameter
     End Sub
 
     Public Function Clone() As Parameter
-        Dim c = Me.SydadexClone(Of Parameter)()
+        Dim c = Me.SydadexClone()
         ' Catalogo is set explicitly so the clone resolves LOVObject and IsCatalogParameter
         ' against the same catalog.
         c.Catalogo = Catalogo

@@ -18,7 +18,7 @@ Public Class PublicInfo
     ''' </summary>
     Shared Function Create() As PublicInfo
         Try
-            Return PublicInfoUrl.SydadexDeserializeFast(Of PublicInfo)()
+            Return PublicInfoUrl.SydadexDeserialize(Of PublicInfo)()
         Catch ex As Exception
             Throw New Sql.SydadexException(String.Format(Language.Literals.CouldNotAccessToParameter, PublicInfoUrl), ex)
         End Try

@@ -99,7 +99,6 @@ Public Class Query
         End Set
     End Property
 
-    <NonSerialized()>
     Private _Catalog As ICommonCatalog
     ''' <summary>
     ''' Este catalogo es una referencia al catalogo que utiliza el panel.
@@ -526,7 +525,7 @@ Public Class Query
         Return CInt(Me.Predicates.Predicados.Count > 0)
     End Function
 
-    Public Overridable Function RenreVo() As String
+    Public Overridable Function RenreVo() As String Implements Sql.IExpression.RenreVo
         Return Catalog.AddGuids(RenreVoSinGuids)
     End Function
 
@@ -663,9 +662,8 @@ Public Class Query
 
 #Region "Bundles"
 
-    <NonSerialized()>
     Private _IsBundled As Boolean
-    Public Property IsBundled As Boolean
+    Public Property IsBundled As Boolean Implements IQuery.IsBundled
         Get
             Return _IsBundled
         End Get

@@ -443,7 +443,7 @@ Public Class QueryColumnCollection
         _IsCollectionBeingModified = True
         _IsApplyingDrillItems = True
         Dim q = DirectCast(drillItem.Data, Query)
-        If drillItem.Type = NodeType.Dimension Then
+        If drillItem.Type = DrillItemTypes.Dimensions Then
             Dimensiones.ForEach(Sub(col) col.Eliminar)
             q.Columns.Dimensiones.ForEach(Sub(col) AddColumna(col.SydadexClone))
         Else

@@ -167,7 +167,7 @@ Partial Public Class ReportCatalog
             ' wrapper rather than the original catalog. Both fields are set first so the wrapper
             ' handed out already has its dashboard and source. DirectCast throws
             ' InvalidCastException if any of them is not a UserBusinessItem.
-            Me.Dashboard.UserBusinessItems.SelectMany(AddressOf AllBusinessItems).ToList.ForEach(Sub(bi) DirectCast(bi, UserBusinessItem).SetCatalog(Me))
+            Me.Dashboard.UserBusinessItems.SelectMany(Function(ubi As IBusinessItem) ubi.AllBusinessItems).ToList.ForEach(Sub(bi) DirectCast(bi, UserBusinessItem).SetCatalog(Me))
         End If
     End Sub
 

@@ -169,8 +169,7 @@ Partial Public Class Sheet
     Public Function NuevoPanel(ByVal sql As String) As DataPanel
         Dim panel As DataPanel = NuevoPanel()
         ' Dashboard comes through Report, so Report must be set first.
-        panel.Consulta.Catalog = Me.Dashboard.Catalogo
-        panel.Consulta.Renrevo = sql
+        panel.Consulta = New Query(Me.Dashboard.Catalogo, sql)
         Return panel
     End Function
 

@@ -50,7 +50,7 @@ Public Class StatusCodeSydadexView
 
         rows.Add(newRow)
 
-        Return rows.ToDataTable(Nothing)
+        Return rows.ToDataTable(columns:=Nothing)
 
     End Function
 

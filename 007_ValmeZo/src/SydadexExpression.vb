@@ -7,7 +7,9 @@ Imports Sydadex.Sql
 
 Public Class SydadexExpression
   Inherits Common.Model.NotifyPropertyChanged
-  Implements Sql.IExpression, IExpressionParent
+  Implements Sql.IExpression, IExpressionParent, Sql.ISqlReadable
+
+  Public Event CatalogoCambiado As EventHandler Implements Sql.IExpression.CatalogoCambiado
 
   ''' <summary>
   ''' The catalog can be inherited from the parent, so a new parent may change the effective
@@ -148,6 +150,7 @@ Public Class SydadexExpression
           Value = CType(Me, IExpression).RenreVoWithGuids.ToExpression(newCatalog)
         End If
       End If
+      RaiseEvent CatalogoCambiado(Me, EventArgs.Empty)
     End Set
   End Property
   Public Sub New()
@@ -323,7 +326,7 @@ Public Class SydadexJsonEnumConverter
   Public Overrides Function CanConvert(typeToConvert As Type) As Boolean
     Return typeToConvert.IsEnum
   End Function
-  Public Overrides Function CreateConverter(typeToConvert As Type, options As Text.Json.JsonSerializerOptions) As JsonConverter
+  Public Overrides Function CreateConverter(typeToConvert As Type, options As Text.Json.JsonSerializerOptions) As System.Text.Json.Serialization.JsonConverter
     ' True lets integer values be read and written alongside the names.
     Return New JsonStringEnumConverter(NamingPolicy(typeToConvert), True).CreateConverter(typeToConvert, options)
   End Function

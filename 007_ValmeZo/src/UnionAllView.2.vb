@@ -21,7 +21,7 @@ Partial Class UnionAllView
         Dim engine As EngineContext = CType(ec, EngineContext)
         ' Tables runs while transpiling. Each output line becomes one union member, e.g. lines a
         ' and b give UNION ALL (a,b).
-        Dim unions = ExecuteQuery(source, Me.Tables, engine).GetDataAsString(False).Lines
+        Dim unions = source.ExecuteQuery(Me.Tables, engine).GetDataAsString(False).Lines
         Dim sql = $"SELECT * FROM {UnionType} ({unions.JoinComma})"
         Return sql.TranspileSelect(context)
     End Function

@@ -20,7 +20,7 @@ Public MustInherit Class UserProperties(Of T As RecentFile)
     End Sub
 
     Protected Overridable Sub SubscribeCollectionsChanged()
-        AddHandler RecentFiles.CollectionChanged, AddressOf Save
+        AddHandler RecentFiles.CollectionChanged, Sub(sender, e) Save()
     End Sub
 
     Protected Shared Function Read(Of TProperties As UserProperties(Of T))(ByVal fi As FileInfo) As TProperties
@@ -28,7 +28,7 @@ Public MustInherit Class UserProperties(Of T As RecentFile)
         ' A missing or unreadable file gives a fresh instance bound to fi.
         If fi.ExistsNow Then properties = fi.TrySydadexDeserialize(Of TProperties)
         If properties Is Nothing Then
-            properties = CType(Create(GetType(TProperties), Nothing), TProperties)
+            properties = CType(Activator.CreateInstance(GetType(TProperties)), TProperties)
             properties.FileInfo = fi
         End If
         ' Subscribing after loading keeps deserialization from firing Save.

@@ -154,7 +154,7 @@ Public Class WebToken
 			If norterenHomeData IsNot Nothing Then
 				Dim norterenHomeFile = NorterenUserPool.DesktopApplicationClient.NorterenHomeFile
 				norterenHomeFile.Directory.CreateIfNotExists()
-				norterenHomeFile.WriteText(JsonSerialize(norterenHomeData))
+				norterenHomeFile.WriteText(norterenHomeData.JsonSerialize)
 			End If
 			' Only changes to the token in use are announced.
 			If Me Is Current Then RaiseNorterenDataChanged()

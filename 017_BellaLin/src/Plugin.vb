@@ -20,7 +20,7 @@ Public MustInherit Class PluginCommand
         Get
             ' Built once, on first read. Text and Icon are captured at that moment, so later
             ' changes to them don't reach the command.
-            Return SetIfNull(_Command, Function() New Wpf.Comando(Text, New Wpf.CommandOptions With {
+            Return _Command.SetIfNull(Function() New Wpf.Comando(Text, New Wpf.CommandOptions With {
                                                              .Execute = Sub(o) Invoke(o),
                                                              .CanExecute = Function(o) IsEnabled(o),
                                                              .Icon = Icon

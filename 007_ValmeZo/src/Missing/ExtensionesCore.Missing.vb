@@ -518,4 +518,18 @@ Partial Public Module ExtensionesDeDataSource
         Return SelectCountAction.Execute(ds, tableOrQuery, engine)
     End Function
 
+    ''' <summary>Every row of the table (EXPORT DATASET), read with the same SELECT the metadata reads use.</summary>
+    <Extension> Public Function ReadTable(ds As Sydadex.Sql.IDataSource, tableName As String) As DataTable
+        Return ds.ExecuteQuery(ds.SelectSql(tableName.ToIdentifier).ToQueryStatement)
+    End Function
+
+End Module
+
+Public Module ExtensionesDeSqlVariable
+
+    ''' <summary>The variable has that name, compared as names are (EsEquivalente): EngineContext.AddParseVariableIfNotExists.</summary>
+    <Extension> Public Function IsNamed(variable As Sydadex.Sql.ISqlVariable, name As String) As Boolean
+        Return variable.Name.EsEquivalente(name)
+    End Function
+
 End Module

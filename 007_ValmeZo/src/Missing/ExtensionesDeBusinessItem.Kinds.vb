@@ -74,4 +74,15 @@ Partial Public Module ExtensionesDeBusinessItem
         Next
     End Function
 
+    ''' <summary>Every business item of the catalog, each followed by its descendants (pre-order).</summary>
+    <Extension> Public Function AllBusinessItems(cat As ICatalog) As IEnumerable(Of ICommonBusinessItem)
+        Return cat.Items.EmptyIfNull.SelectMany(Function(bi) bi.AllBusinessItems)
+    End Function
+
+    ''' <summary>Another business item of its catalog has an equivalent name (UniqueName then adds the guid).</summary>
+    <Extension> Public Function IsDuplicate(bi As IBusinessItem) As Boolean
+        Return bi.Catalog IsNot Nothing AndAlso
+            bi.Catalog.AllBusinessItems.Any(Function(other) other IsNot bi AndAlso other.Name.EsEquivalente(bi.Name))
+    End Function
+
 End Module

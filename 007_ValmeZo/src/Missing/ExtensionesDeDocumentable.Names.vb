@@ -1,11 +1,15 @@
 Imports System.Runtime.CompilerServices
 Imports Sydadex.Sql
 
+' In its own namespace (imported project-wide by ValmeZo.vbproj): at namespace ValmeZo, the module functions Name/Guid
+' would hide System.Guid for every file of (or importing) ValmeZo.
+Namespace Documentables
+
 ''' <summary>
 ''' The name and guid of a documented thing (business item, catalog, report, dashboard, sheet), as
 ''' the documentation pages and links write them.
 ''' </summary>
-Partial Public Module ExtensionesDeDocumentable
+Public Module ExtensionesDeDocumentableNames
 
     <Extension()>
     Public Function Name(doc As IDocumentable) As String
@@ -28,3 +32,5 @@ Partial Public Module ExtensionesDeDocumentable
     End Function
 
 End Module
+
+End Namespace

@@ -36,6 +36,12 @@ Partial Public Module ExtensionesDeString
         Return New String(text.Where(Function(c) Not Char.IsControl(c) OrElse c = vbCr OrElse c = vbLf OrElse c = vbTab).ToArray)
     End Function
 
+    ''' <summary>The names of the {name} (or {name:format}) placeholders of the text, in order, each once.</summary>
+    <Extension()>
+    Public Function StringInterpolationVariablesNames(text As String) As List(Of String)
+        Return Regex.Matches(text.EmptyIfNull, "\{([^{}:]+)(:[^{}]*)?\}").Select(Function(m) m.Groups(1).Value.Trim).Distinct.ToList
+    End Function
+
 End Module
 
 Partial Public Module ExtensionesDeEnumerable
@@ -55,6 +61,24 @@ Partial Public Module ExtensionesDeDate
     <Extension()>
     Public Function Duration(d As Date) As TimeSpan
         Return Date.Now - d
+    End Function
+
+End Module
+
+Partial Public Module ExtensionesDeEnumerable
+
+    ''' <summary>The items joined by OR (filter conditions).</summary>
+    <Extension()>
+    Public Function JoinOR(Of T)(items As IEnumerable(Of T)) As String
+        Return String.Join(" OR ", items.EmptyIfNull)
+    End Function
+
+    ''' <summary>
+    ''' The items in their natural (ascending) order.
+    ''' </summary>
+    <Extension>
+    Public Function Ordered(Of T)(items As IEnumerable(Of T)) As IEnumerable(Of T)
+        Return items.OrderBy(Function(i) i)
     End Function
 
 End Module

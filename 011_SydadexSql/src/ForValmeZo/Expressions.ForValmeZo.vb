@@ -169,6 +169,12 @@ Public Module ExtensionesDeExpresionesPredicado
         Return pl IsNot Nothing AndAlso pl.UnionType = TiposUnionFiltros.OR
     End Function
 
+    ''' <summary>The kind of the expression's filter clause (WHERE, CASE, FILTER); None without one.</summary>
+    <Extension> Public Function ExpressionFilterType(expr As IExpression) As FilterType
+        If Not expr.IsExpressionFiltered Then Return FilterType.None
+        Return DirectCast(expr, ExpressionUnary).FilterClause.TipoFiltro
+    End Function
+
     <Extension> Public Function IsDateConstant(expr As IExpression) As Boolean
         Return expr.IsConstant AndAlso TypeOf expr.ConstantValue Is Date
     End Function

@@ -33,3 +33,13 @@ Partial Public Module ExtensionesDeString
         Return id.FullName.EsEquivalente(other.FullName)
     End Function
 End Module
+
+Public Module ExtensionesDeIIdentifierParts
+
+    ''' <summary>The parts of the name, without brackets: "[dbo].[Items]" gives dbo, Items.</summary>
+    <Extension> Public Function Parts(id As IIdentifier) As IEnumerable(Of String)
+        If id?.FullName Is Nothing Then Return New String() {}
+        Return id.FullName.DividePorPuntosConsiderandoCorchetes.Select(Function(p) p.SinCorchetes).ToList
+    End Function
+
+End Module

@@ -20,7 +20,7 @@ End Interface
 ''' </summary>
 Public Interface IVirtualStatement
     Inherits IStatement
-    ReadOnly Property Name As String
+    ReadOnly Property Name As IIdentifier
     ReadOnly Property VirtualStatementType As InstructionType
 End Interface
 

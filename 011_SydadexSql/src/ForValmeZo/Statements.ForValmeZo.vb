@@ -172,3 +172,13 @@ Public Module ExtensionesDeICreateProcedure
     End Function
 
 End Module
+
+Public Module ExtensionesDeISydadexColumnForValmeZo
+
+    ''' <summary>The column is an asterisk: * or table.* (it stands for the columns of its tables).</summary>
+    <Extension> Public Function IsAsterix(column As ISydadexColumn) As Boolean
+        Dim code = column?.Expression?.RenreVo?.Trim
+        Return code IsNot Nothing AndAlso (code = "*" OrElse code.EndsWith(".*"))
+    End Function
+
+End Module

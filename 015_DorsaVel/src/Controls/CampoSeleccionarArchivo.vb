@@ -103,6 +103,10 @@ Public Class CampoSeleccionarArchivo
 
     Protected Overrides Sub OnTextChanged(e As TextChangedEventArgs)
         MyBase.OnTextChanged(e)
+        UpdateValueFromText()
+    End Sub
+
+    Protected Overridable Sub UpdateValueFromText()
         ' Unparsable text, or relative text with no Directory, yields Nothing and clears Value.
         Dim archivo = GetCurrentFileInfo()
         ' The flag surrounds the assignment so this Value change is marked as coming from the
@@ -126,7 +130,7 @@ Public Class CampoSeleccionarArchivo
     ''' Rooted text is used as it is, and relative text is resolved against Directory. Path
     ''' exceptions are swallowed and give Nothing.
     ''' </summary>
-    Private Function GetCurrentFileInfo() As IO.FileInfo
+    Protected Overridable Function GetCurrentFileInfo() As IO.FileInfo
         Try
             If IO.Path.IsPathRooted(Text) Then
                 Return New IO.FileInfo(Text)

@@ -26,7 +26,7 @@ Namespace BellaLin.View
 
         Public ReadOnly Property DependantPanels As IEnumerable(Of DataPanel)
             Get
-                Return SetIfNull(_LastDependantPanels, Function() Panel.DependantPanels.ToList())
+                Return _LastDependantPanels.SetIfNull(Function() Panel.DependantPanels.ToList())
             End Get
         End Property
 

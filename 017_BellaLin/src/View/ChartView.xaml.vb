@@ -460,7 +460,7 @@ Partial Public Class ChartView
     End Sub
     ''' <summary>
     ''' Needs at least one dimension and two indicators. With three indicators the third sets the
-    ''' bubble weight. With two, the second indicator is the weight, and ChartBurbujasPorDimension
+    ''' bubble weight. With two, the second indicator is the weight, and a Bubble panel
     ''' plots the dimension against the first indicator.
     ''' </summary>
     Private Sub ConstruirGraficoDispersion()

@@ -207,7 +207,7 @@ Public Class NodeReportFolder
 
     Public ReadOnly Property ShowPropertiesCommand As Comando
         Get
-            Return SetIfNull(_ShowPropertiesCommand, Function() New Comando(Literals.Properties, AddressOf ShowProperties, Function() Not GlobalViewModel.Singleton.IsReadOnly(Dashboard)))
+            Return _ShowPropertiesCommand.SetIfNull(Function() New Comando(Literals.Properties, AddressOf ShowProperties, Function() Not GlobalViewModel.Singleton.IsReadOnly(Dashboard)))
         End Get
     End Property
     Private _ShowPropertiesCommand As Comando

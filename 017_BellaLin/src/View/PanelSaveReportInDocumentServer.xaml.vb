@@ -67,7 +67,7 @@ Partial Public Class PanelSaveReportInDocumentServer
 
     Public Function FullSelectedPath() As String
         ' For example, FileName "Sales" with FilePath "Q1/Reports" gives "Q1/Reports/Sales" plus
-        ' the default REPT extension. With an empty FilePath the result is just the file name.
+        ' the default rep extension. With an empty FilePath the result is just the file name.
         Dim fullFileName As String = If(Me.FileName.MatchWildCards(FileExtensions.rep.Patterns), Me.FileName, Me.FileName & FileExtensions.rep.DefaultExtension)
         Dim pathInServerStructure As String = If(FilePath.IsNullOrEmpty, fullFileName, $"{FilePath}/{fullFileName}")
         Return pathInServerStructure

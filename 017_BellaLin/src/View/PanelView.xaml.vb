@@ -124,7 +124,7 @@ Partial Public Class PanelView
                                          ' control only under test.
                                          If CurrentDomain.IsTesting Then
                                              ForceEvaluateBindings()
-                                             ForceEvaluateBindings(DataPanelControl)
+                                             DataPanelControl.ForceEvaluateBindings()
                                          End If
                                      End Sub)
     End Sub

@@ -162,6 +162,7 @@ Namespace Controls
 
         ''' <summary>The commands of each statement of the block: flat for a single one, a submenu per statement otherwise.</summary>
         Protected Function GetCodeBlockCommands(block As CodeBlock) As IEnumerable(Of Comando)
+            If block IsNot Nothing AndAlso block.EngineContext Is Nothing Then block.EngineContext = EngineContext
             Dim instructions = If(block?.Instructions, Enumerable.Empty(Of IStatement)).ToList
             If instructions.Count = 1 Then Return GetInstructionCommands(instructions(0), block).ToList
             Return instructions.Select(Function(i) New Comando(If(i.RenreVo, String.Empty).Split({vbCr, vbLf}, StringSplitOptions.RemoveEmptyEntries).FirstOrDefault, GetInstructionCommands(i, block).ToList)).ToList
@@ -173,6 +174,33 @@ Namespace Controls
         End Function
 
     End Class
+
+    Public Module ExtensionesDeEditorRenreVo
+
+        ''' <summary>
+        ''' The fenced code block (``` lines) of a markdown text that holds the given position, or Nothing; StartIndex is the
+        ''' fence's line, CurrentLine the position's line counted from the first code line (1-based).
+        ''' </summary>
+        <System.Runtime.CompilerServices.Extension>
+        Public Function FindMarkdownCodeBlockAt(text As String, position As System.Drawing.Point) As EditorRenreVo.CodeBlock
+            Dim lines = If(text, String.Empty).Replace(vbCrLf, vbLf).Split(ChrW(10))
+            Dim openFence = -1
+            For i = 0 To lines.Length - 1
+                If Not lines(i).TrimStart.StartsWith("```") Then Continue For
+                If openFence < 0 Then
+                    openFence = i
+                Else
+                    If position.Y > openFence AndAlso position.Y < i Then
+                        Dim code = String.Join(vbCrLf, lines.Skip(openFence + 1).Take(i - openFence - 1))
+                        Return New EditorRenreVo.CodeBlock(code, openFence, position.Y - openFence)
+                    End If
+                    openFence = -1
+                End If
+            Next
+            Return Nothing
+        End Function
+
+    End Module
 
     ''' <summary>A control that holds resources to let go of when its tab or panel closes.</summary>
     Public Interface IUIDisposable

@@ -150,12 +150,32 @@ Namespace Controls
             End Set
         End Property
 
+        Public Shared ReadOnly HasErrorProperty As DependencyProperty = DependencyProperty.Register(NameOf(HasError), GetType(Boolean), GetType(TextBoxValue))
+
+        ''' <summary>
+        ''' Set by derived boxes when the value is not valid (the template can show it).
+        ''' </summary>
+        Public Property HasError As Boolean
+            Get
+                Return GetValue(HasErrorProperty)
+            End Get
+            Set(value As Boolean)
+                SetValue(HasErrorProperty, value)
+            End Set
+        End Property
+
         Protected Shared Sub ValueChanged(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
-            Dim tb = DirectCast(d, TextBoxValue)
-            If tb.IsUpdatingValueFromText Then Return
-            tb.IsUpdatingTextFromValue = True
-            tb.Text = tb.TextoDelValue()
-            tb.IsUpdatingTextFromValue = False
+            DirectCast(d, TextBoxValue).OnValueChanged(e)
+        End Sub
+
+        ''' <summary>
+        ''' Writes the text from the new value, unless the value came from the text.
+        ''' </summary>
+        Protected Overridable Sub OnValueChanged(e As DependencyPropertyChangedEventArgs)
+            If IsUpdatingValueFromText Then Return
+            IsUpdatingTextFromValue = True
+            Text = TextoDelValue()
+            IsUpdatingTextFromValue = False
         End Sub
 
         ''' <summary>

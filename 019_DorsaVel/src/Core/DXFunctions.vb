@@ -51,6 +51,14 @@ Public Module DXFunctions
     End Function
 
     ''' <summary>
+    ''' The bar items of the commands; with separators, each Nothing entry becomes a separator.
+    ''' </summary>
+    Public Function CreateBarItems(comandos As IEnumerable(Of Comando), separators As Boolean) As IEnumerable(Of BarItem)
+        If Not separators Then Return CreateBarItems(comandos)
+        Return comandos.EmptyIfNull.Select(Function(c) If(c Is Nothing, CType(New BarItemSeparator, BarItem), CrearBarItem(c))).ToList()
+    End Function
+
+    ''' <summary>
     ''' A context menu with the commands.
     ''' </summary>
     Public Function CrearPopUpMenu(comandos As IEnumerable(Of Comando)) As PopupMenu

@@ -175,11 +175,78 @@ Public Class Nodo
         End Set
     End Property
 
+    ''' <summary>
+    ''' The context menu as bar items (set instead of <see cref="Comandos"/>; Nothing removes the menu).
+    ''' </summary>
+    Public Property PopupItems As IEnumerable(Of DevExpress.Xpf.Bars.BarItem)
+        Get
+            Return TryCast(ContextMenu?.ItemsSource, IEnumerable(Of DevExpress.Xpf.Bars.BarItem))
+        End Get
+        Set(value As IEnumerable(Of DevExpress.Xpf.Bars.BarItem))
+            ContextMenu = If(value Is Nothing, Nothing, New ContextMenu With {.ItemsSource = value.ToList})
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' The command of the Delete key on the node.
+    ''' </summary>
+    Public Property ComandoSup As Comando
+
+    ''' <summary>
+    ''' The context menu commands when the node is one of several selected nodes.
+    ''' </summary>
+    Public Property ComandosGrupoSeleccionado As IEnumerable(Of Comando)
+
+    ''' <summary>
+    ''' True when the node is selected together with other nodes of its tree.
+    ''' </summary>
+    Public ReadOnly Property EstaCompartiendoSeleccion As Boolean
+        Get
+            Return IsSelected AndAlso If(TreeView?.SelectedItems(Of Nodo)().Count, 0) > 1
+        End Get
+    End Property
+
+    Protected Overrides Sub OnKeyDown(e As KeyEventArgs)
+        If e.Key = Key.Delete AndAlso ComandoSup IsNot Nothing AndAlso IsSelected AndAlso ComandoSup.CanExecute(Nothing) Then
+            ComandoSup.Execute(Nothing)
+            e.Handled = True
+            Return
+        End If
+        MyBase.OnKeyDown(e)
+    End Sub
+
+    Protected Overrides Sub OnContextMenuOpening(e As ContextMenuEventArgs)
+        If EstaCompartiendoSeleccion AndAlso ComandosGrupoSeleccionado IsNot Nothing Then
+            Dim menu As New ContextMenu With {.PlacementTarget = Me}
+            For Each c In ComandosGrupoSeleccionado.Where(Function(x) x IsNot Nothing)
+                menu.Items.Add(New MenuItem With {.Header = c.Name, .Command = c})
+            Next
+            menu.IsOpen = True
+            e.Handled = True
+            Return
+        End If
+        MyBase.OnContextMenuOpening(e)
+    End Sub
+
+    ''' <summary>
+    ''' Adds the node of a new model item as a child (see <see cref="AddChildNode"/>).
+    ''' </summary>
+    Public Sub AddItem(item As Object)
+        AddChildNode(item)
+    End Sub
+
+    ''' <summary>
+    ''' The node's model changed: it re-reads its children when they were read.
+    ''' </summary>
+    Public Sub NotifyNodeChanged()
+        If HijosLeidos Then Actualizar()
+    End Sub
+
     Public Property ComandoDobleClick As Comando
     ''' <summary>
-    ''' Reads the items of the children.
+    ''' Reads the items of the children (given the node).
     ''' </summary>
-    Public Property ObtenedorHijos As Func(Of IEnumerable)
+    Public Property ObtenedorHijos As Func(Of Object, IEnumerable(Of Object))
     ''' <summary>
     ''' Makes the node of a child item.
     ''' </summary>
@@ -271,7 +338,7 @@ Public Class Nodo
         HijosLeidos = True
         Items.Clear()
         If ObtenedorHijos Is Nothing OrElse ConstructorNodos Is Nothing Then Return
-        For Each i In ObtenedorHijos.Invoke().EmptyIfNull
+        For Each i In ObtenedorHijos.Invoke(Me).EmptyIfNull
             Dim n = ConstructorNodos(i)
             If n IsNot Nothing Then Items.Add(n)
         Next

@@ -40,7 +40,7 @@ Public Module ExtensionesDeCatalogos
     Public Function TodosLosIdiomasDelCatalogo(cat As ICommonCatalog) As IEnumerable(Of Languages)
         ' The default comes first and secondaries follow. Unknown is dropped and Except removes
         ' duplicates. Default A with secondaries {B, Unknown, A} gives {A, B}.
-        Return {cat.DefaultLanguage}.Concat(cat.SecondaryLanguages.EmptyIfNull).Except({Languages.Unknown})
+        Return {cat.DefaultLanguage}.Concat(cat.SecondaryLanguages.EmptyIfNull).Except({Languages.SystemLanguage})
     End Function
 
     Public Const GuidUserBusinessItemsFolder As String = "UserBusinessItemsFolder"
