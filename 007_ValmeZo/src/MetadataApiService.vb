@@ -242,7 +242,10 @@ Public Class MetadataApiService
 		Return AllDirectoryDatas.Where(Function(d) d.IsEntity)
 	End Function
 
-	' GenerateClientCode (LanguageGenerator.ClientCode) is ApiService's: this class is no ApiService, and nothing called it here.
+	Public Function GenerateClientCode(ByVal lang As GeneratorLanguages) As String
+		Dim gene = LanguageGenerator.Create(lang)
+		Return gene.ClientCode(Me)
+	End Function
 
 	''' <summary>
 	''' Crea una lista con todos los recursos del API
