@@ -8,16 +8,16 @@ Imports Sydadex.Sql
 Public Class DropTableConstraintsAction
 	Inherits EngineAction
 	Private ReadOnly Table As IIdentifier
-	Private ReadOnly Constraints As IEnumerable(Of TableConstraint)
+	Private ReadOnly Constraints As IEnumerable(Of ConstraintInfo)
 
 	''' <summary>
 	''' Uses the statement's main identifier as the table, so both constructors drop on the same
 	''' identifier.
 	''' </summary>
-	Public Sub New(table As TableStatementInfo, fks As IEnumerable(Of TableConstraint))
+	Public Sub New(table As TableStatementInfo, fks As IEnumerable(Of ConstraintInfo))
 		Me.New(table.MainIdentifier, fks)
 	End Sub
-	Public Sub New(table As IIdentifier, fks As IEnumerable(Of TableConstraint))
+	Public Sub New(table As IIdentifier, fks As IEnumerable(Of ConstraintInfo))
 		Me.Table = table
 		Me.Constraints = fks
 	End Sub

@@ -8,12 +8,12 @@ Imports Sydadex.Sql
 Public Class DropTableIndexesAction
 	Inherits EngineAction
 	Private ReadOnly Table As IIdentifier
-	Private ReadOnly Indexes As IEnumerable(Of TableIndex)
+	Private ReadOnly Indexes As IEnumerable(Of IndexInfo)
 
-	Public Sub New(table As TableStatementInfo, indexes As IEnumerable(Of TableIndex))
+	Public Sub New(table As TableStatementInfo, indexes As IEnumerable(Of IndexInfo))
 		Me.New(table.MainIdentifier, indexes)
 	End Sub
-	Public Sub New(table As IIdentifier, indexes As IEnumerable(Of TableIndex))
+	Public Sub New(table As IIdentifier, indexes As IEnumerable(Of IndexInfo))
 		Me.Table = table
 		Me.Indexes = indexes
 	End Sub

@@ -212,7 +212,7 @@ Public Class Proyecto
                 ' Without a supplied connection, the demo environment must hold at least one
                 ' connection, and the first must be a SQL Server source. Otherwise First or
                 ' DirectCast throws.
-                Dim newCon = DirectCast(newProject.Environment.Connections.First(), DatasourceSqlServer)
+                Dim newCon = DirectCast(newProject.Environment.Connections.First(), ValmeZo.DatasourceSqlServer)
                 newCon.Name = Device.ComputerName
                 newCon.Server = Device.ComputerName
             End If
@@ -267,7 +267,7 @@ Public Class Proyecto
             For Each relativeFilePath In essentialFiles
                 Dim originFile As FileInfo = tempDir.Combine(relativeFilePath)
                 Dim destinationFile As FileInfo = projectDir.Combine(relativeFilePath)
-                originFile.CopyToFile(destinationFile)
+                ValmeZo.ExtensionesDeFileInfo.CopyToFile(originFile, destinationFile)
             Next
             projectDir.Combine("Procedures\Initialization.sql").WriteText(EtlResources.DefaultInit)
             tempDir.Delete(True)
@@ -430,7 +430,7 @@ Public Class Proyecto
     Public Function ActiveReplacements() As IEnumerable(Of Replacement) Implements ICloneStorage.ActiveReplacements
         ' The ConnectionDatabaseName replacement exists only for a SQL Server connection, and it
         ' comes before the environment's replacements.
-        Dim connectionDbName As String = CurrentConnection?.[TryCast](Of DatasourceSqlServer)()?.DatabaseName
+        Dim connectionDbName As String = CurrentConnection?.[TryCast](Of ValmeZo.DatasourceSqlServer)()?.DatabaseName
         Dim replacements As New List(Of Replacement)
 
         If connectionDbName IsNot Nothing Then
@@ -490,7 +490,7 @@ Public Class Proyecto
 
     Public Function TratarCodigoSinDefiniciones(codigo As String) As String
         Dim allReplacements = ActiveReplacements.Concat(ActiveReplacements()).ToList()
-        Return allReplacements.Aggregate(codigo, Function(current As String, var As Replacement) current.ReplaceCaseInsensitive(var.Key, var.Value))
+        Return allReplacements.Aggregate(codigo, Function(current As String, var As Replacement) ValmeZo.ExtensionesParaTranspilar.ReplaceCaseInsensitive(current, var.Key, var.Value))
     End Function
 
     Public Function CreateEngineContext() As EngineContext Implements ICloneStorage.CreateEngineContext

@@ -83,16 +83,21 @@ Partial Public Class PanelOperationsManager
     End Sub
 
     ''' <summary>
-    ''' An export job opens in its editor and is written back to its file, keeping its header; any
-    ''' other action file opens in the program the system has for it.
+    ''' The job's action opens in its editor (an export job in its own panel, any other in the object
+    ''' editor of its properties, DorsaVel's PanelEditValue) and, when accepted, is written back to its file, keeping its header.
     ''' </summary>
     Private Sub EditJob(job As IRegisteredJob)
         Dim action = job.File.SydadexDeserialize(Of EngineAction)
+        Dim accepted As Boolean
         If TypeOf action Is ExportJobAction Then
-            If PanelExportJob.Show(action) Then job.File.WriteTextMantainingYaml(action.SydadexSerialize)
+            accepted = PanelExportJob.Show(action)
         Else
-            job.File.TryToFileInfo?.Start()
+            ' The properties are edited on a copy: the same object back means cancelled.
+            Dim edited = PanelEditValue.Show(action.GetType, action, job.Name)
+            accepted = edited IsNot action
+            action = edited
         End If
+        If accepted Then job.File.WriteTextMantainingYaml(action.SydadexSerialize)
     End Sub
 
     Private Sub DeleteJob(job As IRegisteredJob)

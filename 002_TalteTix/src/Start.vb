@@ -13,7 +13,7 @@ Friend Module Start
          oFile = params.First.TryToFileLocation
          ' Anything other than an action file path is treated as a job name; an unknown name
          ' leaves oFile Nothing, so the manager opens.
-         If oFile Is Nothing OrElse oFile.FileExtension <> FileExtensions.CnAction Then
+         If oFile Is Nothing OrElse oFile.FileExtension <> FileExtensions.job Then
             '- search action by name in jobs config
             oFile = JobsConfiguration.GetJobByName(params.First)?.File
          End If

@@ -37,7 +37,7 @@ Public Class BulkExcelAction
     ''' <summary>
     ''' Esquema destino de las tablas creadas
     ''' </summary>
-    Public Property TargetSchema As String = "excel" Implements IBulkAction.TargetSchema
+    Public Property TargetSchema As String = "excel"
 
 
     Public Property CommandTimeout As Integer = 30 Implements IBulkAction.CommandTimeout

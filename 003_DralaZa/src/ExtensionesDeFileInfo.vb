@@ -23,12 +23,12 @@ Public Module ExtensionesDeFileInfo
 	End Function
 
 	<Runtime.CompilerServices.Extension>
-	Public Function ExcelOdbcConnection(excelFile As FileInfo, Optional driver As String = Nothing) As DatasourceGeneric
+	Public Function ExcelOdbcConnection(excelFile As FileInfo, Optional driver As String = Nothing) As ValmeZo.DatasourceGeneric
 		' When no driver is given, the Microsoft Excel ODBC driver is used, and the file path goes
 		' into Dbq.
 		driver = driver.OrDefault("{Microsoft Excel Driver (*.xls, *.xlsx, *.xlsm, *.xlsb)}")
 		Dim cxString = $"Driver={driver};Dbq={excelFile.FullName};"
-		Dim od = New DatasourceGeneric With {.ConnectionString = cxString}
+		Dim od = New ValmeZo.DatasourceGeneric With {.ConnectionString = cxString}
 		Return od
 	End Function
 

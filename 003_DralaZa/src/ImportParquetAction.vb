@@ -77,9 +77,9 @@ Public Class ImportParquetAction
 			Return New DuckDbParquetImporter(ds, table)
 		ElseIf TypeOf ds Is DatasourceDatabricks Then
 			Return New DatabricksParquetImporter(ds, table)
-		ElseIf TypeOf ds Is DatasourceSqlServer OrElse TypeOf ds Is DatasourceFabric Then
+		ElseIf TypeOf ds Is Common.DatasourceSqlServer OrElse TypeOf ds Is DatasourceFabric Then
 			Return New SqlServerParquetImporter(ds, table)
-		ElseIf TypeOf ds Is DatasourceGeneric AndAlso ds.Cast(Of DataSourceBase).DataProviderType = DataProviderType.SqlSERVER Then
+		ElseIf TypeOf ds Is Common.DatasourceGeneric AndAlso ds.Cast(Of DataSourceBase).DataProviderType = DataProviderType.SqlSERVER Then
 			Return New SqlServerParquetImporter(ds, table)
 		End If
 		Throw New NotSupportedException(String.Format(Literals.ParameterIsNotSupportedInThisEngineParameterBetweenParentheses, "IMPORT PARQUET", ds.Dialect))

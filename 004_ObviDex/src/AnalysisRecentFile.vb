@@ -13,7 +13,7 @@ Public Class AnalysisRecentFile
     Public ReadOnly Property IsJob As Boolean Implements IAnalysisRecentFile.IsJob
         Get
             ' AndAlso keeps the Cast from running unless Location is an IFileLocation.
-            Return TypeOf Location Is Common.IFileLocation AndAlso Location.Cast(Of Common.IFileLocation).FileExtension = Common.FileExtensions.Job
+            Return TypeOf Location Is Common.FileLocation AndAlso Location.Cast(Of Common.FileLocation).FileExtension = Common.FileExtensions.Job
         End Get
     End Property
 
@@ -26,7 +26,7 @@ Public Class AnalysisRecentFile
     End Property
 
     Protected Overrides Function ObjetoReciente() As Object
-        Return Common.Dashboard.Abrir(Location.Cast(Of Common.IFileLocation).ToReportDefinition)
+        Return Common.Dashboard.Abrir(Location.Cast(Of Common.FileLocation).ToReportDefinition)
     End Function
 
     ''' <summary>
@@ -34,7 +34,7 @@ Public Class AnalysisRecentFile
     ''' AbrirAsync.
     ''' </summary>
     Protected Overrides Async Function ObjetoRecienteAsync(token As System.Threading.CancellationToken) As Threading.Tasks.Task(Of Object)
-        Return Await Common.Dashboard.AbrirAsync(Location.Cast(Of Common.IFileLocation).ToReportDefinition, token)
+        Return Await Common.Dashboard.AbrirAsync(Location.Cast(Of Common.FileLocation).ToReportDefinition, token)
     End Function
 
 End Class

@@ -107,7 +107,7 @@ Public Module ExtensionesDeReport
     <Runtime.CompilerServices.Extension>
     Public Sub Initialize(items As IEnumerable(Of IReportBase), dashboard As Dashboard)
         For Each r In items.EmptyIfNull
-            r.Initialize(dashboard)
+            DirectCast(r, ReportBase).Initialize(dashboard)
         Next
     End Sub
 

@@ -75,6 +75,8 @@ Public Enum ApiDirectoryKind As Integer
     Array
     Scalar
     Dictionary
+    ''' <summary>An item of a list of entities: typed from its first actual item (LanguageGenerator.GetTypeName).</summary>
+    ENTITY_IN_LIST
     ''' <summary>
     ''' Names the API data and language generator give to the kinds above.
     ''' </summary>

@@ -1,4 +1,4 @@
-Imports Sydadex.Sql
+﻿Imports Sydadex.Sql
 Imports ValmeZo
 Imports System.DirectoryServices.AccountManagement
 Imports System.Text.RegularExpressions
@@ -25,6 +25,9 @@ Partial Public Class ActiveDirectoryGroup
         Path = miPath
     End Sub
 
+    ' IUserGroup.Path is kept apart from the entry's Path (as ActiveDirectoryGroup.2 does).
+    Private _DomainPath As String
+
     Private Property IUserGroup_Path As String Implements IUserGroup.Path
         Get
             Return _DomainPath
@@ -34,7 +37,7 @@ Partial Public Class ActiveDirectoryGroup
         End Set
     End Property
 
-    Public Overrides Property Name As String
+    Public Overrides Property Name As String Implements IActiveDirectoryGroup.Name
         Get
             ' Reading the name can throw when the entry cannot be bound, so the path is
             ' returned instead.
@@ -81,6 +84,24 @@ Partial Public Class ActiveDirectoryGroup
         End Get
     End Property
 
+    Private Property IActiveDirectoryGroup_GroupType As String Implements IActiveDirectoryGroup.GroupType
+        Get
+            Return GroupType.ToString
+        End Get
+        Set(value As String)
+            Throw New NotImplementedException
+        End Set
+    End Property
+
+    Private Property DistinguishedName As String Implements IActiveDirectoryGroup.DistinguishedName
+        Get
+            Return DirEntry.Properties("distinguishedName").Value
+        End Get
+        Set(value As String)
+            Throw New NotImplementedException
+        End Set
+    End Property
+
     Public ReadOnly Property Users As IEnumerable(Of ActiveDirectoryUser)
         Get
             If _Users Is Nothing Then
@@ -118,11 +139,11 @@ Partial Public Class ActiveDirectoryGroup
         End Set
     End Property
 
-    Public Function LastCached() As Date? Implements IUserGroup.LastCached
+    Public Function LastCached() As Date?
         Return _LastCached
     End Function
 
-    Public Sub ForgiveGroupsAndUsers() Implements IUserGroup.ForgiveGroupsAndUsers
+    Public Sub ForgiveGroupsAndUsers()
         Me._Groups = Nothing
         Me._Users = Nothing
         Me._AllEntries = Nothing
@@ -130,11 +151,11 @@ Partial Public Class ActiveDirectoryGroup
         GroupsForUsers.Clear()
     End Sub
 
-    Public Function UserGroupsCachedCount() As Integer Implements IUserGroup.UserGroupsCachedCount
+    Public Function UserGroupsCachedCount() As Integer
         Return GroupsForUsers.Count
     End Function
 
-    Public Function FindGroupsOf(userName As String) As IEnumerable(Of String) Implements IUserGroup.FindGroupsOf
+    Public Function FindGroupsOf(userName As String) As IEnumerable(Of String) Implements IActiveDirectoryGroup.FindGroupsOf
         ' Results are cached even when empty, so a failed lookup keeps returning nothing until
         ' ForgiveGroupsAndUsers.
         If GroupsForUsers.ContainsKey(userName) Then Return GroupsForUsers(userName)
@@ -148,7 +169,7 @@ Partial Public Class ActiveDirectoryGroup
         Return g
     End Function
 
-    Public ReadOnly Property IsInActiveDirectory As Boolean Implements IActiveDirectoryGroup.IsInActiveDirectory
+    Public ReadOnly Property IsInActiveDirectory As Boolean
         Get
             Return Path.StartsWith("LDAP://")
         End Get

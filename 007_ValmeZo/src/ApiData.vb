@@ -139,6 +139,13 @@ Public Class ApiData
 
     Public Property Items As IEnumerable(Of IApiData) Implements IApiData.Items
 
+    ''' <summary>
+    ''' Every data under this one at any depth (its own Items, not a referenced entity's), each before its own items.
+    ''' </summary>
+    Public Function AllItems() As IEnumerable(Of ApiData) Implements IApiData.AllItems
+        Return Me.Items.EmptyIfNull.Cast(Of ApiData).AllRecursive(Function(i) i.Items.EmptyIfNull.Cast(Of ApiData))
+    End Function
+
     Public Iterator Function AllEntities() As IEnumerable(Of ApiData)
         For Each i In Me.AllItems
             ' Every item in AllItems is assumed to be an ApiData, and the cast throws otherwise.

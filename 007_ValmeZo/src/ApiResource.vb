@@ -3,7 +3,7 @@ Imports Sydadex.Sql
 Imports ValmeZo
 
 Public Class ApiResource
-  Implements IApiResource
+  Implements IApiResource, IContainer(Of IApiResource), IAuthorizationContainer
 
   Private _Path As String
 
@@ -128,7 +128,7 @@ Public Class ApiResource
         End If
       Next
 
-      Dim local = Join(ll_partes, "/")
+      Dim local = String.Join("/", ll_partes)
       If Parent Is Nothing Then Return local
       Return $"{Parent.FullPath}/{local}".TrimSlashes
     End Get
@@ -138,7 +138,7 @@ Public Class ApiResource
   Public ReadOnly Property SamplePath As String Implements IApiResource.SamplePath
     Get
       ' Variables with no sample value keep the ":name" form.
-      Dim _diccionario = ApiService.SampleDictionary
+      Dim _diccionario = MetadataApiService.SampleDictionary
       Dim ll_partes As New List(Of String)
 
       For Each part In Parts.EmptyIfNull
@@ -153,7 +153,7 @@ Public Class ApiResource
         End If
       Next
 
-      Dim local = Join(ll_partes, "/")
+      Dim local = String.Join("/", ll_partes)
       If Parent Is Nothing Then Return local
       Return $"{Parent.SamplePath}/{local}".TrimSlashes
     End Get
@@ -180,7 +180,7 @@ Public Class ApiResource
       End If
     Next
 
-    Return Join(ret, "/")
+    Return String.Join("/", ret)
   End Function
 
   ''' <summary>
@@ -237,7 +237,7 @@ Public Class ApiResource
 
       Dim _dato = _datos.ElementAt(i)
 
-      Dim _expression = _dato.ToExpression(ApiResource.GetVariableType(_part))
+      Dim _expression = SydadexConvert.CreateExpression(_dato.ToScalar(ApiResource.GetVariableType(_part)))
       _current = New SqlVariable With {.Name = _variable, .Expression = _expression}
 
       Yield _current

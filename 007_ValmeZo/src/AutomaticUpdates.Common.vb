@@ -85,7 +85,7 @@ Public MustInherit Class AutomaticUpdates
 
     Public Shared Function DownloadNugetToTempDirectory(releaseItem As ReleaseItem, Optional progress As DownloadProgress = Nothing) As System.IO.FileInfo
 
-        Dim nugetFileUri As Uri = SquirrelConfig.SquirrelReleaseUrl(releaseItem.ReleaseName).CombineUrl(releaseItem.FileName)
+        Dim nugetFileUri As Uri = New NugetUrl(releaseItem.ReleaseName).Url.CombineUrl(releaseItem.FileName)
 
         Dim targetDirectory As System.IO.DirectoryInfo = SydadexDirectories.TempDirectory.CombineDirectory($"UPDATES\{releaseItem.ReleaseName}".NoTranslate())
 

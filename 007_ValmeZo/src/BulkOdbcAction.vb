@@ -98,7 +98,7 @@ Public Class BulkOdbcAction
 
         ' Stamped after the copy, using local time, and only for dialects that support
         ' extended properties.
-        If target.Dialect.Dialect.HasExtendedProperties Then
+        If target.Dialect.HasExtendedProperties Then
             target.SetExtendedPropertyOnTable(newIdentifier, "BulkDate", Date.Now())              
         End If
     End Sub

@@ -50,7 +50,8 @@ Public Class BulkStatementAction
     Public ReadOnly Property SourceConnection As IDataSource Implements IBulkAction.SourceConnection
         Get
             Return New DatasourceGeneric With {
-                .ConnectionString = Me.ConnectionString
+                .ConnectionString = Me.ConnectionString,
+                .Dialect = Me.Dialect
             }
         End Get
     End Property
@@ -77,7 +78,6 @@ Public Class BulkStatementAction
         If ConnectionString Is Nothing Then
             Throw New SydadexException(String.Format(Language.Literals.ConnectionStringNotSetParameterBetweenParentheses, NameOf(ConnectionString)))
         End If
-        MainAction.Dialect = Dialect
         MainAction.RenreVo = RenreVo
         MainAction.SourceConnection = SourceConnection
     End Sub

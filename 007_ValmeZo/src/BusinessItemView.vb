@@ -7,6 +7,7 @@ Imports Sydadex.Sql
 Public Class BusinessItemView
     Implements IBusinessItemView
     Implements IAIBusinessItem
+    Implements IContainer(Of BusinessItemView)
 
     Public Sub New()
     End Sub
@@ -69,7 +70,7 @@ Public Class BusinessItemView
 
     Public Property ItemGuid As String Implements IBusinessItemView.ItemGuid
 
-    Public Property Items As IEnumerable(Of BusinessItemView) Implements IBusinessItemView.Items
+    Public Property Items As IEnumerable(Of BusinessItemView) Implements IBusinessItemView.Items, IContainer(Of BusinessItemView).Items
 
     Private _BusinessItem As ICommonBusinessItem
 

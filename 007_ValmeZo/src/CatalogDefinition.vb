@@ -76,7 +76,7 @@ Public Class CatalogDefinition
         End Get
     End Property
 
-    Public Shadows Property Name As String Implements ICatalogDefinition.Name
+    Public Shadows Property Name As String Implements ICatalogDefinition.Name, ISource.Name
         Get
             Return MyBase.Name
         End Get

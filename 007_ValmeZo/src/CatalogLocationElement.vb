@@ -26,12 +26,12 @@ Public Class CatalogLocationElement
                 Return Nothing
             ElseIf Location.IsValidAbsoluteUri Then
                 Return Location.ToFileLocation
-            ElseIf Location.IsFilenameWithPathRooted Then
+            ElseIf Location.IsPathRooted Then
                 Return Location.ToFileLocation
             ElseIf RootDirectory?.Combine(Location).Exists Then
                 Return RootDirectory.Combine(Location)
             Else
-                Return FindMetadata(Location)?.ToFileLocation
+                Return Files.FindMetadata(Location)?.ToFileLocation
             End If
         End Get
     End Property

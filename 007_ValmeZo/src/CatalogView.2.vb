@@ -3,13 +3,18 @@ Imports Sydadex.Sql
 Partial Public Class CatalogView
     Implements ICatalogView
     Implements IAICatalog
+    Implements IContainer(Of BusinessItemView)
 
     ''' <summary>
     ''' Set only by the constructors, through the backing field.
     ''' </summary>
     Public ReadOnly Property Type As CatalogViewType
     Public Property Name As String Implements IAICatalog.Name
-    Public Property Items As IEnumerable(Of BusinessItemView)
+    Public Property Items As IEnumerable(Of BusinessItemView) Implements IContainer(Of BusinessItemView).Items
+    ''' <summary>The table of a Table view.</summary>
+    Public ReadOnly Property Table As ICommonTable
+    ''' <summary>The folder of a Folder view.</summary>
+    Public ReadOnly Property BusinessItem As ICommonBusinessItem
     Public Sub New()
         Me.Guid = Sydadex.Sql.Maths.CreateGuid(8)
         _Type = CatalogViewType.View
@@ -52,6 +57,15 @@ Partial Public Class CatalogView
     End Property
 
     Public Property Guid As String Implements IAICatalog.Guid
+
+    ''' <summary>
+    ''' As CustomCatalogView does: every item view of the tree gets the catalog.
+    ''' </summary>
+    Public Sub Initialize(cat As ICommonCatalog) Implements ICatalogView.Initialize
+        For Each item In Me.AllDescendants
+            item.Catalog = cat
+        Next
+    End Sub
 
     Public Sub RemoveDeletedBusinessItems() Implements ICatalogView.RemoveDeletedBusinessItems
         ' Only plain views may be pruned. Other view types fail the assertion.

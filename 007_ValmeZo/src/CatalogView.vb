@@ -21,10 +21,12 @@ Partial Public MustInherit Class CatalogViewBase
     ''' </summary>
     Public Property [Guid] As String = Maths.CreateGuid(8) Implements IAICatalog.Guid
 
+    Private _BusinessItemsViews As IEnumerable(Of BusinessItemView)
+
     Public ReadOnly Property BusinessItemsViews As IEnumerable(Of BusinessItemView)
         Get
             ' Built on first read and cached until ForgetItems clears it.
-            Return SetIfNull(_BusinessItemsViews, Function() CreateBusinessItemsViews)
+            Return _BusinessItemsViews.SetIfNull(Function() CreateBusinessItemsViews)
         End Get
     End Property
 

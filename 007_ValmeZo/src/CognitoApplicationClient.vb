@@ -33,14 +33,14 @@ Public MustInherit Class CognitoApplicationClient
     ''' can be specified.<br/>
     ''' If the login process should open 'SydadexUI' use <see href="cronoui://loginredirect"/>
     ''' </summary>
-    Public Property LogoutCallback As Uri
+    Public Property LogoutCallback As Uri Implements IOAuthLogoutClient.LogoutCallback
 
     ''' <summary>
     ''' In the App Integration -> Cognito Domain -> App client -> Hosted UI -> Login pages<br/>
     ''' can be specified.<br/>
     ''' If the login process should open 'SydadexUI' use <see href="cronoui://loginredirect">cronoui://loginredirect</see>
     ''' </summary>
-    Public Property LoginCallback As Uri
+    Public Property LoginCallback As Uri Implements IOAuthLoginClient(Of WebToken).LoginCallback
 
     Public Sub New(userPool As Object)
         Me.UserPool = userPool
@@ -96,7 +96,7 @@ Public MustInherit Class CognitoApplicationClient
 
 #Region "OAuth methods"
 
-    Public ReadOnly Property LoginUri As Uri
+    Public ReadOnly Property LoginUri As Uri Implements IOAuthLoginClient(Of WebToken).LoginUri
         Get
             ' Scopes are space-separated. LoginCallback has to be set before this is read, or
             ' LoginCallback.ToString() fails on Nothing.
@@ -111,7 +111,7 @@ Public MustInherit Class CognitoApplicationClient
         End Get
     End Property
 
-    Public ReadOnly Property SuccessLoginCodeParamName As String = "code"
+    Public ReadOnly Property SuccessLoginCodeParamName As String = "code" Implements IOAuthLoginClient(Of WebToken).SuccessLoginCodeParamName
 
     ''' <summary>
     ''' Returns the <see cref="WebToken"/> returned by https://CognitoUri/oauth2/token

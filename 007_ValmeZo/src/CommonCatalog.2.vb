@@ -89,33 +89,22 @@ Public Class CommonCatalog
     End Get
   End Property
 
-  Public Property Views As IEnumerable(Of CatalogView)
+  Public Property Views As IEnumerable(Of CatalogViewBase) Implements ICommonCatalog.Views
     Get
       Return _Views
     End Get
-    Set(value As IEnumerable(Of CatalogView))
+    Set(value As IEnumerable(Of CatalogViewBase))
       _Views = value
-      ' Only views present when the property is set are linked back to this catalog; items added
-      ' to the collection later keep their old Catalog. Nothing is also accepted.
-      For Each ti In Views.EmptyIfNull
-        For Each it In ti.AllDescendants(Of ValmeZo.BusinessItemView)
-          it.Catalog = Me
-        Next
+      ' Only views present when the property is set are initialized against this catalog; views
+      ' added to the collection later are not. Nothing is also accepted.
+      For Each cv In Views.EmptyIfNull
+        cv.Initialize(Me)
       Next
     End Set
   End Property
-  Private _Views As IEnumerable(Of CatalogView)
+  Private _Views As IEnumerable(Of CatalogViewBase)
 
-  Private Property ICommonCatalog_Views As IEnumerable(Of CatalogViewBase) Implements ICommonCatalog.Views
-    Get
-      Return Views
-    End Get
-    Set(value As IEnumerable(Of CatalogViewBase))
-      Views = value?.Cast(Of CatalogView).ToList
-    End Set
-  End Property
-
-  Public ReadOnly Iterator Property AllViews As IEnumerable(Of CatalogView)
+  Public ReadOnly Iterator Property AllViews As IEnumerable(Of ICatalogView)
     Get
       ' Order is fixed: the catalog itself, then explicit views, then tables and then business
       ' items marked ShowAsView. Each enumeration builds new CatalogView instances.

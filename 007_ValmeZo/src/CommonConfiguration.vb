@@ -199,7 +199,7 @@ Public Class CommonConfiguration : Implements ICommonConfiguration
         Next
         ' When no entry qualifies, CredentialsProvider becomes Nothing rather than an empty
         ' dictionary.
-        CredentialsProvider = dict.NullIfEmpty
+        Sydadex.Sql.Globals.CredentialsProvider = dict.NullIfEmpty
     End Sub
 
     ''' <summary>

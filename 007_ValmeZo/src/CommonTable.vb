@@ -176,7 +176,7 @@ Public Class CommonTableColumn
     Sub New()
     End Sub
 
-    Property DataType As String Implements ITableColumn.DataType, ICommonTableColumn.DataType
+    Property DataType As String Implements ICommonTableColumn.DataType
     Property Table As ITable Implements ITableColumn.Table
     Overridable Property Name As String Implements ITableColumn.Name, ICommonTableColumn.Name
     Overridable Property Guid As String Implements ISchemaElement.Guid, ITableColumn.Guid

@@ -11,8 +11,8 @@ Public Class ColumnInfo
 
     'Se recupera con la vista columnas, cuando se crea la tabla al leer el INFORMATION_SCHEMA.
     Public Property DatabaseName As String
-    Public Property SchemaName As String Implements ITableColumn.SchemaName
-    Public Property TableName As String Implements ITableColumn.TableName
+    Public Property SchemaName As String
+    Public Property TableName As String
 
     Private _ColumnName As String
     Public Property Name As String Implements ICommonTableColumn.Name, ITableColumn.Name
@@ -306,7 +306,7 @@ Public Class ColumnInfo
     End Property
 
     <System.Text.Json.Serialization.JsonIgnore>
-    Public Property Expression As Sql.IExpression
+    Public Property Expression As Sql.IExpression Implements ITableColumn.Expression
 
     Public Shared Function RenreVo() As String
         Return ColumnsCronoView.Identifier.SelectAllSql(Nothing)

@@ -22,6 +22,11 @@ Partial Public Class CubeCatalog
         Me.InitializeCatalog()
     End Sub
 
+    ''' <summary>
+    ''' The cube's atomic queries joined in one query; each CubeBusinessItem finds its column in it.
+    ''' </summary>
+    Public Property FullJoinQuery As ICronoConsulta
+
     Public Property ServerEndpoints As ServerEndpoints Implements ICommonCatalog.ServerEndpoints
     Public Property ConnectionMode As ConnectionMode = Common.ConnectionMode.Default Implements ICommonCatalog.ConnectionMode
     Public Property CustomConnection As IDataSource Implements ICommonCatalog.CustomConnection

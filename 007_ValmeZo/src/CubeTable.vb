@@ -52,5 +52,5 @@ Public Class CubeTable
 
     Public Property SecurityJoin As Sql.IJoin Implements ITable.SecurityJoin
 
-    Public Property AllowGrainExpansion As Boolean Implements ITable.AllowGrainExpansion
+    Public Property AllowGrainExpansion As Boolean
 End Class

@@ -7,9 +7,9 @@ Imports ValmeZo.Language
 ''' </summary>
 Public Class CustomCatalogView
     Inherits CatalogViewBase
-    Implements ICustomCatalogView
+    Implements ICustomCatalogView, IContainer(Of BusinessItemView)
 
-    Public Property Items As IEnumerable(Of BusinessItemView) Implements ICustomCatalogView.Items
+    Public Property Items As IEnumerable(Of BusinessItemView) Implements ICustomCatalogView.Items, IContainer(Of BusinessItemView).Items
     Public ReadOnly Property IsFullCatalogView As Boolean
 
     Public Sub New()

@@ -1727,7 +1727,7 @@ Public Class DataPanel
         Dim dimensiones = Me.Consulta.Columns.Dimensiones.Where(Function(c) c.IsEnabled).ToList
         If Not Me.DataTablePivotadoActualizado AndAlso Me.Estado = PanelState.Updated AndAlso dimensiones.Count <= 2 Then
             If dimensiones.Count = 0 Then
-                Me._DataTablePivotado = Me.DataTable.PivotTable
+                Me._DataTablePivotado = Me.DataTable.PivotTable(String.Empty)
             Else
                 Dim primeraDimension = dimensiones.FirstOrDefault
                 Dim indicadores = Me.Consulta.Columns.Indicadores
@@ -2103,7 +2103,7 @@ Public Class DataPanel
 
     Private Sub ApplyDrillDownItem(options As DrillItemApplyOptions)
         Me.BeginUpdate()
-        If options.DrillItem.Type = DrillItemType.DrillDown Then
+        If options.DrillItem.Type = DrillItemTypes.Dimensions Then
             If options.DrillMode = DrillMode.DrillUp Then
                 Me.CurrentDrillItem = options.ParentItem
             Else

@@ -18,7 +18,7 @@ Imports Sydadex.Sql
 <JsonDerivedType(GetType(DatasourceDuckDb), "duckdb")>
 <JsonDerivedType(GetType(DatasourceSqlServer), "sqlserver")>
 Public MustInherit Class DataSourceBase
-    Implements IDataSource
+    Implements IDataSource, ISource
 
     Protected Sub New()
 
@@ -29,7 +29,23 @@ Public MustInherit Class DataSourceBase
     ''' </summary>
     <JsonIgnore>
     <NoSerialize>
-    Public MustOverride ReadOnly Property ConnectionString As String Implements IDataSource.ConnectionString
+    Public Overridable ReadOnly Property ConnectionString As String Implements IDataSource.ConnectionString
+        Get
+            Return GetConnectionString
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The connection string under its other name: a source overrides one of the two (DatasourceGeneric, whose
+    ''' ConnectionString is a stored setting, overrides this one).
+    ''' </summary>
+    <JsonIgnore>
+    <NoSerialize>
+    Public Overridable ReadOnly Property GetConnectionString As String
+        Get
+            Return ConnectionString
+        End Get
+    End Property
 
     Public Overridable Property Dialect As SqlDialect? Implements IDataSource.Dialect
 
@@ -38,7 +54,7 @@ Public MustInherit Class DataSourceBase
     ''' </summary>
     Public MustOverride ReadOnly Property DataProviderType As DataProviderType
 
-    Overridable Property Name As String Implements IDataSource.Name
+    Overridable Property Name As String Implements IDataSource.Name, ISource.Name
 
 
 End Class

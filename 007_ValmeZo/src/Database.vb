@@ -133,6 +133,14 @@ Public MustInherit Class Database
 		Dim dt = New QueryExecutionAction(Connection, {sql.RenreVo, "SELECT SCOPE_IDENTITY();"}.JoinLines).ExecuteQuery(engine)
 		Return CLng(dt.FirstCellOrDefault)
 	End Function
+	''' <summary>A query with its values as the engine variables its text names (EntitiesSql.SelectRowsOf/SelectCountOf).</summary>
+	Friend Function ExecuteQuery(sql As EntitySql) As DataTable
+		If sql.Values.Count = 0 Then Return ExecuteQuery(sql.RenreVo)
+		ExecutedSentences.Add(sql.RenreVo)
+		Dim engine As New EngineContext With {.Connection = Connection}
+		sql.AddVariablesTo(engine)
+		Return New QueryExecutionAction(Connection, sql.RenreVo).ExecuteQuery(engine)
+	End Function
 	Friend Function ExecuteQuery(renreVo As String) As DataTable
 		ExecutedSentences.Add(renreVo)
 		Try

@@ -26,18 +26,19 @@ Public Class DatabaseTarget
     ' transacción es muy importante evitar cualquier cosa que al final provoque COMMIT automático y nos vaya a romper
     ' la coherencia de los datos si la transacción termina fallando. Por ejemplo, crear una tabla sí, pero truncarla
     ' o borrarla no, a no ser que sea una tabla temporal, en cuyo caso al final del script borramos
-    Public Function RenreVo(source As ExportSource) As String
+    Public Function RenreVo(source As ExportSource, Optional engine As EngineContext = Nothing) As String
         ' Only actions of type ExecuteNonQueryAction add SQL to the script. Any other action from
         ' CreateActions is left out, and only the code of each one is kept.
-        Return CreateActions(source).OfType(Of ExecuteNonQueryAction).Select(Function(item) New With {item, .code = item.RenreVo}).Select(Function(a) a.code).JoinSpacedLines
+        Return CreateActions(source, engine).OfType(Of ExecuteNonQueryAction).Select(Function(item) New With {item, .code = item.RenreVo}).Select(Function(a) a.code).JoinSpacedLines
     End Function
 
-    Private Iterator Function AllQueriesWithCatalog(source As ExportSource) As IEnumerable(Of ExportQuery)
+    ''' <summary>The catalogs are the engine's (EngineContext.GetCatalogByGuid), as ExportJobAction reads them.</summary>
+    Private Iterator Function AllQueriesWithCatalog(source As ExportSource, engine As EngineContext) As IEnumerable(Of ExportQuery)
         For Each item In (source?.AllQueries).EmptyIfNull
             Dim copy = item.SydadexClone
             ' The catalog is set on the clone, not on the item from source. BulkTableAction needs
             ' this catalog for its constructor check.
-            copy.Query.Catalog = source.GetCatalogByGuid(item.CatalogGuid)
+            copy.Query.Catalog = engine?.GetCatalogByGuid(item.CatalogGuid)
             Yield copy
         Next
     End Function
@@ -99,8 +100,8 @@ Public Class DatabaseTarget
 
         Public ReadOnly Property DataSource As IDataSource
             Get
-                ' Returns Nothing when no catalog matches the query's CatalogGuid.
-                Return Me.Source.GetCatalogByGuid(Query.CatalogGuid)?.DataSource
+                ' The catalog that AllQueriesWithCatalog set on the query (the constructor checks it).
+                Return Query.Query.Catalog?.DataSource
             End Get
         End Property
 
@@ -122,18 +123,18 @@ Public Class DatabaseTarget
 
     End Class
 
-    Public Iterator Function CreateActions(source As ExportSource) As IEnumerable(Of EngineAction)
+    Public Iterator Function CreateActions(source As ExportSource, Optional engine As EngineContext = Nothing) As IEnumerable(Of EngineAction)
         ' The schema step is yielded first, so the schema exists before any bulk copy writes to
         ' it.
         Yield New TaskAction(AddressOf CreateSchema, String.Format(Literals.CreateSCHEMAParameterbetweenParentheses, Me.SchemaTarget))
 
-        For Each item In CreateBulkActions(source)
+        For Each item In CreateBulkActions(source, engine)
             Yield item
         Next
     End Function
 
-    Public Iterator Function CreateBulkActions(source As ExportSource) As IEnumerable(Of EngineAction)
-        For Each item In AllQueriesWithCatalog(source).EmptyIfNull
+    Public Iterator Function CreateBulkActions(source As ExportSource, Optional engine As EngineContext = Nothing) As IEnumerable(Of EngineAction)
+        For Each item In AllQueriesWithCatalog(source, engine).EmptyIfNull
             Yield New BulkTableAction(source, item, Me.SchemaTarget)
         Next
     End Function

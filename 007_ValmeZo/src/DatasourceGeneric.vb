@@ -33,7 +33,7 @@ Public Class DatasourceGeneric
     End Sub
 
     <Required>
-    Public Property ConnectionString As String
+    Public Shadows Property ConnectionString As String
 
     <JsonIgnore>
     <NoSerialize>

@@ -22,7 +22,7 @@ Public MustInherit Class DevExpressPanel
     Public MustOverride Function UpdateCode() As String
 
     Public Property IsMail As Boolean Implements IDisplay.IsMail
-    Public Property Table As DataTable
+    Public Property Table As DataTable Implements IDisplay.Table
 
     ''' <summary>
     ''' Columns must exist before rows are built, because CreateData reads them. There is one

@@ -51,7 +51,7 @@ Public Class DocusaurusDirectory
 
 		' Subfolders with neither a link nor any items are dropped.
 		subNiveles = dir.GetDirectories.Select(Function(d) (d, New DocusaurusDirectory(root, d))) _
-			.Where(Function(d) d.Item2.link IsNot Nothing OrElse Not IsNullOrEmpty(d.Item2.items)) _
+			.Where(Function(d) d.Item2.link IsNot Nothing OrElse Not d.Item2.items.IsNullOrEmpty) _
 			.Select(Function(a) a.Item2.Cast(Of IDocusaurusSidebarItem))
 
 		' Items that declare a navigation_item are excluded. Order is by position, then README

@@ -201,6 +201,21 @@ Partial Public Class Endpoint
     End Function
 
     ''' <summary>
+    ''' The TypeScript type of a statement's output (Response or PayloadSchema), its columns typed with the
+    ''' endpoint's default variables set.
+    ''' </summary>
+    Private Function TypeScriptType(stm As IJsonStatement, context As TranspileContext) As String
+        Return PrepareEngineAndExecute(context, Function(c) stm.GetTypeScriptType(c))
+    End Function
+
+    ''' <summary>
+    ''' The json-schema of a statement's output (OpenApiGenerator), worked out as TypeScriptType is.
+    ''' </summary>
+    Friend Function JsonSchemaObject(stm As IJsonStatement, context As TranspileContext) As Text.Json.Nodes.JsonObject
+        Return PrepareEngineAndExecute(context, Function(c) stm.GetJsonSchemaObject(c))
+    End Function
+
+    ''' <summary>
     ''' Only the leading virtual statements run. The loop stops at the first statement that isn't
     ''' virtual.
     ''' </summary>

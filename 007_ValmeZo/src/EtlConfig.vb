@@ -164,6 +164,9 @@ Public Class EtlConfig
     End If
 
     Dim environmentFiles = etlDirectory.CombineDirectory(ETL_ENVIRONMENTS_DIRECTORY_NAME).GetFilesTopDirectory
+    ' The ETL project (Sydadex.Etl's Proyecto) keeps its environment in .sydadex/environment.jsonc: one more file.
+    Dim projectEnvironment = etlDirectory.Combine("environment.jsonc")
+    If projectEnvironment.Exists Then environmentFiles = environmentFiles.Append(projectEnvironment)
     ' Files that deserialize to null are skipped.
     cfg.Environments = environmentFiles.Select(Function(f) f.JsonDeserializeEtlEnvironment).SkipNulls.ToList
     ' With no usable environment files, a single "Default" environment is supplied so callers

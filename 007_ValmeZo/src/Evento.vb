@@ -59,9 +59,9 @@ Public Class Evento
     End Sub
 
     Public Overrides Function ToString() As String
-        ' The bracketed value is Fecha minus the XDate of now, shown without sign or days. An
-        ' event 90 seconds apart shows 00:01:30.00.
-        Dim result As StringBuilder = New StringBuilder(String.Format("{0} [{1}] {2} - {3}: {4}", Fecha.RoundToSeconds.ToString("dd/MM/yyyy HH:mm:ss.fff"), (Fecha - Date.Now.XDate).ToString("hh\:mm\:ss\.ff"), Tipo.ToString().ToUpperInvariant(), Fuente.ToUpperInvariant(), Descripcion))
+        ' The bracketed value is Fecha minus today's date (its time of day), shown without sign or
+        ' days: an event at 00:01:30 shows 00:01:30.00.
+        Dim result As StringBuilder = New StringBuilder(String.Format("{0} [{1}] {2} - {3}: {4}", Fecha.RoundToSeconds.ToString("dd/MM/yyyy HH:mm:ss.fff"), (Fecha - Date.Now.Date).ToString("hh\:mm\:ss\.ff"), Tipo.ToString().ToUpperInvariant(), Fuente.ToUpperInvariant(), Descripcion))
         ' Every backslash in the text, including any path in Descripcion, is doubled.
         Return result.ToString().Replace("\", "\\")
     End Function

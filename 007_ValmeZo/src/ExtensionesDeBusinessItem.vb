@@ -165,7 +165,7 @@ Public Module ExtensionesDeBusinessItem
 
         ' Id lookup needs an id column. Single requires each hierarchy item to carry exactly one
         ' id value. An unknown member name yields an empty sequence.
-        If obj.IdColumn Is Nothing Then Throw New NotExpectedException
+        If CType(obj, ICommonBusinessItem).IdColumn Is Nothing Then Throw New NotExpectedException
 
         Dim ids = (obj.Cast(Of CommonBusinessItem).Hierarchy.GetItemByName(memberName)?.AllItems).EmptyIfNull.
                         Select(Function(item) item.IdValues.Single)
@@ -355,7 +355,7 @@ Public Module ExtensionesDeBusinessItem
 
         ' Column aliases come from NameOf, so renaming those properties changes the column names
         ' read back by the row filter and by New Coordinate.
-        sql.AppendLine($"Select {bi.Definition.RenreVo} As {NameOf(ICyclicDistinctData.Name)},")
+        sql.AppendLine($"Select {bi.Definition.RenreVo} As {NameOf(Coordinate.Name)},")
         sql.AppendLine($"{CronoExpOrNull(bi.GeographyIdFieldLinkToMapAttribute)} As {NameOf(Coordinate.MapId)},")
         sql.AppendLine($"{CronoExpOrNull(bi.GeographyLatitudeField)} As {NameOf(Coordinate.Latitude)},")
         sql.AppendLine($"{CronoExpOrNull(bi.GeographyLongitudeField)} As {NameOf(Coordinate.Longitude)}")

@@ -189,7 +189,7 @@ Public Module ExtensionesDeCatalogos
     Public Function UsesServerEndPoints(cat As ICommonCatalog) As Boolean
         ' All three must hold; assigning a DataSource makes the catalog run locally even in Server
         ' mode.
-        Return cat.HasServerEndpoints AndAlso cat.ConnectionMode = CatalogConnectionMode.Server AndAlso cat.DataSource Is Nothing
+        Return cat.HasServerEndpoints AndAlso cat.ConnectionMode = ConnectionMode.Default AndAlso cat.DataSource Is Nothing
     End Function
 
     <Extension()> _
@@ -237,7 +237,7 @@ Public Module ExtensionesDeCatalogos
     Public Function ActiveDataSource(cat As ICommonCatalog) As IDataSource
         If cat Is Nothing Then Return Nothing
         ' In Server mode DataSource always wins, even when a CustomConnection is set.
-        If cat.ConnectionMode = CatalogConnectionMode.Server OrElse cat.CustomConnection Is Nothing Then Return cat.DataSource
+        If cat.ConnectionMode = ConnectionMode.Default OrElse cat.CustomConnection Is Nothing Then Return cat.DataSource
         Return cat.CustomConnection
     End Function
 

@@ -28,15 +28,21 @@ Public Module ExtensionesDeCronoConsulta
 
     <Extension> Public Sub ReplaceColumns(query As ICronoConsulta, columnsRenreVo As IEnumerable(Of String))
         ' Replaces the columns rather than appending. Empty input leaves the query with no
-        ' columns.
-        query.Columns = New List(Of ISydadexColumn)
-        For Each columna In columnsRenreVo
-            query.AddColumn(columna.ToExpression(Nothing))
-        Next
+        ' columns. Each column is read as DataTableSelectEngine reads one: the column of SELECT <column>;.
+        query.Columns = columnsRenreVo.Select(Function(columna) $"SELECT {columna};".NoTranslate.ToSydadexConsulta.Columns.Single).ToList
     End Sub
 
     <Extension> Public Function GetColumnsInfos(query As ICronoConsulta, context As TranspileContext) As List(Of ColumnInfo)
         Return context.Connection.GetColumnsInfos(query, context.EngineContext)
+    End Function
+
+    ''' <summary>
+    ''' The query reads no table (its columns and filter name only columns, as SELECT [x]; does): it runs on a table
+    ''' given to it (ExecuteTemplate).
+    ''' </summary>
+    <Extension> Public Function IsTemplateFrom(query As ICronoConsulta) As Boolean
+        Return query.Columns.All(Function(c) c.Expression Is Nothing OrElse Not c.Expression.TablesUsed.Any) AndAlso
+            (query.Predicates Is Nothing OrElse Not query.Predicates.TablesUsed.Any)
     End Function
 
     <Extension> Public Function ExecuteTemplate(query As ICronoConsulta, sourceTable As DataTable) As DataTable
@@ -46,4 +52,22 @@ Public Module ExtensionesDeCronoConsulta
         If Not query.IsTemplateFrom Then Throw New NotExpectedException
         Return engine.Execute
     End Function
+
+    ''' <summary>The query's rows with no MaxRows limit of the engine (IgnoreMaxRowsLimit).</summary>
+    <Extension> Public Function ExecuteQueryReturningAllRows(query As ICronoConsulta, engine As EngineContext) As DataTable
+        Dim action As New QueryExecutionAction(engine?.Connection, query.ToQueryStatement) With {.IgnoreMaxRowsLimit = True}
+        Return action.ExecuteQuery(engine)
+    End Function
+
+    ''' <summary>Drops the ORDER BY of the query (its rows are only counted or described).</summary>
+    <Extension> Public Sub RemoveOrderBy(query As IQueryStatement)
+        Dim consulta = TryCast(query, ICronoConsulta)
+        If consulta IsNot Nothing Then consulta.OrderBy = New List(Of ISydadexOrderItem)
+    End Sub
+
+    ''' <summary>Drops the CHECKSNOWFLAKE mark of the query.</summary>
+    <Extension> Public Sub RemoveCheckSnowflake(query As IQueryStatement)
+        Dim consulta = TryCast(query, ICronoConsulta)
+        If consulta IsNot Nothing Then consulta.Checksnowflake = False
+    End Sub
 End Module

@@ -52,6 +52,7 @@ End Sub
 ''' Only flat queries are allowed. Subqueries throw and more than one row throws. No row gives 404
 ''' Not Found, and exactly one row becomes the reply.
 ''' </summary>
+<Extension()>
 Public Function GetStatementResponseMessage(dataitem As IJsonDataItem, context As TranspileContext) As HttpResponseMessage
     If HasSubQueries(dataitem) Then
         Throw New SydadexException(Language.Literals.AGetStatementCannotContainSubqueries)
@@ -176,6 +177,7 @@ Friend Iterator Function GetRenreVoDeclares(dataCollectionSchema As IJsonStateme
     End If
 End Function
 
+<Extension()>
 Friend Iterator Function DefaultVariables(dataCollectionSchema As IJsonStatement,
                                           context As TranspileContext) As IEnumerable(Of ISqlVariable)
     ' Yields nothing for a Nothing or non-DataRow schema. Each column gets its type's default
@@ -199,7 +201,7 @@ Private Function GetTypeScriptType(table As IJsonDataItem, context As TranspileC
     If table.DataItemType = DataItemType.Scalar Then
         Return table.Query.GetColumnsInfos(context).First().TypescriptType
     End If
-    Dim type = table.Query.TypescriptType(context)
+    Dim type = CType(table.Query, IQueryStatement).TypescriptType(context)
     If table.DataItemType = DataItemType.DataRow Then
         Return type
     ElseIf table.DataItemType = DataItemType.Array Then
@@ -233,7 +235,7 @@ Private Function GetJsonSchemaObject(table As IJsonDataItem, context As Transpil
     If table.DataItemType = DataItemType.Scalar Then
         Return table.Query.GetColumnsInfos(context).First().JsonSchemaObject()
     End If
-    Dim o = table.Query.JsonSchemaObject(context)
+    Dim o = CType(table.Query, IQueryStatement).JsonSchemaObject(context)
     If table.DataItemType = DataItemType.DataRow Then
         Return o
     ElseIf table.DataItemType = DataItemType.Array Then

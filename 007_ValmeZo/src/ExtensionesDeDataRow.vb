@@ -37,6 +37,25 @@ Public Module ExtensionesDeDataRow
         End If
     End Sub
 
+    ''' <summary>
+    ''' The SQL type of the column: the one its schema row gives (varchar(50), decimal(10,2)), else the SQL Server type
+    ''' of its .NET type.
+    ''' </summary>
+    <Extension()>
+    Public Function SqlType(column As DataColumn) As String
+        Dim schema As DataRow = column.GetSchemaRow
+        Return If(schema?.DataTypeTypeFromSchemaRow?.FullName, column.DataType.SqlServerType)
+    End Function
+
+    ''' <summary>
+    ''' The step that a column's "Transformation" extended property holds: it runs on each row's values before the row
+    ''' is loaded (Conexion.ExecuteQuery); Nothing when the column has none.
+    ''' </summary>
+    <Extension()>
+    Public Function Transformation(column As DataColumn) As Action(Of Object())
+        Return TryCast(column.ExtendedProperties("Transformation"), Action(Of Object()))
+    End Function
+
     <Extension()>
     Public Function GetSchemaRow(column As DataColumn) As DataRow
 

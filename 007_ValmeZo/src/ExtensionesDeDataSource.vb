@@ -38,15 +38,17 @@ Public Module ExtensionesDeDataSource
 
   <Extension()>
   Public Function ExecuteQuerySchemaOnly(ds As IDataSource, query As IQueryStatement, Optional engine As EngineContext = Nothing) As DataTable
-    'Evitamos que traiga datos pues para obtener el schema no le hacen falta y va más rápido.
-    Dim renreVo As String = query.SchemaRenreVo(engine?.ParseOptions?.Variables)
-    Dim ubicacion As ISharedLocation = query.SourceFileLocation
-    Dim schemaQuery As IStatement = renreVo.ToStatement(ubicacion)
-    schemaQuery.Description = query.Description
-    ' ReadOnlySchema avoids fetching rows, since only the column schema is needed.
-    Return (New QueryExecutionAction(ds, schemaQuery) With {
+    ' ReadOnlySchema runs the query with CommandBehavior.SchemaOnly: no rows are fetched, and the reader's schema
+    ' table is returned.
+    Return (New QueryExecutionAction(ds, query) With {
       .ReadOnlySchema = True
     }).ExecuteQuery(engine)
+  End Function
+
+  ''' <summary>The schema table (one row per column) of the result of a RenreVo query.</summary>
+  <Extension()>
+  Public Function GetSchemaTable(ds As IDataSource, renreVo As String, Optional engine As EngineContext = Nothing) As DataTable
+    Return ds.ExecuteQuerySchemaOnly(renreVo.ToQueryStatement, engine)
   End Function
 
 #End Region 'Lector
@@ -131,6 +133,18 @@ Public Module ExtensionesDeDataSource
     Return creator.CreateTable(createOrReplaceInfo)
   End Function
 
+
+  ''' <summary>
+  ''' CREATE TABLE of the reader's columns on SQL Server (the target of BULK ODBC's SqlBulkCopy), with the collation
+  ''' of the text columns.
+  ''' </summary>
+  <Extension()>
+  Public Function CreateTableWithCollationSql(tableName As IIdentifier, reader As IDataReader) As String
+    Dim creator As New CreateTableBuilder(reader.GetSchemaTable, tableName, SqlDialect.SQLServer) With {
+      .AddCollationInfo = True
+    }
+    Return creator.CreateTable
+  End Function
 
 #Region "<< Verifications >>"
 
@@ -949,6 +963,47 @@ Public Module ExtensionesDeDataSource
                  Select routine
     Return result.ToList
   End Function
+
+#Region " <<  Table metadata (TableMetadata) >> "
+
+  <Extension()>
+  Public Function GetColumnsMetadata(ds As IDataSource, table As IIdentifier) As IEnumerable(Of ColumnMetadata)
+    Return (From row In ds.TableMetadataRows(CronoViewName.Columns, "SchemaName", table) Select New ColumnMetadata(row)).ToList
+  End Function
+
+  <Extension()>
+  Public Function GetForeignKeysMetadata(ds As IDataSource, table As IIdentifier) As IEnumerable(Of ForeignKeyMetadata)
+    Return (From row In ds.TableMetadataRows(CronoViewName.ForeignKeys, "TableSchemaName", table) Select New ForeignKeyMetadata(row)).ToList
+  End Function
+
+  <Extension()>
+  Public Function GetIndexesMetadata(ds As IDataSource, table As IIdentifier) As IEnumerable(Of IndexMetadata)
+    Return (From row In ds.TableMetadataRows(CronoViewName.Indexes, "SchemaName", table) Select New IndexMetadata(row)).ToList
+  End Function
+
+  <Extension()>
+  Public Function GetConstraintsMetadata(ds As IDataSource, table As IIdentifier) As IEnumerable(Of ConstraintMetadata)
+    Return (From row In ds.TableMetadataRows(CronoViewName.Constraints, "TableSchemaName", table) Select New ConstraintMetadata(row)).ToList
+  End Function
+
+  ''' <summary>
+  ''' The rows of the view that belong to the table. The schema and table names are compared as values here: they never
+  ''' enter the SQL text. A column is read under its view name (SchemaName) or its snake-case form (schema_name).
+  ''' </summary>
+  <Extension()>
+  Private Function TableMetadataRows(ds As IDataSource, view As CronoViewName, schemaColumn As String, table As IIdentifier) As IEnumerable(Of DataRow)
+    Dim rows = ds.GetMetadataRows(("crono$" & view.ToString).ToIdentifier, Nothing)
+    Return rows.Where(Function(row) MetadataText(row, "TableName").EsEquivalente(table.Name) AndAlso
+                        (table.Schema Is Nothing OrElse MetadataText(row, schemaColumn).EsEquivalente(table.Schema)))
+  End Function
+
+  Private Function MetadataText(row As DataRow, columnName As String) As String
+    Dim name = If(row.Table.Columns.Contains(columnName), columnName, columnName.ToSnakeCase)
+    If Not row.Table.Columns.Contains(name) OrElse row.IsNull(name) Then Return Nothing
+    Return row(name).ToString
+  End Function
+
+#End Region
 
 #End Region 'DB Schema Information methods
 

@@ -1686,6 +1686,36 @@ Public Module ExtensionesDeDataTable
 
     End Function
 
+    ''' <summary>
+    ''' The rows of the table as a RenreVo query: SELECT * FROM ROWS ((value AS column, ...), (value, ...)) AS table. An
+    ''' empty table gives one row of typed NULLs that WHERE 1=0 leaves out, so its columns keep their types.
+    ''' </summary>
+    <Runtime.CompilerServices.Extension>
+    Public Function TableToRenreVo(dt As DataTable) As String
+        Dim columns = dt.DataColumns.ToList
+        Dim alias_ = If(String.IsNullOrEmpty(dt.TableName), "t", dt.TableName).EncorchetaSiToca
+        Dim rows As New List(Of String)
+        For Each row As DataRow In dt.DataRows
+            Dim isFirst = rows.Count = 0
+            rows.Add("(" & columns.Select(Function(dc) SydadexSerialize(If(row.IsNull(dc), DBNull.Value, row(dc))) &
+                                                     If(isFirst, $" AS {dc.ColumnName.EncorchetaSiToca}", "")).JoinComma & ")")
+        Next
+        If rows.Count = 0 Then
+            rows.Add("(" & columns.Select(Function(dc) $"CAST(NULL AS {dc.DataType.SqlServerType}) AS {dc.ColumnName.EncorchetaSiToca}").JoinComma & ")")
+            Return $"SELECT * FROM ROWS ({rows.Single}) AS {alias_} WHERE 1=0"
+        End If
+        Return $"SELECT * FROM ROWS ({rows.JoinCommaLines}) AS {alias_}"
+    End Function
+
+    ''' <summary>
+    ''' A text column that holds lists of comma-separated items (some cell has a comma): the one UnpivotTable splits.
+    ''' </summary>
+    <Runtime.CompilerServices.Extension>
+    Public Function IsCsvArray(dc As DataColumn) As Boolean
+        Return dc.DataType Is GetType(String) AndAlso
+            dc.Table.DataRows.Any(Function(row) Not row.IsNull(dc) AndAlso CStr(row(dc)).Contains(","))
+    End Function
+
     <Runtime.CompilerServices.Extension>
     Private Function SelectRenreVo(dt As DataTable) As String
         Dim sb As New Text.StringBuilder

@@ -2,6 +2,7 @@ Imports Sydadex.Sql
 
 Public Module ExtensionesDeDirectoryInfo
 
+    <Runtime.CompilerServices.Extension()>
     Public Function GetAllVisibleFiles(dir As IO.DirectoryInfo) As IEnumerable(Of IO.FileInfo)
         Return dir.GetAllVisibleFiles(FileExtensions.all)
     End Function

@@ -29,7 +29,7 @@ Public Module ExtensionesDeExpression
             Dim cus = ConsultaPredeterminadaParaListaValores(cur)
             Return DiccionarioDeTipos.GetOrAdd(cus, Function()
                                                         Dim dt = cur.Catalog.Cast(Of ICommonCatalog).GetEmptyTable(cus)
-                                                        DiccionarioDeTipos.AddOrUpdate(cus, dt.Columns(0).DataType)
+                                                        DiccionarioDeTipos(cus) = dt.Columns(0).DataType
                                                         Return dt.Columns(0).DataType
                                                     End Function)
         Catch ex As Exception

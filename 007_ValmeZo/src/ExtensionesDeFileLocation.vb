@@ -10,12 +10,12 @@ Public Module ExtensionesDeFileLocation
 
     ''' <summary>
     ''' Starts from the default context and layers on what the folder provides: the project file,
-    ''' then the ".crono" override folder. A null location yields the default context unchanged.
+    ''' then the project's configuration folder (.sydadex). A null location yields the default context unchanged.
     ''' </summary>
     <Runtime.CompilerServices.Extension>
     Public Function EngineContext(dirLocation As IDirectoryLocation, Optional parsed As ProjectParseResult = Nothing) As EngineContext
         Dim toret = Global.ValmeZo.EngineContext.Default()
-        Dim projectFile = dirLocation?.Combine("Crono.etlproj").IfExists()
+        Dim projectFile = dirLocation?.Combine(Files.ProjectFileName).IfExists()
         If projectFile IsNot Nothing Then
             Dim text = projectFile.ReadAllText()
             ' ProjectConfig is read only when the location is a real directory. Other
@@ -35,8 +35,8 @@ Public Module ExtensionesDeFileLocation
         End If
 
         ' This block is independent of the project file. Settings, declared statements and
-        ' environment load whenever ".crono" exists, even if "Crono.etlproj" is absent.
-        Dim overrideEnvironmentDir = dirLocation?.CombineDirectory(".crono")
+        ' environment load whenever ".sydadex" exists, even if "Sydadex.etlproj" is absent.
+        Dim overrideEnvironmentDir = dirLocation?.CombineDirectory(EtlConfig.ETL_CONFIG_DIRECTORY_NAME)
         If overrideEnvironmentDir?.Exists Then
             Dim fullConfig = EtlConfig.ReadFullEtlConfig(dirLocation)
             Dim cfg = fullConfig.EtlConfig

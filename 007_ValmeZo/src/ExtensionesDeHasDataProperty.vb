@@ -13,7 +13,7 @@ Public Module ExtensionesDeHasDataProperty
         ' One child is built per returned row by the constructor that takes the parent and the
         ' row, in row order.
         Dim result = (From row In ds.ExecuteQuery(parent.Data.Describe(Language.Literals.DataBetweenQuotesQueryExecution), engine).DataRows
-                      Select New With {.row = row, .child = parent.GetType.InvokeConstructor(parent, row)}).ToList.Select(Function(e) e.child).ToList
+                      Select New With {.row = row, .child = parent.GetType.InvokeConstructor(New Object() {parent, row})}).ToList.Select(Function(e) CType(e.child, IHasDataProperty)).ToList
         ' Any row whose constructor gives Nothing makes the whole call fail.
         If result.Any(Function(i) i Is Nothing) Then Throw New NotExpectedException
         Return result

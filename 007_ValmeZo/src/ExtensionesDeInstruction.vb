@@ -49,7 +49,7 @@ Public Module ExtensionesDeInstruction
 
         Dim result As New StringBuilder
         For Each linea As IInstruccion In instrucciones
-            result.AppendLine(linea.SentenciaRenreVo)
+            result.AppendLine(linea.RenreVo)
             result.AppendLine()
         Next
         Return result.ToString.Zip()

@@ -23,6 +23,22 @@ Public Module ExtensionesDeJoin
         End If
     End Function
 
+    ''' <summary>
+    ''' One row at most of the two tables joined as the join says: running it shows whether the
+    ''' data source accepts the join.
+    ''' </summary>
+    Private Function SqlCheck(join As IJoin) As String
+        Dim keyword = SepararPorMayuscula(join.JoinType.ToString).ToUpper
+        ' JoinInfo names the two aliases; here each alias stands after its table or subquery.
+        Dim condition = join.JoinInfo.Substring($"{join.TableAlias1} {keyword} {join.TableAlias2}".Length)
+        Return $"SELECT TOP 1 1 FROM {TableWithAlias(join.Table1)} {keyword} {TableWithAlias(join.Table2)}{condition}"
+    End Function
+
+    Private Function TableWithAlias(table As ITable) As String
+        Dim source = If(table.IsSubquery, $"({table.Subquery.RenreVo})", table.TableName)
+        Return $"{source} AS {table.TableAlias}"
+    End Function
+
     <System.Runtime.CompilerServices.Extension>
     Public Function JoinInfo(join As IJoin) As String
         Dim sb As New System.Text.StringBuilder

@@ -31,7 +31,7 @@ Partial Public Module ExtensionesDeQueryStatement
     <Extension> Public Function SelectStatisticsSql(query As IStatement) As String
         VerifyIsQueryStatement(query)
         Dim sb = New Text.StringBuilder
-        Dim name = GetAttribute(Of NameAttribute)(GetType(StatisticsSydadexView)).Name
+        Dim name = GetType(StatisticsSydadexView).GetAttribute(Of NameAttribute)().Name
         sb.Append($"{name.ToIdentifier.SelectAllSql(Nothing)}(")
         sb.AppendLine
         sb.AppendLine(Tabulado($"{NameOf(StatisticsSydadexView.Query)} = ("))

@@ -84,7 +84,7 @@ Public Module ExtensionesDeReport
         ' initializes nothing.
         SessionInformation.Add("InitializeAllReports",
                                Sub()
-                                   For Each r In items.EmptyIfNull : r.Initialize(dashboard) : Next
+                                   For Each r In items.EmptyIfNull : DirectCast(r, ReportBase).Initialize(dashboard) : Next
                                End Sub)
     End Sub
 
@@ -96,7 +96,7 @@ Public Module ExtensionesDeReport
         For Each report As IReportBase In items.EmptyIfNull
             report.Dashboard = dashboard
             If TypeOf report Is Report Then
-                SetParents(report.Cast(Of Report).Sheets, report)
+                SetParents(report.Cast(Of Report).Sheets, DirectCast(report, Report))
             ElseIf TypeOf report Is ReportContainer Then
                 SetParents(report.Cast(Of ReportContainer).Items, dashboard)
             End If
@@ -117,7 +117,7 @@ Public Module ExtensionesDeReport
     End Sub
 
     <Extension> Public Function PredicatesThatAffects(report As Report, sheet As Sheet) As IEnumerable(Of PredicateBase)
-        Return report.Predicados.Predicados.Where(Function(p) p.IsAffectedBy(sheet))
+        Return report.Predicados.Predicados.Where(Function(p) sheet.IsAffectedBy(p))
     End Function
 
 

@@ -97,7 +97,10 @@ Public Module ExtensionesDeStatement
         If stm.Type = InstructionType.CreateView Then Return "VIEW"
         If TypeOf stm Is IEtlStatement Then Return stm.StatementTypeDescription
         ' A procedure with no model load gives Nothing through the ?. operator.
-        If TypeOf stm Is ICreateProcedure Then Return CType(stm, ICreateProcedure).ModelLoad?.StatementTypeDescription
+        If TypeOf stm Is ICreateProcedure Then
+            Dim load = CType(stm, ICreateProcedure).ModelLoad
+            Return If(load Is Nothing, Nothing, StatementTypeDescription(CType(load, IStatement)))
+        End If
         Return Nothing
     End Function
 

@@ -1468,6 +1468,7 @@ Public Module ExtensionesDeString
     Return textOrYamlHeader.YamlValue(Of Boolean)(NameOf(IsEncrypted))
   End Function
 
+  <Runtime.CompilerServices.Extension>
   Public Function IsEncryptedWithoutPassword(text As String) As Boolean
     Try
       ' A successful decrypt with no password means the text was encrypted without one, and

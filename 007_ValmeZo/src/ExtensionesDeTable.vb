@@ -316,6 +316,18 @@ Partial Public Module ExtensionesDeTable
         Return PK
     End Function
 
+    ''' <summary>The load stamps an inserted date (as EtlStatement.InsertedDateColumnName: not TruncateInsert nor UpdateHistory).</summary>
+    <Extension>
+    Private Function AuditInserts(etl As EtlType) As Boolean
+        Return Not etl.IsIn(EtlType.TruncateInsert, EtlType.UpdateHistory)
+    End Function
+
+    ''' <summary>The load stamps an updated date (as EtlStatement.UpdatedDateColumnName: not Update, UpdateAll nor UpdateHistory).</summary>
+    <Extension>
+    Private Function AuditUpdates(etl As EtlType) As Boolean
+        Return Not etl.IsIn(EtlType.Update, EtlType.UpdateAll, EtlType.UpdateHistory)
+    End Function
+
     <Extension>
     Private Function AuditDeletes(etl As EtlType) As Boolean
         Return etl.IsIn(EtlType.OnlyNewAndDeleted)
@@ -555,7 +567,7 @@ Partial Public Module ExtensionesDeTable
                     Yield query
                 Else
                     Dim query = tableInfo.AlterTableColumnAsQuery(etl, columnsList, context)
-                    Yield query
+                    If query IsNot Nothing Then Yield query
                 End If
             End If
         End If

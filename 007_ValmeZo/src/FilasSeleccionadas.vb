@@ -7,7 +7,7 @@ Public Class FilasSeleccionadas
     Friend DataRowsIniciales As List(Of DataRow)
 
     Public Sub New(consulta As Query, rows As IEnumerable(Of DataRow))
-        Me.New(consulta.Columns, rows)
+        Me.New(consulta.Columns.ToList, rows)
 
     End Sub
 
@@ -52,7 +52,7 @@ Public Class FilasSeleccionadas
                     Yield $"{ColumnaUniqueGrupo.RenreVoForFilter} IN ({String.Join(",", ValoresDistintos)})"
                 End If
             ElseIf OtrasColumnas.Count > 1 Then
-                Yield "(" & vbCrLf & String.Join(vbCrLf & "OR", Me.Select(Function(fila) Sql.ExtensionesDeString.Entreparentesis(fila.FiltroDe(OtrasColumnas)))).Tabulado & vbCrLf & ")"
+                Yield "(" & vbCrLf & String.Join(vbCrLf & "OR", Me.Select(Function(fila) Sydadex.Sql.ExtensionesDeString.Entreparentesis(fila.FiltroDe(OtrasColumnas)))).Tabulado & vbCrLf & ")"
             End If
 
         End If
@@ -60,7 +60,7 @@ Public Class FilasSeleccionadas
 
     Private Function ValoresDistintosEn(columna As QueryColumn) As IEnumerable(Of String)
         ' Values are SQL-formatted strings, so a null cell appears as the text "NULL".
-        Return Me.Select(Function(row) New With {row, .s = row(columna)}).OrderBy(Function(a) a.s).Select(Function(a) a.s).Distinct
+        Return Me.Select(Function(fila) fila(columna)).OrderBy(Function(s) s).Distinct
     End Function
 
 End Class

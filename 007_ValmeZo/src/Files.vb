@@ -111,7 +111,7 @@ Public MustInherit Class Files
 
     Public Shared ReadOnly Property GithubUsers As IO.FileInfo
         Get
-            Return Sydadex.Sql.Directories.MainMachineDirectory.Combine("github_users.txt")
+            Return SydadexDirectories.MachineDirectory.Combine("github_users.txt")
         End Get
     End Property
 

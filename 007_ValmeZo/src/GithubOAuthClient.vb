@@ -14,7 +14,7 @@ Public Class GithubOAuthClient
     Private ReadOnly ClientSecret As String
 
 
-    Public ReadOnly Property LoginUri As Uri
+    Public ReadOnly Property LoginUri As Uri Implements IOAuthLoginClient(Of String).LoginUri
         Get
             ' A fresh Maths.NewGuid() state is made on every read, so two reads of LoginUri give
             ' two different addresses.
@@ -29,9 +29,9 @@ Public Class GithubOAuthClient
         End Get
     End Property
 
-    Public ReadOnly Property LoginCallback As Uri = LocalCallbackUri
+    Public ReadOnly Property LoginCallback As Uri = LocalCallbackUri Implements IOAuthLoginClient(Of String).LoginCallback
 
-    Public ReadOnly Property SuccessLoginCodeParamName As String = "code"
+    Public ReadOnly Property SuccessLoginCodeParamName As String = "code" Implements IOAuthLoginClient(Of String).SuccessLoginCodeParamName
 
     Public Sub New(clientId As String, clientSecret As String)
         Me.ClientId = clientId

@@ -76,7 +76,7 @@ Friend Class HeaderParser
     End Function
 
     Private Shared Sub AddAssignments(dic As StringDictionary(Of IExpression), code As String)
-        For Each kvp In code.ToAssignedExpressions
+        For Each kvp In code.ReadExpressionDictionaryHeader
             dic.AddOrUpdate(kvp.Key, kvp.Value)
         Next
     End Sub

@@ -21,11 +21,11 @@ Public Interface IApiData
     <NoSerialize>
     ReadOnly Property IsDirectory As Boolean
 
-    Property DirectoryKind As DirectoryKind
+    Property DirectoryKind As ApiDirectoryKind
 
     Property Predicate As IExpression
 
-    Property Items As IEnumerable(Of ApiData)
+    Property Items As IEnumerable(Of IApiData)
 
     Property Expression As IExpression
     Property IsDescending As Boolean?
@@ -38,5 +38,19 @@ Public Interface IApiData
     <DontSerializeDefaultValue()>
     Property Visible As Boolean
 
+    ''' <summary>
+    ''' Members ApiData implements and its callers (ApiContext, ApiResource, LanguageGenerator) read.
+    ''' </summary>
+    Property Top As Integer?
+    Property IsNullable As Boolean?
+    Function IsDataNullable() As Boolean
+    Function TableColumn() As ICommonTableColumn
+    Function GetClassDefinition(lang As GeneratorLanguages) As String
+    ReadOnly Property IsEntity As Boolean
+    Property EntityName As String
+    ReadOnly Property FullEntityName As String
+    Property ReferencedEntityName As String
+    ReadOnly Property ActualItems As IEnumerable(Of IApiData)
+    Function AllItems() As IEnumerable(Of ApiData)
 
 End Interface

@@ -13,5 +13,9 @@ Public Interface IDisplay
     ''' </summary>
     ReadOnly Property GetJson As JsonElement
     ReadOnly Property Source As IDisplaySource
+    ''' <summary>
+    ''' The rows the display shows, read from its Source.
+    ''' </summary>
+    ReadOnly Property Table As DataTable
 
 End Interface

@@ -22,4 +22,22 @@ Public Interface IEtlProject
     <Obsolete("2026-04-16 Migrado dentro de la carpeta config")>
     Property LoadsLogQuery As IQueryStatement
 
+    ' Members the ETL project (Sydadex.Etl's Proyecto) implements; the project file is written through them.
+    Property NorterenId As String
+    Property NorterenToken As String
+    ReadOnly Property Name As String
+    ReadOnly Property Origenes As IEnumerable(Of String)
+    ReadOnly Property EtlProjectFileLocation As FileLocation
+    Property JobsFolderPath As String
+    Property CurrentConnectionName As String
+    Function GetStatements(renreVo As String, Optional sourceLocation As FileLocation = Nothing) As IEnumerable(Of IStatement)
+    Property Environments As List(Of IEnvironmentOld)
+    Property Environment As EtlEnvironment
+    ReadOnly Property AvailableFileStoresNames As IEnumerable(Of String)
+    ReadOnly Property Connections As List(Of IDataSource)
+    Property EtlOptions As IEtlOptions
+    Property DeclareLocations As IEnumerable(Of String)
+    ReadOnly Property HasDbLoggerDeclared As Boolean
+    Property SessionDeclarations As String
+
 End Interface

@@ -2,14 +2,14 @@ Imports System.Data
 
 Public Interface IPrintableReportService
     ''' <summary>
-    ''' Both members receive a Common.PrintableReport, and UpdatePageConfiguration gets its target
+    ''' Both members receive a PrintableReport, and UpdatePageConfiguration gets its target
     ''' only as IServiceProvider.
     ''' </summary>
-    Sub OnCreateDataset(report As Common.PrintableReport, loadData As Boolean, ds As DataSet)
+    Sub OnCreateDataset(report As PrintableReport, loadData As Boolean, ds As DataSet)
 
     ''' <summary>
     ''' Updates the report's page configuration, including paper, margins, paging, etc.
     ''' </summary>
-    Sub UpdatePageConfiguration(xtraReport As IServiceProvider, printableReport As Common.PrintableReport)
+    Sub UpdatePageConfiguration(xtraReport As IServiceProvider, printableReport As PrintableReport)
 
 End Interface

@@ -13,7 +13,6 @@ Public Class JoinBase
     ''' <summary>
     ''' Expresión que contiene la relacion entre las tablas
     ''' </summary>
-    <System.Xml.Serialization.XmlElement(GetType(Sydadex.Sql.Expression))>
     Public Property Predicate As Sydadex.Sql.IExpression Implements ICommonJoin.Predicate
         Get
             ' USING columns take precedence: while either list has entries the predicate reads as

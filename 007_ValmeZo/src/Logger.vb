@@ -24,12 +24,13 @@ Public Class Logger
 
     End Function
 
-    ''' <summary>Runs the task inside a timed message with that text; the message ends when the task does.</summary>
-    Public Sub LogTask(task As Action, text As String)
+    ''' <summary>Runs the task inside a timed message with that text; the message ends when the task does and is returned (its text can be completed then).</summary>
+    Public Function LogTask(task As Action, text As String) As LogMessage
         Using message = WriteMessage(text, MessageStyle.Informative, timed:=True)
             task.Invoke()
+            Return message
         End Using
-    End Sub
+    End Function
 
     Public Sub WriteError(ex As Exception)
 

@@ -274,7 +274,7 @@ Public Class MarkdownBuilderAction
             For Each e In list
                 ' Headings get an id derived from their text so anchors resolve. Ids already
                 ' present are kept.
-                If e.IsNamed("h1", "h2", "h3", "h4", "h5", "h6") AndAlso Not e.HasAttribute("id") Then
+                If e.IsNamed({"h1", "h2", "h3", "h4", "h5", "h6"}) AndAlso Not e.HasAttribute("id") Then
                     e.AddAttribute("id", e.Value.NiceUrlName)
                 End If
             Next

@@ -39,7 +39,7 @@ Public Class Norteren
 
 	Public Function DeleteEvent(token As String, ev As [Event]) As JsonMessage
 		Dim client As New NorterenClient(token)
-		Return client.DeleteEvent(ev)
+		Return client.DeleteEvent(ev.Calendar, ev.Id)
 	End Function
 
 	Public Function ReadEvent(token As String, projectId As String, eventId As String) As API.Norteren.[Event]

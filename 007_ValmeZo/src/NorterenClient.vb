@@ -2,7 +2,7 @@ Imports System.Text.Json
 Imports Sydadex.API.Norteren
 Imports Sydadex.Sql
 
-Public Class NorterenClient
+Partial Public Class NorterenClient
     Inherits NorterenControllerClientBase
     Public ReadOnly Property NorterenToken As String
     Public Property AuthorizationHeader As String
@@ -46,7 +46,7 @@ Public Class NorterenClient
         Return Put(Of NorterenFollower, NorterenFollower)($"project/{projectId}/users", obj)
     End Function
 
-    Public Function UpdateEvent(owner As String, shortName As String, eventId As String, ev As Sydadex.API.Norteren.NorterenEvent) As Sydadex.API.Norteren.NorterenEvent
+    Public Overloads Function UpdateEvent(owner As String, shortName As String, eventId As String, ev As Sydadex.API.Norteren.NorterenEvent) As Sydadex.API.Norteren.NorterenEvent
         Return Put(Of Sydadex.API.Norteren.NorterenEvent, Sydadex.API.Norteren.NorterenEvent)($"event/{owner}/{shortName}/{eventId}", ev)
     End Function
 
@@ -54,7 +54,7 @@ Public Class NorterenClient
         Return Post(Of Sydadex.API.Norteren.NorterenEvent, Sydadex.API.Norteren.NorterenEvent)($"event/{owner}/{shortName}", ev)
     End Function
 
-    Public Function DeleteEvent(ev As Sydadex.API.Norteren.NorterenEvent) As JsonMessage
+    Public Overloads Function DeleteEvent(ev As Sydadex.API.Norteren.NorterenEvent) As JsonMessage
         ' The event is addressed by its NorterenId and Id, so ev must not be null.
         Return Delete(Of JsonMessage)($"event/{ev.NorterenId}/{ev.Id}")
     End Function

@@ -103,7 +103,7 @@ Public Class Query
     ''' <summary>
     ''' Este catalogo es una referencia al catalogo que utiliza el panel.
     ''' </summary>
-    Public Property Catalog As ICommonCatalog Implements IExpressionParent.Catalog
+    Public Overridable Property Catalog As ICommonCatalog Implements IExpressionParent.Catalog
         Get
             ' The panel's catalog takes precedence over the one stored here.
             If Panel?.Catalogo IsNot Nothing Then
@@ -333,7 +333,7 @@ Public Class Query
         _Predicates = New MultiPredicate With {.ParentExpression = Me}
         _Columns = NewColumnCollection()
         Me.Catalog = c
-        Me.Predicates.UnionType = TiposUnionFiltros.IsNoAction
+        Me.Predicates.UnionType = TiposUnionFiltros.AND
     End Sub
 
     Public Function Clone() As Query
@@ -440,7 +440,7 @@ Public Class Query
                    Return predicate.IsEnabled AndAlso EsCompatibleCon(predicate)
                End Function)
 
-        Dim filtroAdicional As String = ConcatFilters(TiposUnionFiltros.IsNoAction, predsWithEnabledFilters)
+        Dim filtroAdicional As String = ConcatFilters(TiposUnionFiltros.AND, predsWithEnabledFilters)
 
         Return (RenreVoSinGuids(filtroAdicional.NullIfEmpty))
     End Function
@@ -716,14 +716,14 @@ Public Class Query
             .Where(Function(p) p.DrillItemGuid = options.DrillItem.Guid) _
             .ToList _
             .ForEach(Sub(p) p.Delete())
-        ElseIf options.DrillItem.Type = DrillType.Predicate Then
+        ElseIf options.DrillItem.Type = DrillItemTypes.Dimensions Then
             ' Clones are added so the caller's OwnPredicates are not shared with this query. They
             ' are tagged so a later drill up can find them.
             Dim l As IEnumerable(Of PredicateBase) = options.OwnPredicates _
                                                      .SydadexClone()
             l.ForEach(Sub(p) p.DrillItemGuid = options.DrillItem.Guid)
             ' A new group replaces every existing predicate; other modes append.
-            If (mode = DrillMode.DrillInOnNewGroup) Then
+            If (mode = DrillMode.DrillAcross) Then
                 Predicates.Predicados.ReplacePredicates(l)
             Else
                 Predicates.Predicados.AddRange(l)

@@ -988,7 +988,7 @@ Public Class QueryColumn
         End Get
     End Property
 
-    Function RenreVo() As String
+    Overridable Function RenreVo() As String
         Dim fullExpresion = FullExpressionRenreVo()
         ' Calculated columns are marked with a "CALCULATE " prefix in their SQL text.
         Return If(IsCalculated, "CALCULATE " & fullExpresion, fullExpresion)

@@ -14,7 +14,7 @@ Public Class Relation
     ''' </summary>
     Public Sub New(prop As PropertyInfo)
         Me.PropertyInfo = prop
-        If prop.IsEntityType Then
+        If prop.PropertyType.IsEntityType Then
             ForeignKeyColumns = prop.ForeignKeyColumns.ToList
         End If
     End Sub

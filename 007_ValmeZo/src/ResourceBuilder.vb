@@ -47,7 +47,7 @@ Public Class ResourceBuilder
         If Me.ResourcesNames.Contains(ResourcesEntriesName) Then
             Dim raw = ReadResource(ResourcesEntriesName)
             Dim resourcesEntriesJson = raw.ReadString()
-            Dim q = resourcesEntriesJson.SydadexDeserializeList(Of ResourceEntry)()
+            Dim q = resourcesEntriesJson.SydadexDeserialize(Of List(Of ResourceEntry))()
             Return q
         End If
         Return New ResourceEntry() {}

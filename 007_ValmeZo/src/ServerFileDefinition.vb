@@ -4,7 +4,7 @@ Imports Sydadex.Sql
 Public MustInherit Class ServerFileDefinition
   Implements IFileDefinition
 
-  Property Name As String Implements ILocation.Name
+  Property Name As String
   Property Guid As String Implements IFileDefinition.Guid
 
   Property FileName As String Implements IFileDefinition.FileName
@@ -72,7 +72,7 @@ Public MustInherit Class ServerFileDefinition
     End If
 
   End Sub
-  Public Function ReadAllText() As String Implements ILocation.ReadAllText
+  Public Function ReadAllText() As String
     Return Location.ReadAllText
   End Function
 

@@ -53,7 +53,7 @@ Public Module ServerLogDataBase
                                         {SQLString(comment)},
                                         {SQLString(serverVersion)})"
         ' Each insert runs on a new engine context.
-        ds.NewEngineContext.Execute(sql)
+        sql.ExecuteNonQuery(New EngineContext With {.Connection = ds})
     End Sub
 
     Public Enum EventType

@@ -47,7 +47,7 @@ Public MustInherit Class SessionBucket
     End Sub
 
     Friend Shared Function Combine(filePath As String) As IFileLocation
-        Return BaseLocation.Combine(filePath)
+        Return BaseLocation.CombineFile(filePath)
     End Function
 
     Public Shared Sub WriteSessionInfo()
@@ -56,15 +56,15 @@ Public MustInherit Class SessionBucket
             Sub()
                 ' One file per session, named by the time it was written.
                 MonthlyMachineDirectory.
-                                        Combine($"{Date.Now.Iso8601}.txt").
-                                        WriteObject(init)
+                                        CombineFile($"{Date.Now.Iso8601}.txt").
+                                        WriteJson(init.JsonSerialize)
 
                 Dim FichHistorial As FileInfo = Files.HistoryData
                 ' And does not short-circuit, so both conditions are always evaluated.
                 If FichHistorial.Exists And Not EntryAssembly.IsDevelopment Then
                     MachineDirectory.
                                         CombineDirectory(EntryAssembly.AssemblyName).
-                                        Combine(FichHistorial.Name).
+                                        CombineFile(FichHistorial.Name).
                                         WriteText(FichHistorial.ReadAllText)
                 End If
 
@@ -82,7 +82,7 @@ Public MustInherit Class SessionBucket
         ' The local exceptions folder is the source. The shared ExceptionsDirectory in the
         ' bucket is the target.
         Dim dir = SydadexDirectories.ExceptionsDirectory
-        If dir.Exists And EntryAssembly.IsRelease Then
+        If dir.Exists And EntryAssembly.IsProduction Then
             ' ToList takes the list first, so deleting files inside the loop does not change
             ' the sequence being walked.
             Dim lst = dir.GetFiles.ToList
@@ -93,7 +93,7 @@ Public MustInherit Class SessionBucket
                 If Not feUp.HasValue Then
                     ' Uploading comes before marking, so a failed upload leaves the file
                     ' unmarked and it is tried again next time.
-                    ExceptionsDirectory.Combine(fi.Name).WriteBytes(fi.ReadAllBytes)
+                    ExceptionsDirectory.CombineFile(fi.Name).WriteBytes(fi.ReadAllBytes)
                     fi.WriteHeaderProperty(aUpload, Date.Now)
                 ElseIf feUp.Value.DaysAgo > 7 Then
                     fi.Delete()

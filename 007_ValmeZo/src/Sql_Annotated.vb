@@ -257,6 +257,12 @@ Public Class FormatSerializer
         Return Item
     End Function
 #End Region
+#Region "Overrides"
+    ''' <summary>The format's text (DisplayFormat: "N2", "P0" ...), which String.ToFormat reads back.</summary>
+    Overrides Function Serialize() As String
+        Return Item.DisplayFormat.SydadexSerialize
+    End Function
+#End Region
 End Class
 Public Class MailAdressesSerializer
     Inherits CustomSerializer(Of IEnumerable(Of MailAddress))

@@ -72,7 +72,7 @@ Partial Public Class StatisticsSydadexView
 
         sql.AppendLine("FROM (".NoTranslate)
         ' Column metadata is inlined as a table so it can be combined with the counts.
-        sql.AppendLine(columnsInfo.ToDataTable(Nothing).TableToRenreVo.TabuladoTalCual)
+        sql.AppendLine(columnsInfo.ToDataTable(CType(Nothing, IIdentifier)).TableToRenreVo.TabuladoTalCual)
         sql.AppendLine($") {columnsName}")
 
         ' Produces one stats row from a single pass over the query, repeated for every column row.

@@ -11,7 +11,7 @@ Public Class SydadexQueryColumn
     End Function
 
     Friend Sub UpdateCatalog()
-        If Not EsCalculoFinal Then DirectCast(SydadexExpression, ValmeZo.SydadexExpression).ChangeCatalog(Catalog)
+        If Not IsCalculated Then DirectCast(SydadexExpression, ValmeZo.SydadexExpression).ChangeCatalog(Catalog)
     End Sub
 
     Shadows ReadOnly Property Query As SydadexQuery
@@ -23,8 +23,8 @@ Public Class SydadexQueryColumn
     Public Property IsHierarchyLevel As Boolean Implements ISydadexQueryColumn.IsHierarchyLevel
         Get
             ' Indicator columns never report as hierarchy levels, but the stored flag is kept, so
-            ' it applies again if EsIndicador turns false.
-            Return If(EsIndicador, False, _IsHierarchyLevel)
+            ' it applies again if IsMeasure turns false.
+            Return If(IsMeasure, False, _IsHierarchyLevel)
         End Get
         Set(value As Boolean)
             _IsHierarchyLevel = value
@@ -49,7 +49,7 @@ Public Class SydadexQueryColumn
         Get
             ' Final calculations and indicators never take part in selection filters, and
             ' FilasSeleccionadas leaves them out entirely.
-            Return Not EsCalculoFinal AndAlso Not EsIndicador
+            Return Not IsCalculated AndAlso Not IsMeasure
         End Get
     End Property
     Public Sub New()
@@ -64,7 +64,7 @@ Public Class SydadexQueryColumn
     ''' Crea una nueva instancia
     ''' </summary>
     ''' <param name="consulta"></param>
-    Private Sub New(consulta As SydadexQuery, nombre As String, expr As ExpressionFilterable)
+    Private Sub New(consulta As SydadexQuery, nombre As String, expr As IExpression)
         MyBase.New(consulta, nombre, expr)
     End Sub
 
@@ -136,7 +136,7 @@ Public Class SydadexQueryColumn
     End Property
     Public ReadOnly Property EsColumnaDataInput As Boolean
         Get
-            Return DataInputType <> Models.ColumnDataInputType.None
+            Return DataInputType <> ColumnDataInputType.None
         End Get
     End Property
     Public Shadows Property DataInputType As ColumnDataInputType Implements ISydadexQueryColumn.DataInputType
@@ -162,7 +162,7 @@ Public Class SydadexQueryColumn
     Public Overrides Function RenreVo() As String
         ' When user business items are involved, the SQL comes from the expression itself instead
         ' of the base class.
-        Return If(Not EsCalculoFinal And UsesUserBusinessItems, SydadexExpression.SqlString(), MyBase.RenreVo())
+        Return If(Not IsCalculated And UsesUserBusinessItems, SydadexExpression.TranspileExpression(), MyBase.RenreVo())
     End Function
 
     Public ReadOnly Property AliasForFilter As String
@@ -170,7 +170,7 @@ Public Class SydadexQueryColumn
             ' When the business item defines an id, selection values are read from the id column
             ' alias. RenreVoForFilter must name the same column, or the filters will not match
             ' the values.
-            If HasIdDefined() Then Return BusinessItem.IdColumnAlias Else Return AliasInterno
+            If HasIdDefined() Then Return BusinessItem.IdColumnAlias Else Return FieldName
         End Get
     End Property
 

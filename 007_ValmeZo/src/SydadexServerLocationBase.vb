@@ -8,13 +8,13 @@ Public MustInherit Class SydadexServerLocationBase
     ''' drive, so a drive must exist before reading.
     ''' </summary>
     <NoSerialize>
-    Property ServerUri As Uri Implements ILocation.ServerUri
+    Property ServerUri As Uri
         Get
             Return SydadexServerDrive.Url
         End Get
         Set
             If SydadexServerDrive Is Nothing Then
-                SydadexServerDrive = New SydadexServerDrive(Value)
+                SydadexServerDrive = New SydadexServerDrive With {.Url = Value}
             Else
                 SydadexServerDrive.Url = Value
             End If
@@ -24,10 +24,10 @@ Public MustInherit Class SydadexServerLocationBase
     ''' <summary>
     ''' Relative to the server address, and combined with it in PathUri.
     ''' </summary>
-    Public Property Path As String Implements ILocation.Path
+    Public Property Path As String
 
     <NoSerialize>
-    Public Overridable ReadOnly Property Uri As Uri Implements ILocation.Uri
+    Public Overridable ReadOnly Property Uri As Uri
         Get
             Return Me.PathUri
         End Get
@@ -58,7 +58,7 @@ Public MustInherit Class SydadexServerLocationBase
         End Get
     End Property
 
-    Public Property SydadexServerDrive As SydadexServerDrive Implements ILocation.Drive
+    Public Property SydadexServerDrive As SydadexServerDrive
 
     Public Function ParentDirectory() As IDirectoryLocation Implements ILocation.ParentDirectory
         Dim fullPath As String = Path.EmptyIfNull().TrimStartingSlash().TrimFinalSlash()
@@ -79,7 +79,7 @@ Public MustInherit Class SydadexServerLocationBase
 
 
     Private Function SydadexServer() As SydadexServer
-        Return ServerUri.SydadexServerDeUri()
+        Return CronoServerDeUri(ServerUri)
     End Function
 
     Public MustOverride Sub Delete() Implements ILocation.Delete

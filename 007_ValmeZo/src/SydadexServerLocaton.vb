@@ -9,7 +9,7 @@ Imports Sydadex.Sql
 <Sql.SDL("SYDADEX SERVER DIRECTORY LOCATION", SerializationModes.SingleInstanceMode)>
 <System.Obsolete("BORRAR PRONTO")>
 Public Class SydadexServerDirectoryLocation
-    Implements IDirectoryLocation, Sql.IInitialize
+    Implements IDirectoryLocation, IGeneralPathParentItem(Of IDirectoryLocation), Sql.IInitialize
 
     Public Property ServerUri As Uri
     Public Property SydadexServerDrive As SydadexServerDrive
@@ -68,7 +68,7 @@ Public Class SydadexServerDirectoryLocation
     ''' Nothing once Initialize has run on data that had a drive, because Initialize clears
     ''' SydadexServerDrive.
     ''' </summary>
-    Public ReadOnly Property Drive As IDrive Implements IDirectoryLocation.Drive, IGeneralPathParentItem(Of IDirectoryLocation).Drive
+    Public ReadOnly Property Drive As IDrive Implements IGeneralPathParentItem(Of IDirectoryLocation).Drive
         Get
             Return Me.SydadexServerDrive
         End Get
@@ -94,7 +94,7 @@ Public Class SydadexServerDirectoryLocation
         Throw New NotImplementedException()
     End Sub
 
-    Public Function Combine(filePath As String) As IFileLocation Implements IDirectoryLocation.Combine
+    Public Function CombineFile(filePath As String) As FileLocation Implements IDirectoryLocation.CombineFile
         Throw New NotImplementedException()
     End Function
 
@@ -103,7 +103,7 @@ Public Class SydadexServerDirectoryLocation
     End Function
 
     <System.Obsolete("Actualmente lo hace el cliente desde la raiz, lo ideal sería que el servidor devolviera los ficheros desde la ruta proporcionada")>
-    Public Function GetFiles(pattern As String, mode As SearchOption) As IEnumerable(Of IFileLocation) Implements IDirectoryLocation.GetFiles
+    Public Function GetFiles(pattern As String, mode As SearchOption) As IEnumerable(Of FileLocation) Implements IDirectoryLocation.GetFiles
         Throw New NotImplementedException()
     End Function
 
@@ -111,15 +111,19 @@ Public Class SydadexServerDirectoryLocation
         Throw New NotImplementedException()
     End Function
 
-    Public Function GenerateAccessiblePath() As AccessiblePath Implements IDirectoryLocation.GenerateAccessiblePath
+    Public Function GenerateAccessiblePath() As AccessiblePath
         Throw New NotImplementedException()
+    End Function
+
+    Public Function GetAllPaths() As IEnumerable(Of String) Implements IDirectoryLocation.GetAllPaths
+        Return Me.GetFiles("*", SearchOption.AllDirectories).Select(Function(f) f.Localizator)
     End Function
 
     ''' <summary>
     ''' The Url is copied before the drive is cleared; swapping the two lines would lose the
     ''' server address. With no drive, ServerUri is left as loaded.
     ''' </summary>
-    Public Sub Initialize() Implements Sql.IInitialize.Initialize
+    Public Sub Initialize(opt As InitializationOptions) Implements Sql.IInitialize.Initialize
         If Me.SydadexServerDrive IsNot Nothing Then
             Me.ServerUri = Me.SydadexServerDrive.Url
             Me.SydadexServerDrive = Nothing
@@ -166,6 +170,10 @@ Public Class SydadexServerLocation
 
     Public Function ReadAllBytes() As Byte() Implements IFileLocation.ReadAllBytes
         Throw New NotImplementedException
+    End Function
+
+    Public Function ReadAllText() As String Implements IFileLocation.ReadAllText
+        Return Me.ReadAllBytes.GetString
     End Function
 
     Public Sub WriteBytes(bytes() As Byte) Implements IFileLocation.WriteBytes

@@ -8,7 +8,9 @@ Public NotInheritable Class TableConcatenator
     Public Shared Function ConcatenateTables(data As IQueryStatement, context As ISharedContext, tableFunctionCreator As Func(Of DataRow, ITableFunction)) As DataTable
         ' Runs one table function per returned row. Empty tables are dropped and the order is
         ' kept.
-        Dim result = data.Execute(context).DataRows.
+        ' The query runs on the engine of the context (an engine, or the transpile context of one).
+        Dim engine = If(TryCast(context, EngineContext), CType(TryCast(context, TranspileContext)?.EngineContext, EngineContext))
+        Dim result = data.ExecuteQuery(engine).DataRows.
             Select(Function(row) New With {.row = row, .fn = tableFunctionCreator(row)}).
             Select(Function(a) New With {a, .tab = a.fn.Table(context)}).
             Where(Function(a) a.tab.DataRows.Count > 0).

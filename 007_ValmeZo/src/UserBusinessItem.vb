@@ -132,7 +132,7 @@ Partial Public Class UserBusinessItem
 
     Public Function DocumentationParent() As IDocumentableTreeItemContainer Implements IDocumentableTreeItem.DocumentationParent
         ' This is Nothing when there is no catalog or its documentation is not configured.
-        Dim cat = If(Catalog Is Nothing = False AndAlso Catalog.IsDocumentationConfigured(), Catalog, Nothing)
+        Dim cat = If(TypeOf Catalog Is ICommonCatalog AndAlso CType(Catalog, ICommonCatalog).IsDocumentationConfigured(), Catalog, Nothing)
         If Dashboard Is Nothing = False Then
             ' Only the dashboard's own top-level user-item object hangs directly under the
             ' catalog. All others are looked up inside the container.

@@ -22,7 +22,7 @@ Friend Module ExtensionesDeDirectoryInfo
         ' Nothing means the dialog was cancelled, so no file is created.
         Dim fi = Wpf.SaveFileDialog.SelectFile(o)
         If fi IsNot Nothing Then
-            If fileExtension = FileExtensions.ApiService Then
+            If fileExtension = FileExtensions.api Then
                 If Etl.View.PanelApiServiceEditor.ShowDialog(fi, p) Then
                     If newfileHandler IsNot Nothing Then
                         newfileHandler(fi)
@@ -41,7 +41,7 @@ Friend Module ExtensionesDeDirectoryInfo
     Private Sub NewExportJob(dir As IO.DirectoryInfo, p As Proyecto, newfileHandler As Action(Of IO.FileInfo))
         Dim o As New Wpf.SaveFileDialogOptions
         With o
-            .Extensions = {FileExtensions.ExportJob}
+            .Extensions = {FileExtensions.job}
             .InitialDirectory = dir
             .Title = ValmeZo.Language.Literals.NewJob
         End With
@@ -64,7 +64,7 @@ Friend Module ExtensionesDeDirectoryInfo
     Private Sub NewImportationJob(dir As IO.DirectoryInfo, p As Proyecto, newfileHandler As Action(Of IO.FileInfo))
         Dim o As New Wpf.SaveFileDialogOptions
         With o
-            .Extensions = {FileExtensions.ExportJob}
+            .Extensions = {FileExtensions.job}
             .InitialDirectory = dir
             .Title = ValmeZo.Language.Literals.NewJob
         End With
@@ -86,7 +86,7 @@ Friend Module ExtensionesDeDirectoryInfo
                                 newfileHandler As Action(Of IO.FileInfo))
         Dim o As New Wpf.SaveFileDialogOptions
         With o
-            .Extensions = {FileExtensions.Markdown}
+            .Extensions = {FileExtensions.md}
             .InitialDirectory = dir
             .Title = ValmeZo.Language.Literals.NewMarkdownMail
         End With
@@ -139,7 +139,7 @@ Friend Module ExtensionesDeDirectoryInfo
                                                    New Wpf.Comando(ValmeZo.Language.Literals.NewImportationJobBulkBetweenParentheses, Sub() NewImportationJob(dir, p, newfileHandler)),
                                                    New Wpf.Comando($"{ValmeZo.Language.Literals.NewJob}...", Sub() control.MainViewModel.NewJobFile, Function() control?.MainViewModel IsNot Nothing),
                                                    New Wpf.Comando(ValmeZo.Language.Literals.JsonViewer, Sub() Wpf.Paneles.PanelJsonViewer.ShowDialog),
-                                                   New Wpf.Comando(ValmeZo.Language.Literals.ApiService, Sub() NewFile(dir, p, FileExtensions.ApiService, control, newfileHandler))}})
+                                                   New Wpf.Comando(ValmeZo.Language.Literals.ApiService, Sub() NewFile(dir, p, FileExtensions.api, control, newfileHandler))}})
         ' dir may be Nothing; the copy and open commands are disabled then.
         yield new Wpf.Comando(ValmeZo.Language.Literals.CopyFolderPath, Sub() Wpf.SystemClipboard.Copy(dir.FullName), Function() dir IsNot Nothing)
         ' The sequence holds a Nothing entry between the two folder commands, so consumers must

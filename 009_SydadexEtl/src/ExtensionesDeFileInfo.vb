@@ -8,6 +8,16 @@ Imports Sydadex.Etl.View
 Namespace Sydadex.Etl
 Module ExtensionesDeFileInfo
 
+    ''' <summary>
+    ''' The editor's tabs open the text files of an ETL project (the EtlFiles group: sql, job, md, api...), backups and
+    ''' files of no known extension (CodeView reads "query.sql.bak" as "query.sql"); the system opens the rest.
+    ''' </summary>
+    <Runtime.CompilerServices.Extension()>
+    Public Function CanBeOpenedInEtlTextEditor(ext As FileExtensions) As Boolean
+        If ext.IsIn(FileExtensions.bak, FileExtensions.Unknown) Then Return True
+        Return FileExtensions.EtlFiles.Patterns.Contains("*" & ext.Extensions.FirstOrDefault)
+    End Function
+
     <Runtime.CompilerServices.Extension()>
     Public Sub ShowDataModelDiagram(fs As FileInfo, project As Proyecto)
         ' If deserialization gives Nothing, no diagram is shown and no error is raised.
@@ -37,9 +47,9 @@ Module ExtensionesDeFileInfo
 
     <Runtime.CompilerServices.Extension()>
     Public Function IsTempFilename(file As FileInfo) As Boolean
-        ' Example: with the Crono extension, a name without extension of "report.bak" contains a
-        ' dot and yields True, while "report" yields False. A null file gives False.
-        Return file IsNot Nothing AndAlso file.FileExtension = FileExtensions.CronoFile AndAlso file.NameWithoutExtension.Contains(".")
+        ' A leftover backup: "report.sql.bak" (its name without extension, "report.sql", contains a dot)
+        ' yields True, while "report.bak" yields False. A null file gives False.
+        Return file IsNot Nothing AndAlso file.FileExtension = FileExtensions.bak AndAlso file.NameWithoutExtension.Contains(".")
     End Function
 
     <Runtime.CompilerServices.Extension()>
@@ -106,27 +116,27 @@ Module ExtensionesDeFileInfo
 
         Yield New Comando(Literals.Open,
                       Sub() codeView.AbrirFichero(File),
-                      Function() File IsNot Nothing AndAlso Sql.ExtensionesDeDirectoryInfo.ExistsNow(File)) With {
+                      Function() File IsNot Nothing AndAlso Sql.ExtensionesDeFileInfo.ExistsNow(File)) With {
                          .Id = "OpenInEditor"
                         }
         Dim x = File.FileExtension
         Select Case x
-            Case FileExtensions.CronoJobFile
+            Case FileExtensions.job
                 Yield New Comando(Literals.OpenInWindow,
                                   Sub() codeView.OpenJobEditor(File),
-                                  Function() File IsNot Nothing AndAlso Sql.ExtensionesDeDirectoryInfo.ExistsNow(File))
-            Case FileExtensions.RenreVoTable
+                                  Function() File IsNot Nothing AndAlso Sql.ExtensionesDeFileInfo.ExistsNow(File))
+            Case FileExtensions.display
                 Yield New Comando(Literals.OpenInWindow,
                                   Sub() File.ToFileLocation.EditDisplayFile(p.CreateEngineContext, p.CatalogsDefinitions)) With {
                                       .Icono = Recursos.BitmapImage("/Resources/img/16x16/pencil.png")
                                   }
-            Case FileExtensions.ApiServiceFile
+            Case FileExtensions.json
                 Yield New Comando(Literals.OpenInWindow,
                                   Sub() Paneles.PanelJsonViewer.ShowDialog(File.ReadAllText, File.ToFileLocation)) With {
                                         .Icono = Recursos.BitmapImage("/Resources/img/16x16/view.png")
                                         }
 
-            Case FileExtensions.CronoApiServiceFile
+            Case FileExtensions.api
                 Yield New Comando(Literals.OpenInWindow,
                                   Sub() PanelApiServiceEditor.ShowDialog(File, p))
 
@@ -138,7 +148,7 @@ Module ExtensionesDeFileInfo
         End Select
 
         ' Encryption is offered only for SQL files and files without an extension.
-        If x.IsIn(FileExtensions.Sql, FileExtensions.Nothing) Then
+        If x.IsIn(FileExtensions.Sql, FileExtensions.Unknown) Then
             ' Nothing entries are yielded between groups of commands, so anyone enumerating this
             ' list receives null items and must tolerate them.
             Yield Nothing
@@ -161,11 +171,11 @@ Module ExtensionesDeFileInfo
         Yield New Comando(Literals.CopyFolderPath, Sub() Wpf.ExtensionesDeFileInfo.CopyDirectoryPath(File), Function() File IsNot Nothing)
         Yield Nothing
         Yield New Comando(Literals.OpenFileLocation, Sub() File.AbrirUbicacion, Function() File IsNot Nothing AndAlso File.Directory?.ExistsNow())
-        Yield New Comando(Literals.OpenInTextEditor, Sub() File.OpenWithTextEditor(), Function() File IsNot Nothing AndAlso Sql.ExtensionesDeDirectoryInfo.ExistsNow(File))
-        Yield New Comando(Literals.OpenInDefaultApplication, Sub() File.Start, Function() File IsNot Nothing AndAlso Sql.ExtensionesDeDirectoryInfo.ExistsNow(File))
+        Yield New Comando(Literals.OpenInTextEditor, Sub() File.OpenWithTextEditor(), Function() File IsNot Nothing AndAlso Sql.ExtensionesDeFileInfo.ExistsNow(File))
+        Yield New Comando(Literals.OpenInDefaultApplication, Sub() File.Start, Function() File IsNot Nothing AndAlso Sql.ExtensionesDeFileInfo.ExistsNow(File))
 
         ' Job, CSV and mail or JSON commands come after the generic copy and open commands.
-        If x = FileExtensions.CronoJobFile Then
+        If x = FileExtensions.job Then
             For Each cmd In Jobcommands(File, p)
                 Yield cmd
             Next

@@ -34,7 +34,7 @@ Public Module ExtensionesDeWorkflow
         ' An external flow with no matching statement takes its commands from the file at its
         ' location. It returns Nothing if that location gives no file info.
         If wf.WorkflowType = WorkflowType.External Then
-            Return wf.FileLocation.TryToFileInfo()?.Commands(MainWindow(from)?.CodeView, p, Nothing)
+            Return wf.FileLocation.TryToFileInfo()?.Commands(from.MainWindow()?.CodeView, p, Nothing)
         End If
 
         ' These are the fallback commands for a flow with no statement in the project. Execute is

@@ -34,7 +34,7 @@ Public Class FileSDLViewModel
     End Function
 
     Protected Overrides Function DefaultExtension() As FileExtensions
-        Return FileExtensions.SDL
+        Return FileExtensions.job
     End Function
 
     Protected Overrides Function DefaultDirectory() As IO.DirectoryInfo

@@ -143,7 +143,7 @@ Public Class NodeExportQuery
 
     Private Sub ExportToExcel()
         Dim ec As EngineContext = Project.CreateEngineContext()
-        Dim target = TempDirectory.GetTempFile(FileExtensions.excel)
+        Dim target = TempDirectory.GetTempFile(FileExtensions.xlsx)
         ' The workbook is disposed once SaveAs returns, before the file is opened.
         Using workBook = ExportQuery.Table(ec).DataSet.ToExcelWorkbook
             workBook.SaveAs(target.FullName)

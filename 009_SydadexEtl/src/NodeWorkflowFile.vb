@@ -82,8 +82,8 @@ Public Class NodeWorkflow
         Workflow = wf
         Me.Project = p
         Texto = wf.DisplayName
-        Icono = wf.Icon(project:=p)
-        Dim lComandos = wf.Commands(file:=file, project:=p, Me)
+        Icono = wf.Icon(p)
+        Dim lComandos = wf.Commands(file, p, Me)
         If wf.Items.IsNotNullOrEmpty Then
             CollapseAllCommand.Name = ValmeZo.Language.Literals.Collapse
             lComandos = lComandos.Concat({Nothing, CollapseAllCommand})

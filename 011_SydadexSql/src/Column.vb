@@ -1,5 +1,5 @@
 ﻿Imports System.Globalization
-Public Class Column
+Partial Public Class Column
     Inherits ScriptNode
     Implements ICronoColumn, IColumn
 

@@ -63,7 +63,7 @@ Friend Class CreateColumnList
             ' A nonzero count is True. All primary key columns go into one composite
             ' constraint, using the clustered type of the first column.
             If pk.Count Then
-                Dim columnsNames = String.Join(",", pk.Select(Function(c) c.Name))
+                Dim columnsNames = String.Join(",", pk.Select(Function(c) c.Name.SinCorchetes.EncorchetaSiToca))
                 ' An empty clustered description would leave a double space. The Replace
                 ' collapses it.
                 l.Add(New TableConstraint(pkName, $"PRIMARY KEY {pk.First.PrimaryKeyConstraint.ClusteredType.DescriptionAttribute} ({columnsNames})".Replace("  ", " ")))

@@ -163,6 +163,8 @@ Public Interface ISydadexColumn
     Property Formato As String
     Property IsCalculated As Boolean
     ReadOnly Property Tags As StringDictionary(Of Object)
+    ''' <summary>A JSON item nested in the column (its rows under each parent row), or Nothing.</summary>
+    Property JsonData As IJsonStatement
 End Interface
 
 Public Interface ISydadexConsulta
@@ -504,6 +506,8 @@ Public Interface ITableColumn
     Property Table As ITable
     Property Name As String
     Property Guid As String
+    ''' <summary>The expression of a calculated column (Nothing for a stored one).</summary>
+    Property Expression As IExpression
 End Interface
 
 Friend Interface InformationNode

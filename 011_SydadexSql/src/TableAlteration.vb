@@ -2,7 +2,7 @@
 ''' Base for one ALTER TABLE change. Code gives the clause after the table name, and
 ''' FullAlterTableCode yields the complete statements, guarded according to Modifier.
 ''' </summary>
-Friend MustInherit Class TableAlteration
+Partial Friend MustInherit Class TableAlteration
     Inherits ScriptNode
 
 
@@ -37,6 +37,12 @@ Friend MustInherit Class TableAlteration
     ''' </summary>
     Public Overridable Iterator Function FullAlterTableCode(tableName As TableName, config As Config) As IEnumerable(Of SqlString)
 
+        If config.ActualDialect = SqlDialect.Postgres Then
+            For Each s In PostgresAlterTableCode(tableName, config)
+                Yield s
+            Next
+            Return
+        End If
         Dim cod = New Text.StringBuilder
         Dim isIfNotExitsts = Modifier = CreateModifiers.IfNotExists
         Dim isIfExists = Modifier = CreateModifiers.IfExists

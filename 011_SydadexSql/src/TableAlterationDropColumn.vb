@@ -32,6 +32,13 @@ Friend Class TableAlterationDropColumn
     ''' </summary>
     Public Overrides Iterator Function FullAlterTableCode(tableName As TableName, config As Config) _
         As IEnumerable(Of SqlString)
+        ' PostgreSQL drops a column's default and its indexes with it.
+        If config.ActualDialect = SqlDialect.Postgres Then
+            For Each it In alterTableAllDrops(tableName, config)
+                Yield it
+            Next
+            Return
+        End If
         Dim dropC = Me.Cast(Of TableAlterationDropColumn)().DropColumnName
         Yield dropC.DropDefaultConstraintCode(config)
 

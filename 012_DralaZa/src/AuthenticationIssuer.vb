@@ -16,7 +16,7 @@ Public MustInherit Class AuthenticationIssuer
     Public ReadOnly Property PublicKey As JsonWebKeySet
         Get
             If _PublicKey Is Nothing Then
-                Dim a = PublicKeyUri.DownloadString
+                Dim a = ExtensionesDeUriHttp.DownloadString(PublicKeyUri)
                 _PublicKey = New JsonWebKeySet(a)
             End If
             Return _PublicKey

@@ -36,10 +36,10 @@ Public MustInherit Class AutomaticUpdates
         End Get
     End Property
 
-    Public Shared Function TryGetLastVersion(releaseName As String) As AuditReleaseVersion
+    Public Shared Function TryGetLastVersion(releaseName As String) As ReleaseItem
         Return Uris.AuditService.
             CombineUrl($"releases/{releaseName}").
-            TryDownloadJson(Of IEnumerable(Of AuditReleaseVersion)).
+            TryDownloadJson(Of IEnumerable(Of ReleaseItem)).
             EmptyIfNull.
             OrderByDescending(Function(v) v.StartDate).
             FirstOrDefault
@@ -76,7 +76,7 @@ Public MustInherit Class AutomaticUpdates
         Return DownloadNugetToTempDirectory(releaseVersion, progress)
     End Function
 
-    Public Shared Function DownloadNugetToTempDirectory(releaseVersion As AuditReleaseVersion, Optional progress As DownloadProgress = Nothing) As FileInfo
+    Public Shared Function DownloadNugetToTempDirectory(releaseVersion As ReleaseItem, Optional progress As DownloadProgress = Nothing) As FileInfo
         Dim downloadUri = Uris.UpdateBase.CombineUrl($"{releaseVersion.ReleaseName}/{releaseVersion.FileName}")
         Dim updatesDir = SydadexDirectories.TempDirectory.CombineDirectory("UPDATES")
         Dim targetDir = SydadexDirectories.TempDirectory.CombineDirectory($"UPDATES\{releaseVersion.ReleaseName}")
@@ -99,10 +99,10 @@ Public MustInherit Class AutomaticUpdates
         Throw New IO.IOException(path)
     End Sub
 
-    Public Shared Function SaveSupportFiles(releaseVersion As AuditReleaseVersion, targetDir As IO.DirectoryInfo) As IO.DirectoryInfo
+    Public Shared Function SaveSupportFiles(releaseVersion As ReleaseItem, targetDir As IO.DirectoryInfo) As IO.DirectoryInfo
 
         targetDir.Combine("RELEASES").WriteText(releaseVersion.SquirrelLine)
-        targetDir.Combine("last.json").WriteText(JsonSerialize(releaseVersion))
+        targetDir.Combine("last.json").WriteText(ExtensionesDeObject_Common.JsonSerialize(releaseVersion))
         targetDir.Combine("last.txt").WriteText(releaseVersion.Version)
 
         Return targetDir

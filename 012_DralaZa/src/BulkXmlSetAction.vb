@@ -20,7 +20,7 @@ Public Class BulkXmlSetAction
     Public Property TargetDatabase As String
     Public Property TargetSchema As String = "xml"
 
-    Public Property CleanMode As CleanTableMode = CleanTableMode.BeforeInsert
+    Public Property CleanMode As CleanTableMode = CleanTableMode.Delete
 
     Public Property SkipFiles As ISydadexConsulta
 
@@ -67,7 +67,7 @@ Public Class BulkXmlSetAction
         '' Calcula la lista de archivos que deben ser saltados por ya ser cargados
         CalculateSkipNames(engine)
 
-        Logger.WriteLine(String.Format(Language.Literals.LoadOfParameterFilesStartsParenthesesParameterMb, XmlFiles().Count(), Me.Mb()), MessageStyle.Normal)
+        Logger.WriteMessage(String.Format(Language.Literals.LoadOfParameterFilesStartsParenthesesParameterMb, XmlFiles().Count(), Me.Mb()), MessageStyle.Normal)
         ' The merge view is added only when files are pending, so zero sub-actions means there is
         ' nothing to load.
         If Me.SubActions().Count() = 0 Then

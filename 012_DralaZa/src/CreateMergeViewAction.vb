@@ -54,7 +54,7 @@ Class CreateMergeViewAction
                 Dim xmlAction = actions.Single(Function(b) b.LoadedTables.Contains(bulk))
                 ' The directory is relative to the set's directory, without a trailing
                 ' backslash.
-                Dim sourceDirectory = BulkXmlSetAction.Directory.RutaRelativa(xmlAction.File.Directory).TrimEnd("\"c)
+                Dim sourceDirectory = BulkXmlSetAction.Directory.RelativePath(xmlAction.File.Directory).TrimEnd("\"c)
                 Dim sourceFile As String = xmlAction.File.Name
 
 
@@ -119,7 +119,7 @@ Public Class CreateCubeDataBaseAction
 
         ' The cast throws here, at construction, unless the cube connection is a
         ' DatasourceSqlServer.
-        Dim ds = CType(Me.Cube.Connection, DatasourceSqlServer)
+        Dim ds = CType(Me.Cube.Connection, Common.DatasourceSqlServer)
         DataBaseAction = New CreateIfNotExistsAction(DataBaseObjectTypes.DATABASE, ds.DatabaseName)
         SchemaAction = New CreateIfNotExistsAction(DataBaseObjectTypes.SCHEMA, cube.DataBaseSchema)
         TablesAction = New CreateCubeDataBaseTablesAction(Me.Cube)

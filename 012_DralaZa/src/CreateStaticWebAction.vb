@@ -107,7 +107,7 @@ Public Class CreateStaticWebAction
                 Dim att = originalUrl.Value
                 Dim url = att.ToUri
 
-                If url.IsAbsolute Then
+                If url.IsAbsoluteUri Then
                     ' Dejamos las direcciones absolutas tal cual
                     Me.ExternalLinks.Add(url)
                 ElseIf originalUrl.Parent.IsForm Then
@@ -229,7 +229,7 @@ Public Class CreateStaticWebAction
             builder.AppendLine()
             For Each kvp In Me.BrokenLinks.Distinct
                 Dim wrongText = kvp
-                Dim count = Me.BrokenLinks.Count(Function(u) u = wrongText)
+                Dim count = Me.BrokenLinks.Where(Function(u) u = wrongText).Count
                 builder.AppendLine($"- {wrongText} ({count})")
             Next
         End If
@@ -248,7 +248,7 @@ Public Class CreateStaticWebAction
                 For Each broken In accesibles
                     ' The count covers every occurrence of the image URL, not only the distinct
                     ' entries.
-                    Dim count = Me.ExternalLinks.Count(Function(u) u.ToString = broken.ToString)
+                    Dim count = Me.ExternalLinks.Where(Function(u) u.ToString = broken.ToString).Count
                     builder.AppendLine($"- {broken.ToString} ({count})")
                 Next
             Else
@@ -273,7 +273,7 @@ Public Class CreateStaticWebAction
                 builder.AppendLine($"# External links (images)")
                 builder.AppendLine()
                 For Each kvp In brokenExternalLinks.Distinct.OrderBy(Function(u) u.ToString)
-                    Dim count = brokenExternalLinks.Count(Function(u) u.ToString = kvp.ToString)
+                    Dim count = brokenExternalLinks.Where(Function(u) u.ToString = kvp.ToString).Count
                     builder.AppendLine($"- {kvp.ToString} ({count})")
                 Next
             End If

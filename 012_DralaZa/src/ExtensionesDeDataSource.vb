@@ -6,7 +6,7 @@ Imports System.Runtime.CompilerServices
 Public Module ExtensionesDeDataSource
 
     <Extension>
-    Public Sub BulkDataset(ds As IDataSource, dataset As DataSet, Optional cleanMode As CleanTableMode = CleanTableMode.DropAndCreate)
+    Public Sub BulkDataset(ds As IDataSource, dataset As DataSet, Optional cleanMode As CleanTableMode = CleanTableMode.Drop)
 
         ' The schema is named after DataSetName and is created before any table is loaded.
         ds.CreateSchemaIfNotExist(dataset.DataSetName)
@@ -26,7 +26,7 @@ Public Module ExtensionesDeDataSource
     ''' and created again.
     ''' </summary>
     <Extension>
-    Public Sub BulkDataTable(ds As IDataSource, dt As DataTable, Optional cleanMode As CleanTableMode = CleanTableMode.DropAndCreate)
+    Public Sub BulkDataTable(ds As IDataSource, dt As DataTable, Optional cleanMode As CleanTableMode = CleanTableMode.Drop)
 
         ds.BulkDataTable(dt, dt.TableIdentifier, cleanMode)
 

@@ -10,7 +10,7 @@ Public Module ExtensionesDeObject_Data
 	''' </summary>
 	<Runtime.CompilerServices.Extension>
 	Public Function ToJsonHttpResponseMessage(Of T)(ByVal obj As T, Optional ByVal statusCode As HttpStatusCode = HttpStatusCode.OK) As HttpResponseMessage
-		Return Common.JsonSydadexSerialize(obj).ToHttpResponseMessage(MimeType.Json, statusCode)
+		Return JsonConverter.JsonSydadexSerialize(obj).ToHttpResponseMessage(MimeType.Json, statusCode)
 	End Function
 
 End Module

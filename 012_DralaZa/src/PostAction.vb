@@ -58,7 +58,7 @@ Public Class PostAction
 
     Public Function WebClient() As WebClient
         WebClient = New WebClient()
-        WebClient.Encoding = Text.Encoding.UTF8
+        WebClient.Encoding = System.Text.Encoding.UTF8
         If Me.UserAgent IsNot Nothing Then WebClient.Headers.Add(HttpRequestHeader.UserAgent, Me.UserAgent)
         If Me.Authorization IsNot Nothing Then WebClient.Headers.Add(HttpRequestHeader.Authorization, Me.Authorization)
         If Me.ContentType IsNot Nothing Then WebClient.Headers.Add(HttpRequestHeader.ContentType, Me.ContentType)

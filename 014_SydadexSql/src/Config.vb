@@ -122,6 +122,8 @@ Friend Class Config
     ''' </summary>
     Public ReadOnly Property Dialect As SqlDialect
         Get
+            ' A transpile context gives its own dialect: its connection's before the parse options'.
+            If TypeOf Context Is TranspileContext Then Return DirectCast(Context, TranspileContext).SqlDialect
             ' A missing Context or ParseOptions counts as no dialect, so this gives SQLServer.
             Return IfIsNull(Context?.ParseOptions?.SqlDialect, New SqlDialect?(SqlDialect.SQLServer)).Value
         End Get

@@ -222,7 +222,7 @@ Public Class CsvToTableBuilder
     End Get
   End Property
 
-  Friend ReadOnly Property SeparadorEfectivo As String
+  Public ReadOnly Property SeparadorEfectivo As String
     Get
       If Separator IsNot Nothing Then Return Separator
       If _SeparadorEfectivo = "???" Then

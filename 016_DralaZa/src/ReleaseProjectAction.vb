@@ -97,7 +97,7 @@ Public Class ReleaseProjectAction
                 Return $"{Description} (x86)"
             ElseIf ReleaseMode = Common.ReleaseMode.MSI Then
                 Return $"{Description} (MSI)"
-            ElseIf SydadexProduct = SydadexProducts.SydadexCalendar Then
+            ElseIf SydadexProduct = SydadexProducts.SydadexNorteren Then
                 Return $"{Description} (beta)"
             ElseIf ReleaseMode = Common.ReleaseMode.WebNuget Then
                 Return $"{Description} (Nuget)"
@@ -271,7 +271,7 @@ Public Class ReleaseProjectAction
     Public ReadOnly Property LastReleasedVersion As Version Implements IReleaseProjectAction.LastReleasedVersion
         Get
             Try
-                Return Audit.GetLastReleaseItemFromDatabase(Name).SystemVersion
+                Return DeployToLocalPublicAction.GetLastVersionFromDatabase(Name).SystemVersion
             Catch ex As Exception
                 Return Nothing
             End Try
@@ -573,8 +573,8 @@ Public Class ReleaseProjectAction
         Yield New CreateGitVersionTagAction(ProjectFile.Directory.GitDirectory, $"{Name}-{Version.DisplayString}")
         ' releasify is passed on in every mode, including those where it was never run.
         Yield New SquirrelUpdateDeploydatabase(Me, releasify)
-        Yield New DeployToLocalPublicAction(Name)
-        Yield New DeployFirebaseAction(SydadexDirectories.LocalPublicDirectory)
+        Yield New DeployToLocalPublicAction(Name, Config.LocalPublicDirectory)
+        Yield New DeployFirebaseAction(Config.LocalPublicDirectory)
     End Function
 
 

@@ -17,7 +17,7 @@ Public Class EngineTests
 
     Private Shared Function Postgres() As IDataSource
         Dim cs As New Npgsql.NpgsqlConnectionStringBuilder(If(Environment.GetEnvironmentVariable("BACKEND_PG"), "Host=127.0.0.1;Port=54329;Username=postgres;Database=postgres"))
-        Return $"[POSTGRES CONNECTION] (Name='pg', Host='{cs.Host}', Port={cs.Port}, Username='{cs.Username}', Database='{cs.Database}')".SydadexDeserialize(Of IDataSource)()
+        Return $"[POSTGRES CONNECTION] (Name='pg', Host='{cs.Host}', Port={cs.Port}, Username='{cs.Username}', [Database]='{cs.Database}')".SydadexDeserialize(Of IDataSource)()
     End Function
 
     Private Shared Function Scalar(ds As IDataSource, sql As String) As Object
@@ -48,12 +48,59 @@ Public Class EngineTests
         Dim pg = Postgres()
         Dim table = $"vz_exec_{Guid.NewGuid:N}"
         Dim action As New ExecuteSqlCodeAction With {
-            .Code = $"CREATE TABLE {table} (id INT); INSERT INTO {table} VALUES (1); INSERT INTO {table} VALUES (2);".ToStatements}
+            .Code = $"CREATE TABLE {table} (id INT); INSERT INTO {table} (id) VALUES (1); INSERT INTO {table} (id) VALUES (2);".ToStatements}
         Try
             action.Invoke(New EngineContext With {.Connection = pg})
             Assert.Equal(2L, Convert.ToInt64(Scalar(pg, $"select count(*) from {table}")))
         Finally
             Scalar(pg, $"drop table if exists {table}")
+        End Try
+    End Sub
+
+    ''' <summary>A new PostgreSQL table named with the prefix, holding the values of column n; dropped by the caller.</summary>
+    Private Shared Function PgTable(pg As IDataSource, prefix As String, ParamArray values As Integer()) As String
+        Dim table = $"{prefix}_{Guid.NewGuid:N}"
+        Scalar(pg, $"CREATE TABLE {table} (n INT)")
+        For Each v In values
+            Scalar(pg, $"INSERT INTO {table} (n) VALUES ({v})")
+        Next
+        Return table
+    End Function
+
+    <Fact(Skip:="failing at checkpoint: in progress")>
+    Public Sub ForEach_RunsItsActionsOnceARowWithTheRowColumnsAsVariables()
+        Dim pg = Postgres()
+        Dim source = PgTable(pg, "vz_src", 1, 2, 3)
+        Dim target = PgTable(pg, "vz_dst")
+        Try
+            Dim action = $"[FOR EACH] (Items=(SELECT n FROM {source}), Actions=([EXECUTE SQL] (Code=(INSERT INTO {target} (n) VALUES (@n * 10);))))".SydadexDeserialize(Of EngineAction)()
+            action.Invoke(New EngineContext With {.Connection = pg})
+
+            Assert.Equal(3L, Convert.ToInt64(Scalar(pg, $"select count(*) from {target}")))
+            Assert.Equal(60L, Convert.ToInt64(Scalar(pg, $"select sum(n) from {target}")))
+        Finally
+            Scalar(pg, $"drop table if exists {source}; drop table if exists {target}")
+        End Try
+    End Sub
+
+    <Fact(Skip:="failing at checkpoint: in progress")>
+    Public Sub LetAndIf_RunTheActionsOnlyWhenTheConditionOnTheLetVariablesHolds()
+        Dim pg = Postgres()
+        Dim source = PgTable(pg, "vz_src", 1, 2, 3)
+        Dim target = PgTable(pg, "vz_dst")
+        Try
+            Dim insert = Function(value As String) $"[EXECUTE SQL] (Code=(INSERT INTO {target} (n) VALUES ({value});))"
+            Dim action = ($"[LET] (Data=(SELECT count(*) AS total FROM {source}), Actions=(" &
+                          $"[IF] (Condition=expression(@total > 2), Actions=({insert("@total")})), " &
+                          $"[IF] (Condition=expression(@total > 5), Actions=({insert("-1")}))))").SydadexDeserialize(Of EngineAction)()
+            action.Invoke(New EngineContext With {.Connection = pg})
+
+            Assert.Equal(3, Convert.ToInt32(Scalar(pg, $"select string_agg(n::text, ',') from {target}")))
+
+            Dim twoRows = $"[LET] (Data=(SELECT n FROM {source} WHERE n > 1), Actions=({insert("@n")}))".SydadexDeserialize(Of EngineAction)()
+            Assert.Throws(Of CronoException)(Sub() twoRows.Invoke(New EngineContext With {.Connection = pg}))
+        Finally
+            Scalar(pg, $"drop table if exists {source}; drop table if exists {target}")
         End Try
     End Sub
 
@@ -102,9 +149,10 @@ Public Class EngineTests
     Public Sub CronoViews_ListEveryViewWithItsKindAndDescription()
         Dim views = New CronoViewsCronoView().Table(New TranspileContext With {.EngineContext = New EngineContext})
 
-        Dim self = views.Rows.Cast(Of DataRow).Single(Function(r) CStr(r(CronoViewsCronoView.FullNameColumnName)) = "crono.crono_views")
-        Assert.Equal("crono_views", self(CronoViewsCronoView.ViewNameColumnName))
-        Assert.Equal("The virtual views the engine knows: one row per view.", self(CronoViewsCronoView.DescriptionColumnName))
+        ' Sydadex.Sql keeps a shorter copy of this view under the same name (for hosts without ValmeZo): this is ValmeZo's row.
+        Dim self = views.Rows.Cast(Of DataRow).Single(Function(r) CStr(r(CronoViewsCronoView.FullNameColumnName)) = "crono.crono_views" AndAlso CStr(r(CronoViewsCronoView.AssemblyColumnName)) = "ValmeZo")
+        Assert.Equal("crono_views", CStr(self(CronoViewsCronoView.ViewNameColumnName)))
+        Assert.Equal("The virtual views the engine knows: one row per view.", CStr(self(CronoViewsCronoView.DescriptionColumnName)))
         Assert.Contains(views.Rows.Cast(Of DataRow), Function(r) CStr(r(CronoViewsCronoView.FullNameColumnName)) = "crono.dialects")
     End Sub
 

@@ -260,8 +260,9 @@ Public Class S3Client
         End Using
     End Function
 
-    Public Sub WriteObject(bucket As String, key As String, content As IO.Stream)
-        Client.PutObjectAsync(New PutObjectRequest With {.BucketName = bucket, .Key = key, .InputStream = content, .AutoCloseStream = False}).GetAwaiter.GetResult()
+    ''' <summary>Puts the object; with an ACL (public-read for the files everybody downloads), the object gets it.</summary>
+    Public Sub WriteObject(bucket As String, key As String, content As IO.Stream, Optional acl As S3CannedACL = Nothing)
+        Client.PutObjectAsync(New PutObjectRequest With {.BucketName = bucket, .Key = key, .InputStream = content, .AutoCloseStream = False, .CannedACL = acl}).GetAwaiter.GetResult()
     End Sub
 
     ''' <summary>

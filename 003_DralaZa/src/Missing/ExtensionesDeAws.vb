@@ -3,6 +3,12 @@ Imports Amazon.Runtime
 
 Public Module ExtensionesDeAws
 
+    ''' <summary>The S3 bucket of the company configuration (BucketName), a new handle on every call.</summary>
+    <System.Runtime.CompilerServices.Extension>
+    Public Function AmazonBucket(config As ValmeZo.CompanyDeployConfiguration) As AmazonS3Bucket
+        Return New AmazonS3Bucket(config.BucketName)
+    End Function
+
     ''' <summary>
     ''' Region of an AWS address (https://service.region.amazonaws.com/...); for another host, the
     ''' region of the AWS settings (us-east-1 when there is none).

@@ -74,10 +74,16 @@ Public Enum ProjectType
     <Description(".NET Core")> NetCore
 End Enum
 
-''' <summary>Registry key the MSI installer writes (members come with the MSI step).</summary>
+''' <summary>A registry value the MSI installer writes (CreateMsiAction): Root is HKCU, HKLM, HKCR, HKU or HKMU.</summary>
 Public Class WixRegistryKey
+    Public Property Root As String = "HKCU"
+    Public Property Key As String
+    Public Property Name As String
+    Public Property Value As String
 End Class
 
-''' <summary>Document extension the MSI installer registers (members come with the MSI step).</summary>
+''' <summary>A document extension (without the dot) that the MSI installer opens with the program (CreateMsiAction).</summary>
 Public Class DocumentExtension
+    Public Property Extension As String
+    Public Property Description As String
 End Class

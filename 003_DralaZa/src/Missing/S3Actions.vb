@@ -14,6 +14,23 @@ Public Module ExtensionesDeEngineContextAmazon
         Return client.S3.Client
     End Function
 
+    ''' <summary>
+    ''' Writes the text (UTF-8) where everybody can read it (the RELEASES index, published JSON): an
+    ''' S3 object gets the public-read ACL; any other location is written as it is.
+    ''' </summary>
+    <Runtime.CompilerServices.Extension>
+    Public Sub WritePublicText(location As IFileLocation, text As String)
+        Dim bytes = System.Text.Encoding.UTF8.GetBytes(text)
+        Dim s3 = TryCast(location, AmazonS3FileLocation)
+        If s3 Is Nothing Then
+            location.WriteBytes(bytes)
+            Return
+        End If
+        Using stream As New MemoryStream(bytes)
+            ExtensionesDeAmazonS3Location.CreateS3Client(s3).WriteObject(s3.BucketName, s3.Key, stream, S3CannedACL.PublicRead)
+        End Using
+    End Sub
+
 End Module
 
 ''' <summary>Uploads a local file to a key of a bucket.</summary>

@@ -73,7 +73,7 @@ Partial Public Class EngineContext
         If ParseOptions.DeepPredicates Is Nothing Then ParseOptions.DeepPredicates = New StringDictionary(Of List(Of IExpression))
         With ParseOptions.DeepPredicates
             For Each predicate In predicates
-                Dim columnAliases = predicate.DescendientesTipo(Of IdentifierValue).
+                Dim columnAliases = predicate.DescendientesTipo(Of IIdentifier).
                                                 Where(Function(identifier) identifier.Parts.Count = 2).
                                                 Select(Function(identifier) identifier.Parts.First).
                                                 Distinct

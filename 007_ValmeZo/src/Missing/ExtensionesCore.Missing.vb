@@ -202,8 +202,11 @@ Partial Public Module ExtensionesDeString
         Return Convert.ToBase64String(System.Text.Encoding.UTF8.GetBytes(text))
     End Function
 
+    ''' <summary>The UTF-8 text of base 64; the URL-safe form without padding (as a JWT's segments) is read too.</summary>
     <Extension> Public Function DecodeBase64(base64 As String) As String
-        Return System.Text.Encoding.UTF8.GetString(Convert.FromBase64String(base64))
+        Dim standard = base64.Replace("-"c, "+"c).Replace("_"c, "/"c)
+        standard = standard.PadRight(standard.Length + (4 - standard.Length Mod 4) Mod 4, "="c)
+        Return System.Text.Encoding.UTF8.GetString(Convert.FromBase64String(standard))
     End Function
 
     ''' <summary>The number as culture-neutral text ("1234.5").</summary>

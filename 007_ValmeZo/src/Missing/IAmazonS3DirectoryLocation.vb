@@ -4,4 +4,5 @@ Imports Sydadex.Sql
 ''' Members read off the classes that implement it.
 ''' </summary>
 Public Interface IAmazonS3DirectoryLocation
+    Inherits IDirectoryLocation
 End Interface

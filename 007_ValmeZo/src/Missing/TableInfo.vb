@@ -6,7 +6,7 @@ Imports Sydadex.Sql
 ''' indexes, foreign keys and constraints are read from the data source on first use, or taken from a
 ''' database snapshot by Load.
 ''' </summary>
-Public Class TableInfo
+Partial Public Class TableInfo
     Inherits ItemInfo
 
     Public Property DatabaseName As String

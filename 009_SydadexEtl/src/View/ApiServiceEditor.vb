@@ -176,7 +176,7 @@ Namespace Sydadex.Etl.View
 
         Public Overrides Sub OnApplyTemplate()
             MyBase.OnApplyTemplate()
-            _TreeViewEndpoints = FindTemplateElement(Of TreeViewExtendido)("PART_TreeView_Endpoints")
+            _TreeViewEndpoints = FindTemplateElement(Of TreeViewExtendido)(Me, "PART_TreeView_Endpoints")
             AddHandler _TreeViewEndpoints.NodoPadreChanged, AddressOf OnRootNodeChanged
             AddHandler _TreeViewEndpoints.SelectedItemChanged, AddressOf OnSelectedNodeChanged
             ' Covers an ApiService assigned before the template existed, when ResetRootNode could
@@ -223,7 +223,7 @@ Namespace Sydadex.Etl.View
                 ' endpoint view model already created.
                 If ApiService.IsStaticApi Then
                     'No static parameter is accepted in static api services
-                    EndpointsViewModels.IteratorValues().ForEach(Sub(vm) vm.EnsureNotStaticProperties())
+                    EndpointsViewModels.IteratorValues(Of EndPointViewModel)().ForEach(Sub(vm) vm.EnsureNotStaticProperties())
                 End If
                 RaiseApiServiceEdited()
             End If

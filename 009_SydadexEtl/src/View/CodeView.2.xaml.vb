@@ -172,7 +172,7 @@ Public Class NodeApiCatalogList
         Dim panel = PanelCampoTexto.AskText(New PanelTextFieldOptions() With {.Description = Literals.FolderName, .ValidateFunction = AddressOf ValidateFolderName})
         If panel.IsAccepted Then
             ' Items starts as an empty list so the new folder can take children at once.
-            AddNewChild(Of IApiCatalogDefinitionBase)(Me, New ApiCatalogDirectory With {.Name = panel.Value, .Items = New List(Of IApiCatalogDefinitionBase)})
+            Me.AddNewChild(New ApiCatalogDirectory With {.Name = panel.Value, .Items = New List(Of IApiCatalogDefinitionBase)})
         End If
     End Sub
 
@@ -189,7 +189,7 @@ Public Class NodeApiCatalogList
         If panel.ShowDialog() Then
             ' The catalog location is stored relative to the project folder, not as the path the
             ' panel returned.
-            AddNewChild(Of IApiCatalogDefinitionBase)(Me, New ApiCatalogDefinition With {.Location = panel.SelectedCatalogLocation.RelativePathFrom(Project.Carpeta.ToDirectoryLocation)})
+            Me.AddNewChild(New ApiCatalogDefinition With {.Location = panel.SelectedCatalogLocation.RelativePathFrom(Project.Carpeta.ToDirectoryLocation)})
         End If
     End Sub
 End Class

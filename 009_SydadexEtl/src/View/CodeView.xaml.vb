@@ -200,7 +200,7 @@ Namespace Sydadex.Etl.View
 
             If editor Is Nothing Then
                 Dim ext As Common.FileExtensions = fi.FileExtension
-                If ext = Common.FileExtensions.Sin_especificar Then
+                If ext = Common.FileExtensions.Unknown Then
                     ' With no known extension, the name minus its last segment is tried. For
                     ' example, "query.sql.bak" is read as "query.sql".
                     ext = fi.FullName.Split(".").AllButLast.Join(".").ToFileInfo.FileExtension
@@ -212,10 +212,10 @@ Namespace Sydadex.Etl.View
                 If Not output.IsCorrectlyRead Then Exit Sub
                 ' SDL files open in the SDL editor only while Ctrl is held. Otherwise they fall
                 ' through to the SQL editor.
-                If {FileExtensions.Sdl}.Contains(ext) AndAlso Device.IsControlKeyDown Then
+                If {FileExtensions.job}.Contains(ext) AndAlso Device.IsControlKeyDown Then
                     editor = New FileEditorSDL(output, App)
 
-                ElseIf ext = Common.FileExtensions.Md_ini Then
+                ElseIf ext = Common.FileExtensions.md Then
                     editor = New FileEditorMD(output, App)
                 ElseIf ext = Common.FileExtensions.Api Then
                     editor = New FileEditorApiService(output, App)

@@ -1,4 +1,5 @@
 Imports System.IO
+Imports ValmeZo.Model
 Imports System.Windows.Media
 
 Namespace Sydadex.Etl.View

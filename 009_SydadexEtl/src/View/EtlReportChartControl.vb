@@ -102,7 +102,7 @@ Namespace Sydadex.Etl.View
     ''' </summary>
     Public Overrides Sub OnApplyTemplate()
       MyBase.OnApplyTemplate()
-      Chart = FindTemplateElement(Of ChartControl)("PART_ChartControl")
+      Chart = DorsaVel.Controls.ExtensionesDeControl.FindTemplateElement(Of ChartControl)(Me, "PART_ChartControl")
       BuildChart()
     End Sub
 
@@ -129,11 +129,11 @@ Namespace Sydadex.Etl.View
           ' Exit Try still runs the Finally block, so every BeginInit is paired with EndInit.
           If Not ErrorMessage.IsNullOrEmpty Then Exit Try
 
-          ' Any mode other than Area or Line gives bars.
+          ' Any mode other than Areas or Lines gives bars.
           Dim serie As Series
-          If EtlReport.VisualizationMode = EtlReportVisualizationMode.Area Then
+          If EtlReport.VisualizationMode = EtlReportVisualizationMode.Areas Then
             serie = New AreaSeries2D
-          ElseIf EtlReport.VisualizationMode = EtlReportVisualizationMode.Line Then
+          ElseIf EtlReport.VisualizationMode = EtlReportVisualizationMode.Lines Then
             serie = New LineSeries2D
           Else
             serie = New BarSideBySideSeries2D

@@ -89,7 +89,7 @@ Namespace Sydadex.Etl.View
     ''' </summary>
     Public Overrides Sub OnApplyTemplate()
       MyBase.OnApplyTemplate()
-      Gantt = FindTemplateElement(Of GanttControl)("PART_GanttControl")
+      Gantt = DorsaVel.Controls.ExtensionesDeControl.FindTemplateElement(Of GanttControl)(Me, "PART_GanttControl")
       SubscribeViewEvents()
       BuildChart()
     End Sub

@@ -22,7 +22,7 @@ Module ExtensionesDeProyecto
         ' If no connection is selected, an error box is shown and the report is not opened.
         If project.CheckAndNotifyActiveEnvironment() Then
             Dim sql As String = procedureName.LastLogsSql
-            PanelReport.Show(New EtlReport With {.Name = procedureName, .RenreVo = sql, .VisualizationMode = EtlReportVisualizationMode.Default}, executionOptions)
+            PanelReport.Show(New EtlReport With {.Name = procedureName, .RenreVo = sql, .VisualizationMode = EtlReportVisualizationMode.OnlyTable}, executionOptions)
         End If
     End Sub
     <Runtime.CompilerServices.Extension>

@@ -55,6 +55,33 @@ Partial Public Class FileSQLViewModel
 
 	Private _RenreVo As String = String.Empty
 
+	''' <summary>
+	''' The icon and text of the last run's status, set on each status change (GetStatusIcon, GetStatusText).
+	''' </summary>
+	Public Property StatusIcon As System.Windows.Media.ImageSource
+		Get
+			Return _StatusIcon
+		End Get
+		Set(ByVal value As System.Windows.Media.ImageSource)
+			_StatusIcon = value
+			RaisePropertyChanged("StatusIcon")
+		End Set
+	End Property
+
+	Private _StatusIcon As System.Windows.Media.ImageSource
+
+	Public Property StatusText As String
+		Get
+			Return _StatusText
+		End Get
+		Set(ByVal value As String)
+			_StatusText = value
+			RaisePropertyChanged("StatusText")
+		End Set
+	End Property
+
+	Private _StatusText As String
+
 	Private ReadOnly TimerEjecucion As New DispatcherTimer
 
 	Public Property Tables As IEnumerable(Of DataTable)

@@ -12,7 +12,7 @@ Partial Public Class FileViewModel
     Inherits TabViewModelBase
 
 #Region " Statics "
-    Public Shared ReadOnly BackupFileExtension As FileExtensions = FileExtensions.Backup
+    Public Shared ReadOnly BackupFileExtension As FileExtensions = FileExtensions.bak
 #End Region
 
 #Region " Constructor "
@@ -536,6 +536,11 @@ Partial Public Class FileViewModel
         Return [Try](Function() Texto.ToStatements, Nothing)
     End Function
 
+    Private Function FirstCreate() As IStatement
+        ' The first statement that creates an object: its type reads CREATE TABLE, CREATE VIEW, CREATE PROCEDURE...
+        Return TryGetStatements.EmptyIfNull.FirstOrDefault(Function(stm) stm.Type.ToString.StartsWith("Create", StringComparison.OrdinalIgnoreCase))
+    End Function
+
     Private Function SingleLoadStatement() As IEtlStatement
         Dim stmList = TryGetStatements.EmptyIfNull
         ' Only a script of exactly one statement counts; zero or several statements give Nothing,
@@ -568,7 +573,7 @@ Partial Public Class FileViewModel
         ElseIf loadStm IsNot Nothing Then
             defaultName = loadStm.MainIdentifier.FullName
         ElseIf importAction IsNot Nothing Then
-            defExtension = FileExtensions.Project
+            defExtension = FileExtensions.job
             defaultName = importAction?.ToString.NullIfEmpty
         ElseIf scriptStms?.FirstOrDefault?.MainIdentifier IsNot Nothing Then
             With scriptStms.First
@@ -597,7 +602,7 @@ Partial Public Class FileViewModel
     Private TieneNombrePredeterminado As Boolean
 
     Private Sub AutoRenombrar()
-        Dim res As New ExecutionResult(TelviZoCannotDetermineADefaultNameForThisFile, MessageStyle.Warning)
+        Dim res As New ExecutionResult(SydadexEtlCannotDetermineADefaultNameForThisFile, MessageStyle.Warning)
         Dim dfile = DefaultFileInfo()
         If dfile IsNot Nothing Then
             ' Comparing names is enough here, because dfile is built in FileInfo's own directory.

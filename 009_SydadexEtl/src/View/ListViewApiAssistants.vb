@@ -79,7 +79,7 @@ Public Class ListViewApiAssistants
     ''' </summary>
     Protected Overrides Function CreateNewItem() As IChatAssistant
         Dim a As New ChatAssistant With {
-            .Skill = ChatAssistant.CreateDefaultSkillTemplate()
+            .Skill = ChatAssistant.CreateDefaultSkillTemplate(Nothing)
         }
 
         If PanelApiAssistant.ShowDialog(a, Project) Then

@@ -235,7 +235,7 @@ Public Class MainViewModel
                 Return Project?.SydadexFiles
             ElseIf SelectedView = AvailableViews.Jobs Then
                 ' Job files are searched in all subfolders of the project folder.
-                Return Project.Carpeta.GetFilesAllDirectories(FileExtensions.Jobs.Pattern)
+                Return Project.Carpeta.GetFilesAllDirectories(FileExtensions.job.Pattern)
             Else
                 Select Case SelectedView
                     Case AvailableViews.Tables
@@ -590,11 +590,11 @@ Public Class MainViewModel
         End If
     End Sub
 
-    Friend Shared ReadOnly EtlExtensions As IEnumerable(Of FileExtensions)
+    Friend Shared ReadOnly EtlExtensions As IEnumerable(Of FileExtensions) = {FileExtensions.EtlFiles} ' the files of an ETL project (sql, job, md, api...), as one filter of the file dialogs
     Private Sub OpenFileDialog()
         Dim opt = New OpenFileDialogOptions()
         opt.Extensions = MainViewModel.EtlExtensions
-        opt.DefaultExtension = FileExtensions.Cronojob
+        opt.DefaultExtension = FileExtensions.job
         opt.IsMultiselect = True
         Dim dialog = DorsaVel.OpenFileDialog.CreateNew(opt)
 
@@ -679,7 +679,7 @@ Public Class MainViewModel
         ' A file with 30 or more characters counted by NotNormalCharsCount is rejected. The whole
         ' file is read into memory for this count.
         If fi.ReadAllText.NotNormalCharsCount < 30 Then Return True
-        UserInteraction.Box(ValmeZo.Language.Literals.ThisFileTypeCannotBeEditedWithTelviZo)
+        UserInteraction.Box(ValmeZo.Language.Literals.ThisFileTypeCannotBeEditedWithSydadexEtl)
         Return False
     End Function
 

@@ -25,7 +25,7 @@ Public Class NodoArchivo
         ObtenedorAvisos = AddressOf Warnings
         ' Only SQL and ETLSQL files get drop text: a markdown link built against the project
         ' folder.
-        If fi.Is(Common.FileExtensions.SQL) OrElse fi.Is(FileExtensions.ETLSQL) Then
+        If fi.Is(Common.FileExtensions.SQL) OrElse fi.Is(FileExtensions.sql) Then
             TextoDrop = fi.ToFileLocation.ToMarkdownLink(pyto.Carpeta.ToDirectoryLocation, False)
         End If
     End Sub
@@ -115,7 +115,7 @@ Public Class NodoArchivo
             FileInfo.OpenWithTextEditor
             Exit Sub
         End If
-        If ext.Is(FileExtensions.ETLSQL) Then
+        If ext.Is(FileExtensions.sql) Then
             Dim fl As FileLocation = FileInfo.ToFileLocation
             fl.EditDisplayFile(Project.CreateEngineContext, Project.CatalogsDefinitions)
         ElseIf ext.Is(FileExtensions.JSON) Then

@@ -67,9 +67,9 @@ Public Class PanelActiveTransactions
         Get
             ' Nothing for a structure yields an empty rectangle with all fields zero.
             If SelectedItem Is Nothing Then Return Nothing
-            Dim selectedTextStart = SelectedItem.Row.Field(Of Integer)(SydadexViews.Transactions.Offset.ToString)
-            Dim selectedTextLen = SelectedItem.Row.Field(Of Long)(SydadexViews.Transactions.Len.ToString)
-            Dim sql = SelectedItem.Row.Field(Of String)(SydadexViews.Transactions.Sql.ToString)
+            Dim selectedTextStart = SelectedItem.Row.Field(Of Integer)(SydadexViews.Transactions.start_offset.ToString)
+            Dim selectedTextLen = SelectedItem.Row.Field(Of Long)(SydadexViews.Transactions.statement_length.ToString)
+            Dim sql = SelectedItem.Row.Field(Of String)(SydadexViews.Transactions.full_batch.ToString)
             Dim partes = sql.Substring(0, selectedTextStart).Lines.ToList
             Dim lineaInicio = partes.Count - 1
             Dim colmnInicio = partes.Last.Length - 1
@@ -140,7 +140,7 @@ Public Class PanelActiveTransactions
         If ExecutionOptions.CreateExecutionHandler.CheckAndNotifyCanExecute Then
             Dim view = SelectedView
             ' Remember the selected session so it can be selected again once the new rows arrive.
-            Dim idSelected As Short? = SelectedItem?.Row(SydadexViews.Transactions.SessionId.ToString)
+            Dim idSelected As Short? = SelectedItem?.Row(SydadexViews.Transactions.session_id.ToString)
             ' Clear the old rows and mark the query as running before awaiting, so the grid never
             ' shows stale data during a refresh.
             SetDataTable(view, Nothing, Nothing, True)
@@ -161,9 +161,9 @@ Public Class PanelActiveTransactions
                 SetDataTable(view, action.Tables?.FirstOrDefault, exception, False)
                 Me.NotifySomePropertiesMightHaveChanged()
                 If idSelected.HasValue Then
-                    ' Match on SessionId in the new table. If that session has ended, the
+                    ' Match on session_id in the new table. If that session has ended, the
                     ' selection stays Nothing.
-                    SelectedItem = DataTable?.DataRows.FirstOrDefault(Function(row) row(SydadexViews.Transactions.SessionId.ToString) = idSelected.Value)?.DataRowView
+                    SelectedItem = DataTable?.DataRows.FirstOrDefault(Function(row) row(SydadexViews.Transactions.session_id.ToString) = idSelected.Value)?.DataRowView
                     Me.NotifySomePropertiesMightHaveChanged()
                 End If
             End If
@@ -174,9 +174,9 @@ Public Class PanelActiveTransactions
     ''' <summary>
     ''' These columns are left out of both the details dictionary and the grid.
     ''' </summary>
-    Private ReadOnly TransactionIgnoreColumns As String() = {SydadexViews.Transactions.Raiz.ToString, SydadexViews.Transactions.Sql.ToString}
+    Private ReadOnly TransactionIgnoreColumns As String() = {SydadexViews.Transactions.current_statement.ToString, SydadexViews.Transactions.full_batch.ToString}
     Private Sub KillSession()
-        Dim id = SelectedItem.Row(SydadexViews.Transactions.SessionId.ToString)
+        Dim id = SelectedItem.Row(SydadexViews.Transactions.session_id.ToString)
         ' Refresh only when the KILL completed, so the list then shows the session gone.
         If PanelEjecucion.ShowDialog($"KILL {id}".NoTranslate, Project.CreateEngineContext) = ExecutionStatus.Correct Then
             ExecuteQuery()
@@ -191,15 +191,15 @@ Public Class PanelActiveTransactions
         Dim Grid = DirectCast(sender, GridControl)
         e.Column.DarFormato(Grid)
         e.Column.Visible = e.Column.FieldName.IsIn({
-    SydadexViews.Transactions.UserName.ToString,
-    SydadexViews.Transactions.SessionId.ToString,
-    SydadexViews.Transactions.Status.ToString,
-    SydadexViews.Transactions.Memory.ToString,
-    SydadexViews.Transactions.Wait.ToString,
-    SydadexViews.Transactions.WaitTime.ToString,
-    SydadexViews.Transactions.Command.ToString,
-    SydadexViews.Transactions.LastRequest.ToString,
-    SydadexViews.Transactions.Raiz.ToString})
+    SydadexViews.Transactions.login_name.ToString,
+    SydadexViews.Transactions.session_id.ToString,
+    SydadexViews.Transactions.status.ToString,
+    SydadexViews.Transactions.log_kb_used.ToString,
+    SydadexViews.Transactions.wait_type.ToString,
+    SydadexViews.Transactions.wait_seconds.ToString,
+    SydadexViews.Transactions.command.ToString,
+    SydadexViews.Transactions.request_start_time.ToString,
+    SydadexViews.Transactions.current_statement.ToString})
     End Sub
 
     Public Shared Shadows Sub Show(executionOptions As ProjectExecutionOptions)

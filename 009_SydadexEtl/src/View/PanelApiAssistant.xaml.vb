@@ -69,7 +69,7 @@ Partial Public Class PanelApiAssistant
         Return MyBase.GuardarCambios()
     End Function
 
-    Shared Function ShowDialog(assistant As Common.IChatAssistant, project As Proyecto)
+    Overloads Shared Function ShowDialog(assistant As Common.IChatAssistant, project As Proyecto)
         Return New PanelApiAssistant(assistant, project).ShowDialog
     End Function
 

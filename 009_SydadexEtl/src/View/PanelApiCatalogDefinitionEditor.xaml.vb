@@ -30,7 +30,7 @@ Public Class PanelApiCatalogDefinition
         Return MyBase.GuardarCambios()
     End Function
 
-    Public Shared Function ShowDialog(catDef As ApiCatalogDefinition) As Boolean
+    Public Overloads Shared Function ShowDialog(catDef As ApiCatalogDefinition) As Boolean
         Return New PanelApiCatalogDefinition(catDef).ShowDialog
     End Function
 End Class

@@ -101,7 +101,7 @@ Public Class PanelApiEndpointCache
         Return MyBase.GuardarCambios()
     End Function
 
-    Public Shared Function ShowDialog(endpointVM As EndPointViewModel, project As Proyecto)
+    Public Overloads Shared Function ShowDialog(endpointVM As EndPointViewModel, project As Proyecto)
         Return New PanelApiEndpointCache(endpointVM,project).ShowDialog
     End Function
 End Class

@@ -49,7 +49,7 @@ Partial Public Class PanelApiServiceProperties
         If Me.Service.AuthenticationConfiguration IsNot Nothing Then
             ' The client id and issuer URL properties write into this object, and on save it is
             ' assigned to the service only if UseAuthorization is still on.
-            Me._OauthAuthorization = Me.Service.AuthenticationConfiguration.SydadexClone(Of OauthConfiguration)
+            Me._OauthAuthorization = Me.Service.AuthenticationConfiguration.SydadexClone
             Me.UseAuthorization = True
         End If
         Me.HttpHeaders = apiService.HttpHeader?.CssYamlToStringDictionary

@@ -255,7 +255,7 @@ Namespace Sydadex.Etl.View
             Else
                 'Edición e instruccion genérica del query
 
-                Dim result = PanelEditorRenreVo.Show(New PanelEditorRenreVoOptions With {.RenreVo = Me.QueryRenreVo, .ValidateCodeType = PanelEditorRenreVoCodeTypes.QueryStatement}, Project.CreateEngineContext)
+                Dim result = PanelEditorRenreVo.Show(New PanelEditorRenreVoOptions With {.RenreVo = Me.QueryRenreVo, .ValidateCodeType = RenreVoValidationType.Query}, Project.CreateEngineContext)
 
                 If result.IsAccepted Then
                     Me.Query = result.Value.ToInstruction

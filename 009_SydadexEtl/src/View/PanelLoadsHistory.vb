@@ -34,7 +34,7 @@ Partial Public Class PanelLoadsHistory
     End Property
 
     Public Sub New(procedureName As String, engineCreator As Func(Of EngineContext))
-      MyBase.New(LastLogsSql(procedureName), ValmeZo.Language.Literals.LastsLoads, engineCreator)
+      MyBase.New(procedureName.LastLogsSql, ValmeZo.Language.Literals.LastsLoads, engineCreator)
     End Sub
 
     Protected Overrides Sub OnExecutionStart()
@@ -174,6 +174,30 @@ Partial Public Class PanelLoadsHistory
     Dim msg = DirectCast(item, DataRowView).Row.Field(Of String)("MessageError")
     Return If(msg.IsNullOrEmpty, originalText, originalText & vbNewLine & msg)
   End Function
+
+  ''' <summary>
+  ''' Private; open the panel through Show. Both view models run the procedure's loads query (LastLogsSql) through the
+  ''' project's execution handler: the loads view keeps its rows (grid and chart), the daily summary view groups its own copy.
+  ''' </summary>
+  Private Sub New(procedureName As String, executionOptions As ProjectExecutionOptions)
+    MyBase.New(ValmeZo.Language.Literals.LastsLoads)
+    InitializeComponent()
+    _Project = executionOptions.Project
+    _ExecutionOptions = executionOptions
+    _StartView = PanelLoadsHistoryViews.Data
+    Dim engineCreator As Func(Of EngineContext) = Function() executionOptions.CreateExecutionHandler().CreateEngineContext()
+    _LoadsViewModel = New LastsLoadsViewModel(procedureName, engineCreator)
+    _SummaryViewModel = New RenreVoExecutionViewModel(procedureName.LastLogsSql, ValmeZo.Language.Literals.DailySummary, engineCreator)
+    _SeriesPointCustomization = New EtlChartSeriesPointCustomization With {.ColorChooser = AddressOf LoadChartColorChooser,
+                                                                            .CrosshairToolTipModifier = AddressOf LoadChartToolTipModifier}
+    _ShowExceptionCommand = New Comando(Sub(ex As Exception) PanelTexto.Show(ex.FullStackTrace, True))
+    ExecuteQueryCommand = New Comando(Sub() ExecuteQuery())
+
+    MostrarBtnAceptar = False
+    MostrarBtnCancelar = False
+    StartSize = New Size(900, 560)
+    DataContext = New Clon(Me)
+  End Sub
 
   Public Shared Sub Show(procedureName As String, executionOptions As ProjectExecutionOptions)
     Call New PanelLoadsHistory(procedureName, executionOptions).ShowDialog()

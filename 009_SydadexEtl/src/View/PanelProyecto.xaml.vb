@@ -89,6 +89,23 @@ Namespace Sydadex.Etl.View
     End Sub
 
     ''' <summary>
+    ''' Private; open the panel through ShowDialog. The ModelProperty values are read from the project and
+    ''' written back by GuardarCambios, the other settings come from its EtlConfig and catalog definitions.
+    ''' </summary>
+    Private Sub New(proyecto As Proyecto)
+      MyBase.New(Literals.Properties)
+      InitializeComponent()
+      _Project = proyecto
+      _EtlOptions = If(proyecto.EtlConfig?.EtlOptions, New EtlOptions)
+      _InheritedEngineContext = proyecto.CreateEngineContext
+      NorterenId = proyecto.EtlConfig?.Norteren?.NorterenId
+      NorterenToken = proyecto.EtlConfig?.Norteren?.NorterenToken
+      DeclarationsLocations = New ObservableCollection(Of DeclarationViewModel)(proyecto.DeclarationLocations.EmptyIfNull.Select(Function(path) New DeclarationViewModel(path, proyecto)))
+      CatalogsLocations = New ObservableCollection(Of Wpf.CatalogLocationViewModel)(proyecto.CatalogsDefinitions.EmptyIfNull.Select(Function(c) New Wpf.CatalogLocationViewModel(c)))
+      EstablecerViewModel(proyecto)
+    End Sub
+
+    ''' <summary>
     ''' The project is saved to disk only when the dialog is accepted.
     ''' </summary>
     Public Shared Function ShowDialog(Proyecto As Proyecto) As Boolean

@@ -262,7 +262,7 @@ Partial Public Class PanelRelationValues
 
     Public ReadOnly Property ShowChildrenList As Boolean
 
-    Public Shared Sub ShowDialog(fk As ForeignKey, ds As IDataSource)
+    Public Overloads Shared Sub ShowDialog(fk As ForeignKey, ds As IDataSource)
         Call New PanelRelationValues(fk, ds).ShowDialog()
     End Sub
 

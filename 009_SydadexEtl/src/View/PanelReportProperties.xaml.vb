@@ -18,7 +18,7 @@ Partial Class PanelReportProperties
 
             ' Leaving the query view refreshes the column list silently; if the query cannot be
             ' parsed the previous list is kept.
-            If value <> PanelReportPropertiesView.RenreVo Then ValidateColumns(False)
+            If value <> PanelReportPropertiesView.Definition Then ValidateColumns(False)
 
             _SelectedView = value
 
@@ -34,6 +34,15 @@ Partial Class PanelReportProperties
     Public Property VisualizationMode As EtlReportVisualizationMode
     <Wpf.ModelProperty>
     Public Property VisualizationOptions As IEtlReportVisualizationOptions
+
+    ''' <summary>
+    ''' The modes drawn as a chart of a dimension and an indicator (GraphOptions).
+    ''' </summary>
+    Public ReadOnly Property IsGraphVisualization As Boolean
+        Get
+            Return Me.VisualizationMode.IsIn(EtlReportVisualizationMode.Bars, EtlReportVisualizationMode.Areas, EtlReportVisualizationMode.Lines)
+        End Get
+    End Property
 
     Public ReadOnly Property CurrentColumns As IEnumerable(Of String)
         Get
@@ -144,9 +153,9 @@ Partial Class PanelReportProperties
             Return False
         End If
 
-        ' Columns are parsed only when a visualization is chosen, so mode None skips all column
+        ' Columns are parsed only when a visualization is chosen, so mode OnlyTable skips all column
         ' checks.
-        If Me.VisualizationMode <> EtlReportVisualizationMode.None AndAlso Me.ValidateColumns(True) = False Then Return False
+        If Me.VisualizationMode <> EtlReportVisualizationMode.OnlyTable AndAlso Me.ValidateColumns(True) = False Then Return False
 
         If Me.IsGraphVisualization Then
             If Not CheckExistColumn(GraphOptions.Dimension, Common.Language.Literals.Dimension) Then Return False
@@ -159,15 +168,15 @@ Partial Class PanelReportProperties
             If Not CheckExistColumn(Me.GanttOptions.EndDateColumn, Common.Language.Literals.EndDate) Then Return False
         End If
 
-        ' Only the options of the chosen mode are stored; None clears them, and any other mode
+        ' Only the options of the chosen mode are stored; OnlyTable clears them, and any other mode
         ' leaves them unchanged.
         Select Case Me.VisualizationMode
-            Case EtlReportVisualizationMode.Graph, EtlReportVisualizationMode.Bar, EtlReportVisualizationMode.Pie
+            Case EtlReportVisualizationMode.Bars, EtlReportVisualizationMode.Areas, EtlReportVisualizationMode.Lines
                 Me.VisualizationOptions = Me.GraphOptions
             Case EtlReportVisualizationMode.Gantt
                 Me.VisualizationOptions = GanttOptions
 
-            Case EtlReportVisualizationMode.None
+            Case EtlReportVisualizationMode.OnlyTable
                 Me.VisualizationOptions = Nothing
 
         End Select

@@ -127,11 +127,11 @@ Partial Public Class PanelTableProperties
         e.Cancel = Not e.Column.FieldName.IsIn("ColumnName", "IsPk", "Position", "IsNullable", "FullSqlType")
     End Sub
     Private Sub OnExtendedPropertiesGridAutogeneratingColumn(sender As Object, e As AutoGeneratingColumnEventArgs)
-        e.Cancel = Not e.Column.FieldName.IsIn(SydadexViews.table_extended_properties.PropertyName.ToString, SydadexViews.table_extended_properties.PropertyValue.ToString)
+        e.Cancel = Not e.Column.FieldName.IsIn(SydadexViews.table_extended_properties.ExtendedPropertyName.ToString, SydadexViews.table_extended_properties.ExtendedPropertyValue.ToString)
     End Sub
     Private Sub OnColumnsExtendedPropertiesGridAutogeneratingColumn(sender As Object, e As AutoGeneratingColumnEventArgs)
         ' Column rows also show the column name, unlike the table grid.
-        e.Cancel = Not e.Column.FieldName.IsIn(SydadexViews.column_extended_properties.PropertyName.ToString, SydadexViews.column_extended_properties.PropertyValue.ToString, SydadexViews.column_extended_properties.ColumnName.ToString)
+        e.Cancel = Not e.Column.FieldName.IsIn(SydadexViews.column_extended_properties.ExtendedPropertyName.ToString, SydadexViews.column_extended_properties.ExtendedPropertyValue.ToString, SydadexViews.column_extended_properties.ColumnName.ToString)
     End Sub
 
 End Class

@@ -108,6 +108,28 @@ Partial Public Class PanelTableSizes
         e.Column.DarFormato(g)
     End Sub
 
+    ''' <summary>
+    ''' Private; open the panel through Show. The three sub-views query the engine's TableSizes view through
+    ''' the project's execution handler: the table and the chart its rows, the tree map the space per table.
+    ''' </summary>
+    Private Sub New(ByVal executionOptions As ProjectExecutionOptions)
+        MyBase.New(ValmeZo.Language.Literals.TablesSizes)
+        InitializeComponent()
+        Me._Project = executionOptions.Project
+        Me._ExecutionOptions = executionOptions
+        Me._StartView = PanelTableSizesViews.Data
+        Dim engineCreator As Func(Of EngineContext) = Function() executionOptions.CreateExecutionHandler().CreateEngineContext()
+        Dim renreVo = SydadexViewName.TableSizes.SelectAllSql(Nothing)
+        Me._TableViewModel = New RenreVoExecutionViewModel(renreVo, ValmeZo.Language.Literals.TablesSizes, engineCreator)
+        Me._ChartViewModel = New RenreVoExecutionViewModel(renreVo, ValmeZo.Language.Literals.TablesSizes, engineCreator)
+        Me._TreeMapViewModel = New TreeMapExecutionViewModel(engineCreator)
+
+        Me.MostrarBtnAceptar = False
+        Me.MostrarBtnCancelar = False
+        Me.StartSize = New Size(900, 560)
+        Me.DataContext = New Clon(Me)
+    End Sub
+
     Public Shared Sub Show(ByVal executionOptions As ProjectExecutionOptions)
         Call New PanelTableSizes(executionOptions).ShowDialog()
     End Sub
@@ -116,10 +138,10 @@ Partial Public Class PanelTableSizes
         Inherits RenreVoExecutionViewModel
 
         Sub New(ByVal engineCreator As Func(Of EngineContext))
-            ' Doubled braces are literal, so this part reads ${TableId}.${TableName}; Space is
+            ' Doubled braces are literal, so this part reads ${object_id}.${TableName}; DiskSpaceKB is
             ' summed per table as DiskSpaceKB.
             MyBase.New(
-                $"select {SydadexViews.TableSizes.TableId.ToString}, ${{{SydadexViews.TableSizes.TableId.ToString}}}.${{{SydadexViews.TableSizes.TableName.ToString}}} TableName, sum({SydadexViews.TableSizes.Space.ToString}) DiskSpaceKB,
+                $"select {SydadexViews.TableSizes.object_id.ToString}, ${{{SydadexViews.TableSizes.object_id.ToString}}}.${{{SydadexViews.TableSizes.TableName.ToString}}} TableName, sum({SydadexViews.TableSizes.DiskSpaceKB.ToString}) DiskSpaceKB,
 from Sydadex${NameOf(SydadexViews.TableSizes)}", ValmeZo.Language.Literals.TablesSizes, engineCreator)
         End Sub
 

@@ -79,8 +79,8 @@ Public Class ProjectDiagramWithControl
   Public Overrides Sub OnApplyTemplate()
     MyBase.OnApplyTemplate()
     ' Either part may be missing from the template. RefreshTables tolerates a Nothing diagram.
-    DataModelDiagram = FindTemplateElement(Of DataModelDiagramControl)("PART_DiagramControl")
-    TablePreviewInfoControl = FindTemplateElement(Of TablePreviewInfoControl)("PART_TablePreviewInfoControl")
+    DataModelDiagram = DorsaVel.Controls.ExtensionesDeControl.FindTemplateElement(Of DataModelDiagramControl)(Me, "PART_DiagramControl")
+    TablePreviewInfoControl = DorsaVel.Controls.ExtensionesDeControl.FindTemplateElement(Of TablePreviewInfoControl)(Me, "PART_TablePreviewInfoControl")
   End Sub
 
   Public Sub RefreshTables()

@@ -10,6 +10,11 @@ Namespace Sydadex.Etl.View
     ''' </summary>
     Public Class TabClosingEventArgs
         Inherits CancelEventArgs
+
+        ''' <summary>
+        ''' Which close asked for it: this tab only (Specific) or a group of tabs.
+        ''' </summary>
+        Public Property CloseMode As TabCloseMode
     End Class
 
     ''' <summary>

@@ -105,7 +105,7 @@ Public Module ExtensionesDeCatalogoSql
     ''' <summary>
     ''' Links tables and joins to the catalog and gives each table its diagram.
     ''' </summary>
-    <Extension> Friend Sub InitializeCatalog(cat As ICatalog)
+    <Extension> Public Sub InitializeCatalog(cat As ICatalog)
         If cat.Tables Is Nothing Then cat.Tables = New List(Of ITable)
         If cat.Joins Is Nothing Then cat.Joins = New List(Of IJoin)
         For Each t In cat.Tables
@@ -172,7 +172,7 @@ Public Module ExtensionesDeCatalogoSql
     ''' <summary>
     ''' The variables the definition of the item uses.
     ''' </summary>
-    <Extension> Friend Function SqlVariables(item As IBusinessItem) As IEnumerable(Of String)
+    <Extension> Public Function SqlVariables(item As IBusinessItem) As IEnumerable(Of String)
         Return If(item.Definition?.ToExpressionPropia?.SqlVariables, Enumerable.Empty(Of String))
     End Function
 
@@ -208,7 +208,7 @@ Public Module ExtensionesDeCatalogoSql
     ''' <summary>
     ''' The tables of the catalog that no other table reaches.
     ''' </summary>
-    <Extension> Friend Function CentralTables(cat As ICatalog) As List(Of ITable)
+    <Extension> Public Function CentralTables(cat As ICatalog) As List(Of ITable)
         Dim tablas = cat.Tables.EmptyIfNull.ToList
         Return tablas.Where(Function(t) Not tablas.Any(Function(o) o IsNot t AndAlso o.ExistsJoinsTo(t))).ToList
     End Function

@@ -823,7 +823,14 @@ End Interface
 ''' A data item that is also written as JSON.
 ''' </summary>
 Public Interface IJsonDataItem
-    Inherits IDataItem
+    Inherits IDataItem, IJsonStatement
+    Shadows Property DataItemType As DataItemType
+    ''' <summary>
+    ''' The RenreVo of the item's query, then those of the items nested in its columns (ISydadexColumn.JsonData),
+    ''' depth first: one table each, in the order the JSON relations are built.
+    ''' </summary>
+    ReadOnly Property BasicRenreVoQueries As IEnumerable(Of String)
+    Function Transpile(context As TranspileContext) As IEnumerable(Of String)
 End Interface
 
 Friend Class JsonDataItem
@@ -833,6 +840,41 @@ Friend Class JsonDataItem
     Friend Sub New(id As IIdentifier, query As IQueryStatement)
         MyBase.New(id, query)
     End Sub
+
+    Private Property ItemName As String Implements IJsonStatement.Name
+        Get
+            Return Table?.FullName
+        End Get
+        Set(value As String)
+            Table = value?.ToIdentifier
+        End Set
+    End Property
+
+    Private Property JsonDataItemType As DataItemType Implements IJsonStatement.DataItemType, IJsonDataItem.DataItemType
+        Get
+            Return DataItemType
+        End Get
+        Set(value As DataItemType)
+            DataItemType = value
+        End Set
+    End Property
+
+    Public ReadOnly Iterator Property BasicRenreVoQueries As IEnumerable(Of String) Implements IJsonDataItem.BasicRenreVoQueries
+        Get
+            Yield Query.RenreVo
+            For Each c In Query.Columns.EmptyIfNull
+                Dim nested = TryCast(c.JsonData, IJsonDataItem)
+                If nested Is Nothing Then Continue For
+                For Each q In nested.BasicRenreVoQueries
+                    Yield q
+                Next
+            Next
+        End Get
+    End Property
+
+    Public Function Transpile(context As TranspileContext) As IEnumerable(Of String) Implements IJsonDataItem.Transpile
+        Return BasicRenreVoQueries.ToList
+    End Function
 
     Friend Function RenreVoCodeforExcelStm(config As Config) As String
         Return Code(config)
@@ -972,7 +1014,7 @@ End Class
 ''' CREATE [FACT] TABLE name (columns) [ROWS ...], CREATE TABLE name AS select, or the columns
 ''' an ALTER TABLE adds.
 ''' </summary>
-Friend Class CreateTable
+Partial Friend Class CreateTable
     Inherits SqlStm
     Implements InformationNode, ICreateTable
 

@@ -760,6 +760,7 @@ Public Class TableColumn
     Public Property Table As ITable Implements ITableColumn.Table
     Public Property Name As String Implements ITableColumn.Name
     Public Property Guid As String Implements ITableColumn.Guid
+    Public Property Expression As IExpression Implements ITableColumn.Expression
 
     Public Shared Function Create(table As ITable) As TableColumn
         Return New TableColumn With {.Table = table, .Name = "*"}

@@ -102,9 +102,9 @@ Public Module ExtensionesDeIColumnForValmeZo
         Return If(c.IsNotNull, "NOT NULL", "NULL")
     End Function
 
-    ''' <summary>The data type and the nullability of the column: "varchar(50) NOT NULL".</summary>
+    ''' <summary>The column as a CREATE TABLE defines it: name, data type and nullability: "[Name] varchar(50) NOT NULL".</summary>
     <Extension> Public Function TypeNullableDefinition(c As IColumn) As String
-        Return $"{c.ColumnDataType} {c.NullNotNull}"
+        Return $"[{c.Name}] {c.ColumnDataType} {c.NullNotNull}"
     End Function
 
     ''' <summary>The name of a foreign key of the table on the columns (comma-separated): "FOREIGN KEY dbo.Orders(CustomerId)".</summary>

@@ -42,7 +42,7 @@ Partial Public Module DB
     End Function
 
     ''' <summary>The properties stored as columns: readable and writable, not marked NoSerialize, of a simple (convertible) type.</summary>
-    Private Function ColumnProperties(type As Type) As IEnumerable(Of PropertyInfo)
+    Public Function ColumnProperties(type As Type) As IEnumerable(Of PropertyInfo)
         Return type.GetProperties(BindingFlags.Public Or BindingFlags.Instance).
             Where(Function(p) p.CanRead AndAlso p.CanWrite AndAlso p.GetIndexParameters.Length = 0 AndAlso
                       Not p.HasAttribute(Of NoSerialize) AndAlso IsColumnType(p.PropertyType)).ToList

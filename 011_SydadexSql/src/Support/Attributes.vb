@@ -18,7 +18,7 @@ End Class
 ''' Marks a type as serializable to SDL under the given object name, e.g. SDL("TABLE") is
 ''' written TABLE (...).
 ''' </summary>
-<AttributeUsage(AttributeTargets.Class Or AttributeTargets.Interface, AllowMultiple:=False, Inherited:=False)>
+<AttributeUsage(AttributeTargets.Class Or AttributeTargets.Interface Or AttributeTargets.Enum, AllowMultiple:=False, Inherited:=False)>
 Public Class SDL : Inherits Attribute : Implements ISDL
     Public ReadOnly Property Name As String Implements ISDL.Name
     Public ReadOnly Property SerializationMode As SerializationModes Implements ISDL.SerializationMode
@@ -34,12 +34,12 @@ Public Class NoSerialize : Inherits Attribute
 End Class
 
 ''' <summary>The property is left out of the SDL text when its value is an empty string or an empty collection.</summary>
-<AttributeUsage(AttributeTargets.Property)>
+<AttributeUsage(AttributeTargets.Property Or AttributeTargets.Class Or AttributeTargets.Interface)>
 Public Class DontSerializeEmpty : Inherits Attribute
 End Class
 
 ''' <summary>The property is left out of the SDL text when its value equals the value of a new instance.</summary>
-<AttributeUsage(AttributeTargets.Property)>
+<AttributeUsage(AttributeTargets.Property Or AttributeTargets.Class Or AttributeTargets.Interface)>
 Public Class DontSerializeDefaultValue : Inherits Attribute
 End Class
 

@@ -211,7 +211,7 @@ Partial Public Module ExtensionesDeString
         Return CType(renreVo.ToInstruction, ICronoConsulta)
     End Function
 
-    <Extension> Public Function ToSydadexConsulta(renreVo As String) As ICronoConsulta
+    <Extension> Friend Function ToSydadexConsulta(renreVo As String) As ICronoConsulta
         Return renreVo.ToCronoConsulta
     End Function
 

@@ -124,7 +124,8 @@ Partial Public Module ExtensionesDeString
     End Function
 
     ''' <summary>Each line (trailing blanks and empty end lines removed) indented by one tab, or by the given text.</summary>
-    <Extension> Public Function Tabulado(s As String, Optional tabulacion As String = vbTab) As String
+    ' Friend, as EnUnaLinea and ToSydadexConsulta: ValmeZo.ExtensionesDeString holds the public ones (two public copies made the calls ambiguous in the layers that import both).
+    <Extension> Friend Function Tabulado(s As String, Optional tabulacion As String = vbTab) As String
         If s Is Nothing Then Return Nothing
         Return String.Join(vbCrLf, s.TrimmedEndLines.Select(Function(line) tabulacion & line))
     End Function
@@ -144,7 +145,7 @@ Partial Public Module ExtensionesDeString
     End Function
 
     ''' <summary>The text in one line: its lines trimmed and joined by one space, empty ones left out.</summary>
-    <Extension> Public Function EnUnaLinea(s As String) As String
+    <Extension> Friend Function EnUnaLinea(s As String) As String
         If s Is Nothing Then Return Nothing
         Return String.Join(" ", s.Lineas.Select(Function(l) l.Trim).Where(Function(l) l.Length > 0))
     End Function

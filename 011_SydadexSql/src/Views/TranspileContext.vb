@@ -109,11 +109,20 @@ Public Class TranspileContext
     ''' The SQL of each statement, in order, for this context's dialect.
     ''' </summary>
     Public Function Transpile(statements As IEnumerable(Of IStatement)) As IEnumerable(Of String)
-        Return statements.SelectMany(Function(stm) stm.Transpile(Me)).ToList
+        Return statements.SelectMany(Function(stm) Transpile(stm)).ToList
     End Function
 
+    ''' <summary>The statement being transpiled through this context (Transpile), Nothing between statements.</summary>
+    Public Property CurrentTuple As IStatement
+
     Public Function Transpile(statement As IStatement) As IEnumerable(Of String)
-        Return statement.Transpile(Me)
+        Dim previous = CurrentTuple
+        CurrentTuple = statement
+        Try
+            Return statement.Transpile(Me).ToList
+        Finally
+            CurrentTuple = previous
+        End Try
     End Function
 
     ''' <summary>

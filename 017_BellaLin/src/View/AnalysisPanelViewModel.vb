@@ -68,6 +68,13 @@ Namespace BellaLin.View
             End If
         End Sub
 
+        ''' <summary>
+        ''' Write-back of a data input panel: the rows edited in the grid go to the panel's business
+        ''' actions (DataPanel.AceptarCambiosAsync), or the edits are dropped (DescartarCambios).
+        ''' </summary>
+        Public ReadOnly Property AceptarCambiosCommand As New Comando(ValmeZo.Language.Literals.AcceptChanges, Async Sub() Await Panel.AceptarCambiosAsync(), Function() Panel.EsPanelDataInput)
+        Public ReadOnly Property DescartarCambiosCommand As New Comando(ValmeZo.Language.Literals.DiscardChanges, Sub() Panel.DescartarCambios(), Function() Panel.EsPanelDataInput)
+
         Public ReadOnly Property PluginBarItems As IEnumerable(Of BarItem)
             Get
                 Return Application.Plugin?.GetPanelBarItems(Panel)

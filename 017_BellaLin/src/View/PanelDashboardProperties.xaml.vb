@@ -25,7 +25,7 @@ Public Class PanelDashboardProperties
     Public Property DefaultChartPalete As ChartPalette
 
     <ModelProperty>
-    Public Property AdmiteDataInput As Boolean
+    Public Property AllowDataInput As Boolean
 
     <ModelProperty>
     Public Property IsReadOnly As Boolean

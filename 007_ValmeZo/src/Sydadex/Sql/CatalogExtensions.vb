@@ -3,7 +3,7 @@ Imports System.Collections.Concurrent
 
 Namespace Global.Sydadex.Sql
     Public Module CatalogExtensions
-        Private ReadOnly CronoServers As New ConcurrentDictionary(Of String, CronoServer)
+        Private ReadOnly CronoServers As New ConcurrentDictionary(Of String, SydadexServer)
 
         ''' <summary>
         ''' Column names are compared case-insensitively, and their tables must be equivalent as
@@ -60,11 +60,11 @@ Namespace Global.Sydadex.Sql
             End If
         End Function
 
-        Public Function CronoServerDeUri(uri As Uri) As CronoServer
+        Public Function CronoServerDeUri(uri As Uri) As SydadexServer
             Return CronoServerDeUri(uri, False)
         End Function
 
-        Public Function CronoServerDeUri(uri As Uri, forceUpdate As Boolean) As CronoServer
+        Public Function CronoServerDeUri(uri As Uri, forceUpdate As Boolean) As SydadexServer
             ' A null uri throws instead of returning Nothing.
             If uri Is Nothing Then Throw New CronoException(Global.ValmeZo.Language.Literals.ServerUrlNotSpecified)
 
@@ -74,7 +74,7 @@ Namespace Global.Sydadex.Sql
             ' The cached server is reused unless forceUpdate asks for a fresh read.
             If Not forceUpdate AndAlso CronoServers.ContainsKey(path) Then Return CronoServers(path)
 
-            Dim oServer As CronoServer = path.ToUri.CronoDeserialize(Of CronoServer)
+            Dim oServer As SydadexServer = path.ToUri.CronoDeserialize(Of SydadexServer)
             ' A failed read is not cached, so the next call tries again.
             If oServer IsNot Nothing Then CronoServers(path) = oServer
             Return oServer

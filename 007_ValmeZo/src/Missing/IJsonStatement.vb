@@ -1,7 +1,0 @@
-Imports Sydadex.Sql
-
-''' <summary>
-''' Members read off the classes that implement it.
-''' </summary>
-Public Interface IJsonStatement
-End Interface
