@@ -308,7 +308,7 @@ Public Class Proyecto
     Public Shared Function Read(projectFile As IO.FileInfo) As Proyecto
         Dim newProject As Proyecto
 
-        If projectFile.Exists Then
+        If projectFile.ExistsNow Then
             newProject = projectFile.SydadexDeserialize(Of Proyecto)
             newProject.SetDirectory(projectFile.Directory.AddEndingSlashIfMissing)
             ' Migration runs before ReadConfig, so values from config.jsonc and environment.jsonc,

@@ -116,7 +116,7 @@ Public Class DataProviderBigQuery : Inherits DataProvider
     End Function
 
     Private Shared Function DotNetTypeToBigQuery(t As Type) As String
-        Return t.DialectFullName(SqlDialect.BigQuery)
+        Return t.DialectTypeName(SqlDialect.BigQuery)
     End Function
 
 End Class

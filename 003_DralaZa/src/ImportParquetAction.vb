@@ -105,7 +105,7 @@ Public Class ImportParquetAction
 		' takes the segment before the last dot, so "orders.parquet" gives "orders".
 		Dim actualName = Me.TableName.IfIsNull(Me.SourceLocation.PathName.EmptyIfNull.Split(".").Reverse.Skip(1).First)
 		' With SchemaName "dbo" and table "orders" the result is "dbo.orders".
-		Return {Me.SchemaName.NullIfEmpty, actualName}.Join(".")
+		Return {Me.SchemaName.NullIfEmpty, actualName}.SkipNulls.Join(".")
 	End Function
 
 End Class

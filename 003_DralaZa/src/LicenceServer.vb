@@ -13,12 +13,13 @@ Public MustInherit Class LicenceServer
   End Function
 
   Public Shared Sub Upload(licence As ILicenceInformation)
-    LicenceLocation(licence.LicenceKey).WriteText(licence.SydadexSerialize(), Nothing)
+    ' (mended: IFileLocation has no WriteText; the record is its SDL text as UTF-8 bytes)
+    LicenceLocation(licence.LicenceKey).WriteBytes(System.Text.Encoding.UTF8.GetBytes(licence.SydadexSerialize()))
   End Sub
 
   Public Shared Function GetLicenceInformation(licenceKey As String) As ILicenceInformation
-    ' DirectCast throws if the location is not an IReadableFileLocation.
-    Return DirectCast(LicenceLocation(licenceKey), IReadableFileLocation).SydadexDeserialize(Of ILicenceInformation)()
+    ' (mended: IReadableFileLocation is declared nowhere; every IFileLocation reads its text)
+    Return LicenceLocation(licenceKey).ReadAllText().SydadexDeserialize(Of ILicenceInformation)()
   End Function
 
 End Class

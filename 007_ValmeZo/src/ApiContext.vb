@@ -67,7 +67,7 @@ Public Class ApiContext
     End Function
 
     Private Function EvaluateDictionary(data As ApiData) As Object
-        Dim query As New QueryBuilder
+        Dim query As New QueryBuilder(Service.Catalog)
         Dim columName = "dictionaryKey"
         query.AddColumn(columName, data.Expression)
         Dim dr = GetRows(query)
@@ -93,7 +93,7 @@ Public Class ApiContext
     End Function
 
     Private Function EvaluateScalar(data As ApiData) As Object
-        Dim query As New QueryBuilder
+        Dim query As New QueryBuilder(Service.Catalog)
         Dim columName = "column"
         query.AddColumn(columName, data.Expression)
         Dim dr = GetRows(query)
@@ -145,7 +145,7 @@ Public Class ApiContext
     Private Function GetRows(data As ApiData) As IEnumerable(Of DataRow)
         Dim colums As List(Of ApiData) = data.Columns.ToList
         If colums.Count > 0 Then
-            Dim query As New QueryBuilder
+            Dim query As New QueryBuilder(Service.Catalog)
             query.TopFilter = data.TopFilter
             For Each col In colums
                 query.AddColumn(col.Name, col.Expression)

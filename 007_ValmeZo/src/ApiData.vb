@@ -25,7 +25,7 @@ Public Class ApiData
         ' The predicate SQL is returned unchanged when it is empty or there are no variables to
         ' apply.
         If ps.IsNullOrEmpty Or variables.IsNullOrEmpty Then Return ps
-        Return ps.ToExpression.ApplyVariables(variables)
+        Return ps.ToExpression.ApplyVariables(variables).RenreVo
     End Function
     ''' <summary>
     ''' Builds a dictionary keyed by field name in the main table. Columns missing from dic, or from

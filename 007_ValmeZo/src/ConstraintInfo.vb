@@ -15,6 +15,15 @@ Public Class ColumnInfo
     Public Property TableName As String
 
     Private _ColumnName As String
+    ''' <summary>The column_name of the metadata row (ItemInfo fills each property named as a row column); Name reads it.</summary>
+    Public Property ColumnName As String
+        Get
+            Return _ColumnName
+        End Get
+        Set(value As String)
+            _ColumnName = value
+        End Set
+    End Property
     Public Property Name As String Implements ICommonTableColumn.Name, ITableColumn.Name
         Get
             Return _ColumnName

@@ -212,6 +212,8 @@ Public MustInherit Class InformationSchemaCronoView
         ' On BigQuery the information schema is region-qualified, and here the region is
         ' always EU.
         If sqldialect = SqlDialect.BigQuery Then tabla = $"[region-eu].{tabla}".NoTranslate
+        ' PostgreSQL names its information schema in lower case, and a quoted name keeps its case.
+        If sqldialect = SqlDialect.Postgres Then tabla = tabla.ToLowerInvariant
         Return tabla
        End Function
 	Private Sub FixColumns(dic As Dictionary(Of String, String), dialect As SqlDialect)

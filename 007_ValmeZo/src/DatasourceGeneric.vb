@@ -2,7 +2,10 @@ Imports Sydadex.Sql
 Imports System.ComponentModel.DataAnnotations
 Imports System.Text.Json.Serialization
 
+' SerializationPriority: Sydadex.Sql keeps a shorter DatasourceGeneric under the same SDL name (its generic objects);
+' this one, which DataProvider.Create takes, is the one a GENERIC CONNECTION is read as.
 <SDL("GENERIC CONNECTION")>
+<SerializationPriority(SerializationPriorities.High)>
 <Image(Images16.Database, Images32.Database)>
 Public Class DatasourceGeneric
     Inherits DataSourceBase

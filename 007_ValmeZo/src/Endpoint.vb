@@ -212,6 +212,8 @@ Partial Public Class Endpoint
     ''' The json-schema of a statement's output (OpenApiGenerator), worked out as TypeScriptType is.
     ''' </summary>
     Friend Function JsonSchemaObject(stm As IJsonStatement, context As TranspileContext) As Text.Json.Nodes.JsonObject
+        ' An endpoint without that statement (no response, no payload) has no schema for it.
+        If stm Is Nothing Then Return Nothing
         Return PrepareEngineAndExecute(context, Function(c) stm.GetJsonSchemaObject(c))
     End Function
 

@@ -182,7 +182,8 @@ Partial Public Class EngineContext
             ' ordinary value.
             value = DirectCast(value, JsonElement).Deserialize(Of Object)
         End If
-        Dim expr = value.CreateExpression
+        ' Called as a function (on an Object an extension method is not found); Nothing is the NULL value.
+        Dim expr = ExtensionesDeObject.CreateExpression(If(value, DBNull.Value))
         Me.AddVariable(variableName, expr)
     End Sub
     Sub AddVariable(key As String, expr As IExpression) Implements ISharedContext.AddVariable

@@ -69,7 +69,7 @@ Partial Public Class EntityType
     Public Function DbFilter(primaryKeyValues As IEnumerable(Of Object)) As String
         ' Values are paired with PrimaryKeyColumns by position, so they must come in the same
         ' order.
-        Return PrimaryKeyColumns.Zip(primaryKeyValues, Function(col, value) $"{col.EncorchetaSiToca} = {value.SydadexSerialize}").JoinAND
+        Return PrimaryKeyColumns.Zip(primaryKeyValues, Function(col, value) $"{col.EncorchetaSiToca} = {ExtensionesDeObject_Sql.SydadexSerialize(value)}").JoinAND
     End Function
 
 End Class

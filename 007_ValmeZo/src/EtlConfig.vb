@@ -163,8 +163,10 @@ Public Class EtlConfig
       cfg.EtlConfig = options.JsonDeserialize(Of EtlConfig)
     End If
 
-    Dim environmentFiles = etlDirectory.CombineDirectory(ETL_ENVIRONMENTS_DIRECTORY_NAME).GetFilesTopDirectory
-    ' The ETL project (Sydadex.Etl's Proyecto) keeps its environment in .sydadex/environment.jsonc: one more file.
+    ' The ETL project (Sydadex.Etl's Proyecto) keeps its environment in .sydadex/environment.jsonc (and has no
+    ' environments folder): one more file.
+    Dim environmentsDirectory = etlDirectory.CombineDirectory(ETL_ENVIRONMENTS_DIRECTORY_NAME)
+    Dim environmentFiles = If(environmentsDirectory.Exists, environmentsDirectory.GetFilesTopDirectory, Enumerable.Empty(Of FileLocation))
     Dim projectEnvironment = etlDirectory.Combine("environment.jsonc")
     If projectEnvironment.Exists Then environmentFiles = environmentFiles.Append(projectEnvironment)
     ' Files that deserialize to null are skipped.

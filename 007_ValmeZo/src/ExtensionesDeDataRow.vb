@@ -145,7 +145,7 @@ Public Module ExtensionesDeDataRow
     <Extension()>
     Public Function ToSqlFormat(row As DataRow, columnName As String) As String
         ' A missing column or a null cell gives the bare SQL literal NULL.
-        Return If(row.Table.Columns.Contains(columnName) AndAlso Not row.IsNull(columnName), row(columnName).ObjectToSqlFormat, "NULL")
+        Return If(row.Table.Columns.Contains(columnName) AndAlso Not row.IsNull(columnName), ObjectToSqlFormat(row(columnName)), "NULL")
     End Function
 
     <Extension()>

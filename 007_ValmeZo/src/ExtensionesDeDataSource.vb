@@ -592,7 +592,7 @@ Public Module ExtensionesDeDataSource
     Dim ti As TableInfo = ds.GetTableInfo(tableName)
     ' Referencing foreign keys are dropped first because a table that other tables still reference
     ' cannot be dropped.
-    For Each fkInfo As ForeignKey In ti?.GetReferencedForeignKeys.EmptyIfNull
+    For Each fkInfo As ForeignKey In (ti?.GetReferencedForeignKeys).EmptyIfNull
       ds.DropForeignKey(fkInfo)
     Next
     Dim sql As String = tableName.DropTableIfExistsSql

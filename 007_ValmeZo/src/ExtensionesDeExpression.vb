@@ -196,7 +196,7 @@ Public Module ExtensionesDeExpression
     <Runtime.CompilerServices.Extension> Public Function IsMeasure(exp As IExpression, Optional engine As EngineContext = Nothing) As Boolean
         If exp Is Nothing Then Return False
 
-        Return exp.Simplify(engine).IsMeasure
+        Return exp.Simplify(engine).IsMeasureExpression
     End Function
 
     <Runtime.CompilerServices.Extension>

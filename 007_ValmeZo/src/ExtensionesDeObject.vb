@@ -29,7 +29,8 @@ Public Module ExtensionesDeObject
 
   <Extension>
   Public Function CreateExpression(ByVal obj As Object) As IExpression
-    Return obj.SydadexSerialize().ToExpression(Nothing)
+    ' Called as a function: on an Object an extension method is not found (late binding).
+    Return SydadexSerialize(obj).ToExpression(Nothing)
   End Function
 #Region "Colecciones"
 

@@ -2580,7 +2580,7 @@ Public Module ExtensionesDeString
     If path Is Nothing Then
       Return Nothing
     ElseIf path.IsAbsolutePath Then
-      Return path.ToUri.ToDirectoryLocation(engine)
+      Return path.ToAbsoluteUri.ToDirectoryLocation(engine)
     Else
       Dim base = engine?.EtlEnvironment?.ProjectDirectory
       Return base?.CombineDirectory(path.TrimStartingSlash)

@@ -702,7 +702,23 @@ Public Module ExtensionesDeUri
         If uri.HasFileStoreProtocol Then
             Return engine.GetFileStoreByName(uri.Host).DirectoryLocation(engine).Combine(uri.PathAndQuery.TrimStartingSlash)
         End If
-        Return uri.ConvertTo(Of FileLocation)(Nothing)
+        Return If(MarkedLocation(Of FileLocation)(uri), uri.ConvertTo(Of FileLocation)(Nothing))
+    End Function
+
+    ''' <summary>
+    ''' The location class marked with the address's custom protocol (MarkAttribute(CustomProtocols.s3, gitlocal,
+    ''' github...), the plug-ins' locations among them) built from the address; Nothing when no class has the mark.
+    ''' </summary>
+    Private Function MarkedLocation(Of T As Class)(uri As Uri) As T
+        Dim protocol = uri.CustomProtocol
+        If protocol Is Nothing Then Return Nothing
+        Dim located = GetType(T).ConcreteTypeWithMark(protocol.Value)
+        If located Is Nothing Then Return Nothing
+        For Each argument In New Object() {uri, uri.ToString}
+            Dim constructor = located.GetConstructors.FirstOrDefault(Function(c) c.GetParameters.Length > 0 AndAlso c.GetParameters(0).ParameterType Is argument.GetType AndAlso c.GetParameters.Skip(1).All(Function(p) p.IsOptional))
+            If constructor IsNot Nothing Then Return CType(constructor.Invoke({argument}.Concat(constructor.GetParameters.Skip(1).Select(Function(p) p.DefaultValue)).ToArray), T)
+        Next
+        Return Nothing
     End Function
 
     <Extension>
@@ -711,12 +727,12 @@ Public Module ExtensionesDeUri
             Return engine.GetFileStoreByName(uri.Host).DirectoryLocation(engine).CombineDirectory(uri.PathAndQuery.TrimStartingSlash)
         End If
         If uri.IsFile Then Return New DirectoryInfoLocation(uri.LocalPath)
-        Return uri.ConvertTo(Of IDirectoryLocation)(Nothing)
+        Return If(MarkedLocation(Of IDirectoryLocation)(uri), uri.ConvertTo(Of IDirectoryLocation)(Nothing))
     End Function
     <Extension>
     Public Function ToDirectoryLocation(uri As Uri) As IDirectoryLocation
         If uri.IsFile Then Return New DirectoryInfoLocation(uri.LocalPath)
-        Return uri.ConvertTo(Of IDirectoryLocation)(Nothing)
+        Return If(MarkedLocation(Of IDirectoryLocation)(uri), uri.ConvertTo(Of IDirectoryLocation)(Nothing))
     End Function
 
     <Extension>

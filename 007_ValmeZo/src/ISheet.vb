@@ -4,6 +4,10 @@ Imports Sydadex.Sql
 Public Interface ISheet
     Inherits IDocumentableTreeItem
 
+    ' The sheet's own guid and name, written with it (as IPanel's and IReportBase's).
+    Property Guid As String
+    Property Name As String
+
 
     ''' <summary>
     ''' Report, Panels and VisiblePanels all carry NoSerialize, unlike the sheet settings that

@@ -140,7 +140,7 @@ Public Class MarkdownBuilderAction
         Dim linkedFile = Me.Combine(uri).IfExists
         Dim display = linkedFile?.ReadDisplay(Me.Options, engine)
         Dim absoluteUriTest = link.Url.TryToAbsoluteUri
-        Dim absoluteNivedaluriTest = link.Url.TryToUri
+        Dim absoluteNivedaluriTest = link.Uri
 
         ' The order matters. Local display files come first, then YouTube videos, then other
         ' absolute URLs unchanged. Unparsable or absolute URIs stay as written. Only relative site

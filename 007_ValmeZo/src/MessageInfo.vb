@@ -186,7 +186,8 @@ Public Class StartsSqlExecutionLogMessage
     End Property
 
     Private Shared Function GetText(req As SqlExecutionRequest) As String
-        Dim siglas = req.RenreVoRequest.Name
+        ' A request of a RenreVoExecutionRequest (DataExecutionHandler) has no owning ExecutionAction: its name then.
+        Dim siglas = If(req.RenreVoRequest IsNot Nothing, req.RenreVoRequest.Name, req.RenreVo?.Name)
         Dim exec = If(req.IsNonquery, Language.Literals.SqlAction, Language.Literals.SqlQuery)
         ' With no request name the text is just the action or query literal. Otherwise it is
         ' "literal: name".

@@ -127,7 +127,7 @@ Public Class MetadataApiService
 		Dim exeReq = New RenreVoExecutionRequest(renreVo, ctx)
 		req.ExecutedQueries.Add(exeReq)
 
-		Return Catalog.DataSourceEfectivo.ExecuteQuery(exeReq, Nothing)
+		Return exeReq.ExecuteQuery(Catalog.DataSourceEfectivo, Nothing)
 	End Function
 
 	Public Function [Get](ByVal req As ApiRequest) As Object

@@ -21,7 +21,7 @@ Partial Public Class OpenAiClient
     End Class
 
     <JsonNamingCamelCasePolicy()>
-    Private Class OpenAiMessage
+    Friend Class OpenAiMessage
         Public Property Role As String
         Public Property Content As IEnumerable(Of OpenAiMessagePart)
     End Class
@@ -32,7 +32,7 @@ Partial Public Class OpenAiClient
         Public Property Output As IEnumerable(Of IOutputItem)
     End Class
 
-    Private Class OutputMessage
+    Friend Class OutputMessage
         Inherits OpenAiMessage
         Implements IOutputItem
         Public Property Id As String Implements IOutputItem.Id
@@ -40,7 +40,7 @@ Partial Public Class OpenAiClient
     End Class
 
     <JsonNamingCamelCasePolicy()>
-    Private Class OpenAiMessagePart
+    Friend Class OpenAiMessagePart
         Public Property Type As String
         Public Property Text As String
     End Class

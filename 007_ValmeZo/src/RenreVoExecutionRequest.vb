@@ -143,7 +143,7 @@ Public Class RenreVoExecutionRequest
         TranspilingContext.ParseOptions.SchemaOnly = Me.ReadOnlySchema
         TranspilingContext.ParseOptions.SqlDialect = sqlDialect
         For Each sentence As IStatement In Me.Sentences.EmptyIfNull
-            Dim statement As IStatement = sentence.ApplyValues(TranspilingContext)
+            Dim statement As IStatement = ApplyParseVariables(sentence.ApplyValues(TranspilingContext))
             For Each sqlText As String In statement.Transpile(TranspilingContext)
                 Dim req As New SqlExecutionRequest(Me, sqlText, sqlDialect)
                 code.Add(req)
@@ -158,6 +158,19 @@ Public Class RenreVoExecutionRequest
         ' rebuilds it for the target dialect.
         _Items = code
     End Sub
+    ''' <summary>
+    ''' The parse variables (ParseOptions.Variables: an API's path variables, @USER) the statement names are put
+    ''' in place of their names, the newest of each name, before its SQL is made.
+    ''' </summary>
+    Private Function ApplyParseVariables(statement As IStatement) As IStatement
+        Dim renreVo = statement.RenreVo
+        Dim used = (TranspilingContext.ParseOptions?.Variables).EmptyIfNull.SkipNulls.
+            GroupBy(Function(v) v.Name.TrimStart("@"c), StringComparer.OrdinalIgnoreCase).Select(Function(g) g.First).
+            Where(Function(v) renreVo.Contains("@" & v.Name.TrimStart("@"c), StringComparison.OrdinalIgnoreCase)).ToList
+        If used.Count = 0 Then Return statement
+        Return used.ToExpressionDictionary.ApplyValues(statement.Cast(Of ScriptNode)).ToStatement
+    End Function
+
     Public Property IgnoreMaxRowsLimit As Boolean = False
 
     Public ReadOnly Property MaxRows As Integer?

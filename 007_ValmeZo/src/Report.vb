@@ -361,7 +361,7 @@ Public Class Report
     ''' Only enabled report predicates that affect the query's sheet and are compatible with the
     ''' query are used. They are joined with And into a single string.
     ''' </summary>
-    Friend Iterator Function FiltersFor(query As SydadexQuery) As IEnumerable(Of String)
+    Friend Iterator Function FiltersFor(query As Query) As IEnumerable(Of String)
         Dim sheet As Sheet = query.Panel.Sheet
         Dim filtros As IEnumerable(Of PredicateBase) = Predicados.EnabledPredicates() _
             .Where(Function(predicate) sheet.IsAffectedBy(predicate) AndAlso query.EsCompatibleCon(predicate))

@@ -85,7 +85,15 @@ Partial Public Class Sheet
         End Set
     End Property
 
+    ''' <summary>
+    ''' A new sheet has its own Guid, no panels, an empty layout (the Layout setter rebuilds
+    ''' Paneles from it, so Paneles exists first) and no predicates.
+    ''' </summary>
     Public Sub New()
+        RefreshGuid()
+        _Paneles = New List(Of DataPanel)
+        _Layout = New Layout
+        Predicados = New MultiPredicate
     End Sub
 
     Public Sub New(ByVal r As Report)

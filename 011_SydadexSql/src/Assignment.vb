@@ -73,6 +73,19 @@ Friend Class Assignment
         Return PropertyName.Name
     End Function
 
+    ''' <summary>
+    ''' The text of the value when it is a bare name: an identifier (no variable), or a name that is
+    ''' no SDL type (the parser reads s.region as a type name); else Nothing.
+    ''' </summary>
+    Private Function NameRead() As String
+        If TypeOf Value Is ObjectTypeName Then
+            Dim name = DirectCast(Value, ObjectTypeName).Name
+            Return If(name.DeserializationSdlType Is Nothing, name, Nothing)
+        End If
+        Dim id = If(TryCast(Value, IdentifierValue), TryCast(TryCast(Value, Expression)?.ExpressionUnaryContent, IdentifierValue))
+        Return If(id Is Nothing OrElse id.IsVariable, Nothing, id.Name)
+    End Function
+
     Private Function ValueList() As ListValue
         Return TryCast(Value, ListValue)
     End Function
@@ -85,7 +98,9 @@ Friend Class Assignment
         End If
 
 
-        Dim p As Reflection.PropertyInfo = tipo.GetPropertyByName(Name)
+        ' A property the SDL type lacks is looked up on the object made (a program's fuller class
+        ' under the same SDL name, such as a catalog's own settings).
+        Dim p As Reflection.PropertyInfo = If(tipo.GetPropertyByName(Name), instancia?.GetType.GetPropertyByName(Name))
 
         If p Is Nothing Then
             ' For an unknown property, this falls back to the single property marked
@@ -118,6 +133,10 @@ Friend Class Assignment
         ' ToCmlElement rather than NodeValue.
         If TypeOf Me.Value Is GenericObjectValue AndAlso p.PropertyType Is GetType(Xml.Linq.XDocument) Then
             newValue = Me.Value.Cast(Of GenericObjectValue)().ToCmlElement(config).ToXDocument
+        ElseIf p.PropertyType Is GetType(IExpression) AndAlso NameRead() IsNot Nothing Then
+            ' A column reference is written as its identifier (SydadexConvert.SydadexSerialize), so an
+            ' identifier read into an expression is that column reference, not a text.
+            newValue = ExpressionSerializer.ToExpression(NameRead)
         Else
             newValue = NodeValue(config)
         End If

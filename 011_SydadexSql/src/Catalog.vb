@@ -1,4 +1,4 @@
-<SerializationPriority(SerializationPriorities.High)> _
+<SerializationPriority(SerializationPriorities.Low)> _
 Friend Class Catalog
     Implements ICatalog, IInitialize
 

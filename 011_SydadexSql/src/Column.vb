@@ -643,11 +643,11 @@ Partial Public Class Column
         Get
 
             If Me.ColumnAlias IsNot Nothing Then
-                Return Me.ColumnAlias.Name
+                Return Me.ColumnAlias.Name.SinCorchetes
             ElseIf Me.Expression.ColumnIdentifier IsNot Nothing Then
                 ' A plain column reference uses the last part of its identifier, e.g.
                 ' "t.Sales" gives "Sales". A variable or a parenthesized column is no such reference.
-                Return Me.Expression.ColumnIdentifier.Partes().Last
+                Return Me.Expression.ColumnIdentifier.Partes().Last.SinCorchetes
             ElseIf Me.SelectStm Is Nothing Then
                 Return ""
             Else

@@ -57,7 +57,8 @@ Class ColumnsClause : Inherits ScriptNode
         ' Prefixes are added in order, giving "Restriction Top columns". For example, with
         ' "DISTINCT", a Top rendering "TOP 5" and columns a, b, the result is "DISTINCT TOP 5
         ' a,b".
-        If Asterisk Then param = "*" Else param = String.Join(",", Columns.Select(Function(c) c.Code(config)))
+        ' With the asterisk, the columns listed after it follow it (SELECT *, x).
+        param = String.Join(",", If(Asterisk, {"*"}, New String() {}).Concat(Columns.Select(Function(c) c.Code(config).ToString)))
         If Not IsNothing(Top) Then param = Top.Code(config) & " " & param
         If NotIsNullOrEmpty(Restriction) Then param = Restriction + " " + param
         Return param
@@ -67,16 +68,14 @@ Class ColumnsClause : Inherits ScriptNode
         ' Restriction is empty.
         Dim comienzo As String = If(Not IsNothing(Top) And config.Dialect.AllowTop(), (Restriction & " " & Top.Code(config)).Trim, Restriction)
         Dim parametros As New List(Of String)
-        If Asterisk Then
-            parametros.Add("*")
+        ' With the asterisk, the columns listed after it follow it (SELECT *, x).
+        If Asterisk Then parametros.Add("*")
+        ' SQL output leaves out calculated or computed columns. Other dialects keep every
+        ' column.
+        If config.IsSql Then
+            parametros.AddRange(Columns.Where(Function(c) Not c.IsCalculatedOrComputed).Select(Function(c) c.Code(config).SQL))
         Else
-            ' SQL output leaves out calculated or computed columns. Other dialects keep every
-            ' column.
-            If config.IsSql Then
-                parametros.AddRange(Columns.Where(Function(c) Not c.IsCalculatedOrComputed).Select(Function(c) c.Code(config).SQL))
-            Else
-                parametros.AddRange(Columns.Select(Function(c) c.Code(config).SQL))
-            End If
+            parametros.AddRange(Columns.Select(Function(c) c.Code(config).SQL))
         End If
         Return New ClausulaSelect(comienzo, parametros)
     End Function

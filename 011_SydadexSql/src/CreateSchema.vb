@@ -27,12 +27,15 @@ Friend Class CreateSchema
 			' Yielded separately so the schema is created in the named database.
 			Yield CType("USE " & DatabaseSchemaName.DatabaseName, SqlString)
 		End If
+		' Only SQL Server (and Fabric) lack CREATE SCHEMA IF NOT EXISTS and have the default owner dbo; the other
+		' SQL dialects (PostgreSQL, DuckDB...) take the clause as it is, and an owner only when one is named.
+		Dim transactSql = config.IsSql AndAlso (config.Dialect = SqlDialect.SQLServer OrElse config.Dialect = SqlDialect.Fabric)
 		Dim st As New Text.StringBuilder
-		st.Append(String.Format("CREATE SCHEMA {1}{0}", DatabaseSchemaName.Code(config), If(IfNotExists And Not config.IsSql, "IF NOT EXISTS ", "")))
-		If UserName IsNot Nothing Then
+		st.Append(String.Format("CREATE SCHEMA {1}{0}", DatabaseSchemaName.Code(config), If(IfNotExists And Not transactSql, "IF NOT EXISTS ", "")))
+		If UserName IsNot Nothing AndAlso (transactSql OrElse Not config.IsSql OrElse Not UserName.Name.EsEquivalente("dbo")) Then
 			st.Append($" AUTHORIZATION {UserName.Code(config)}")
 		End If
-		If IfNotExists And config.IsSql Then
+		If IfNotExists And transactSql Then
 			Dim sb2 As New Text.StringBuilder()
 			sb2.AppendLine($"IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.SCHEMATA WHERE SCHEMA_NAME='{DatabaseSchemaName.Name.Replace("'", "''")}') ")
 			' Doubling quotes keeps the statement intact inside the EXECUTE string literal;

@@ -13,14 +13,16 @@ Class DropTable
 
     Friend Overrides Function SqlCode(config As Config) As SqlString
         Dim sqlStmBase As String = "DROP TABLE {0}"
-        ' Non-SQL dialects put IF EXISTS inline. SQL gets a catalog guard below instead.
-        If (Not config.IsSql) And Me.IfExists Then
+        ' SQL Server (and Fabric) get a catalog guard below; RenreVo and the other SQL dialects
+        ' (PostgreSQL, DuckDB...) put IF EXISTS inline.
+        Dim transactSql = config.IsSql AndAlso (config.Dialect = SqlDialect.SQLServer OrElse config.Dialect = SqlDialect.Fabric)
+        If (Not transactSql) And Me.IfExists Then
             sqlStmBase = "DROP TABLE IF EXISTS {0}"
         End If
 
         Dim sqlStm As String = String.Format(sqlStmBase, Me.TableName.Code(config))
         Dim ret As SqlString
-        If config.IsSql Then
+        If transactSql Then
             Dim sql As New StringBuilder
             If Me.IfExists Then
                 ' DbPrefix points the catalog query at the table's database. TABLE_TYPE='BASE

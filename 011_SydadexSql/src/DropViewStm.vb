@@ -10,13 +10,14 @@ Class DropViewStm
     End Sub
 
     ''' <summary>
-    ''' SQL yields an optional USE, then the TABLES guard filtered on TABLE_TYPE='VIEW' and a
+    ''' SQL Server yields an optional USE, then the TABLES guard filtered on TABLE_TYPE='VIEW' and a
     ''' schema-qualified DROP as one text. Other dialects use DROP VIEW IF EXISTS.
     ''' </summary>
     Friend Overrides Iterator Function Codes(config As Config) As IEnumerable(Of SqlString)
         Dim sqlStm As String
         sqlStm = "DROP VIEW {0};"
-        If config.IsSql Then
+        ' Only SQL Server (and Fabric) lack DROP VIEW IF EXISTS; the other SQL dialects take it as RenreVo does.
+        If config.IsSql AndAlso (config.Dialect = SqlDialect.SQLServer OrElse config.Dialect = SqlDialect.Fabric) Then
             If Me.ViewName.TieneDatabase Then
                 Yield "USE " & Me.ViewName.DatabaseName()
             End If

@@ -240,7 +240,7 @@ Public Module ExtensionesDeDirectoryInfo
 		If fileinfo.FullName.ToString.ToLowerInvariant.StartsWith(base.FullName.ToLowerInvariant) Then
 			' The +1 skips the separator. For example, base "C:\a" and "C:\a\b\f.txt" give
 			' "b\f.txt".
-			Return fileinfo.FullName.Substring(base.FullName.TrimEnd("\").Length + 1)
+			Return fileinfo.FullName.Substring(base.FullName.TrimEnd("\"c, "/"c).Length + 1)
 		End If
 		Throw New SydadexException("No se ha podido determinar si el fichero no está contenido en la carpeta.")
 	End Function
@@ -296,8 +296,8 @@ Public Module ExtensionesDeDirectoryInfo
 		' Two Nothing values count as equal.
 		If carpeta Is Nothing And carpeta2 Is Nothing Then Return True
 		If carpeta Is Nothing Or carpeta2 Is Nothing Then Return False
-		' A trailing backslash is ignored, so "C:\a" and "C:\a\" compare equal.
-		Return (carpeta.FullName.TrimEnd("\").EsIgualA(carpeta2.FullName.TrimEnd("\")))
+		' A trailing separator is ignored, so "C:\a" and "C:\a\" compare equal.
+		Return (carpeta.FullName.TrimEnd("\"c, "/"c).EsIgualA(carpeta2.FullName.TrimEnd("\"c, "/"c)))
 	End Function
 
 	<Extension>

@@ -139,6 +139,8 @@ Public Module ExtensionesDeType
             ' For an interface, the constructor must be unique across all concrete
             ' implementations. Two or more throw, and none gives Nothing.
             Dim res As List(Of ConstructorInfo) = ConcreteTypes(type).Select(Function(t) t.GetConstructorOf(constructorType)).SkipNulls.ToList
+            ' A subclass of another candidate (the same constructor, inherited) yields to its base.
+            res = res.Where(Function(c) Not res.Any(Function(o) o IsNot c AndAlso c.DeclaringType.IsSubclassOf(o.DeclaringType))).ToList
             If res.Count > 1 Then Throw New CronoException($"Existen varios constructores posibles de {type.ToString} a partir de {constructorType.ToString}")
             Return res.SingleOrDefault
         Else

@@ -123,8 +123,9 @@ Class GenericObjectValue
         Return instancia
     End Function
 
+    ''' <summary>Without options given to the reading, the object is initialized with the default ones.</summary>
     Private Sub Initialize(instancia As IInitialize, config As Config)
-        LogTime.Log($"Initialize ({instancia.GetType.ToString})", Sub() instancia.Initialize(config.InitializationOptions))
+        LogTime.Log($"Initialize ({instancia.GetType.ToString})", Sub() instancia.Initialize(If(config.InitializationOptions, New InitializationOptions)))
     End Sub
 
     Friend Overrides Function Subexpresiones() As IEnumerable(Of Expression)

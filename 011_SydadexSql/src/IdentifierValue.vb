@@ -198,6 +198,11 @@
     End Function
 
     Friend Overrides Function Code(config As Config) As SqlString
+        ' A variable the config was given (ApplyVariables: SqlVariables) is written as its value.
+        If Me.IsVariableName AndAlso config.SqlVariables IsNot Nothing Then
+            Dim sqlVariable = config.SqlVariables.FirstOrDefault(Function(v) String.Equals(v.Name?.TrimStart("@"c), Me.Name.TrimStart("@"c), StringComparison.OrdinalIgnoreCase))
+            If sqlVariable?.Expression IsNot Nothing Then Return sqlVariable.Expression.ToExpressionPropia.Code(config)
+        End If
         ' The order of these checks decides precedence: field, business item, column, non-database
         ' select, date keyword, "_" prefix, variable, alias. Anything left raises QueryException.
         If config.IsSql Then

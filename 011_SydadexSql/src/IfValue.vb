@@ -30,8 +30,9 @@ Class IfValue
             End If
         Else
             If Expression1 Is Nothing Then
-                ' With no then-part the predicate becomes a bit 1/0. This matches Evaluate
-                ' returning the predicate's own value.
+                ' With no then-part the predicate becomes a bit 1/0 (a boolean where the dialect has one).
+                ' This matches Evaluate returning the predicate's own value.
+                If config.Dialect.HasBooleanType Then Return $"(CASE WHEN {IfPredicate.Code(config)} THEN TRUE ELSE FALSE END)"
                 Return $"CAST(CASE WHEN {IfPredicate.Code(config)} THEN 1 ELSE 0 END as bit)"
             Else
                 Dim sb = New Text.StringBuilder()

@@ -173,12 +173,14 @@ Friend Class DateValue
             End If
         Else
             ' Non-local times drop their offset and sub-millisecond digits and become datetime.
-            ' Local times parse the original literal again to keep its offset.
+            ' Local times parse the original literal again to keep its offset. PostgreSQL and DuckDB
+            ' call those types timestamp and timestamptz.
+            Dim postgresLike = dialect = SqlDialect.Postgres OrElse dialect = SqlDialect.DuckDB
             If Not Fecha.IsLocalTime Then
-                sql = String.Format("CAST('{0}' AS datetime)", Fecha.TruncateMicroseconds.TrimOffset.Iso8601)
+                sql = String.Format("CAST('{0}' AS {1})", Fecha.TruncateMicroseconds.TrimOffset.Iso8601, If(postgresLike, "timestamp", "datetime"))
             Else
                 Dim fechaLocal = DateLiteral.ToDatetimeOffset
-                sql = String.Format("CAST('{0}' AS datetimeoffset)", fechaLocal.Iso8601)
+                sql = String.Format("CAST('{0}' AS {1})", fechaLocal.Iso8601, If(postgresLike, "timestamptz", "datetimeoffset"))
             End If
         End If
         Return sql
@@ -211,7 +213,8 @@ Friend Class BooleanValue
     End Function
 
     Public Overrides Function CodeSql(dialect As SqlDialect) As String
-        ' The same 1/0 is written for every dialect.
+        ' TRUE/FALSE where the dialect has a boolean type (a boolean column compared with 1 fails there), else 1/0.
+        If dialect.HasBooleanType Then Return If(Bit, "TRUE", "FALSE")
         Return If(Bit = False, "0", "1")
     End Function
 End Class

@@ -308,7 +308,9 @@ Partial Friend Class RenreVoParser
     End Function
 
     Protected Overrides Function CreateRule_Literal_Booleanliteral(Tokens As System.Collections.Generic.IEnumerable(Of Sydadex.Sql.GoldParser.Token), config As Config) As Object
-        Return New BooleanValue(Tokens.GetString(0))
+        ' The literal is YES/NO or TRUE/FALSE; BooleanValue reads YES as True, so TRUE is read as YES.
+        Dim text = Tokens.GetString(0)
+        Return New BooleanValue(If(String.Equals(text, "TRUE", StringComparison.OrdinalIgnoreCase), "YES", text))
     End Function
 
     Protected Overrides Function CreateRule_Literal_Hexliteral(Tokens As System.Collections.Generic.IEnumerable(Of Sydadex.Sql.GoldParser.Token), config As Config) As Object

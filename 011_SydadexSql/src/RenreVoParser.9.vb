@@ -537,4 +537,9 @@ Partial Friend Class RenreVoParser
     Protected Overrides Function CreateRule_Filecolumn2(Tokens As IEnumerable(Of Token), config As Config) As Object
         Return Tokens.SingleItem
     End Function
+
+    Protected Overrides Function CreateRule_Columns_Times_Comma(Tokens As IEnumerable(Of Token), config As Config) As Object
+        ' SELECT *, x: the asterisk and the columns after it.
+        Return New ColumnsClause(CStr(Tokens.Item(0)), DirectCast(Tokens.Item(1), TopStm), DirectCast(Tokens.Item(4), ColumnList)) With {.Asterisk = True}
+    End Function
 End Class

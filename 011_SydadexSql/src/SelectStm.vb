@@ -45,7 +45,7 @@ Partial Public Class SelectStm
 
     Public Property IsPercent As Boolean Implements ICronoConsulta.IsPercent
         Get
-            Return {ColumnsClause?.Top?.TopArgument?.IsPercent}.Single
+            Return (ColumnsClause?.Top?.TopArgument?.IsPercent).GetValueOrDefault
         End Get
         Set(value As Boolean)
 
@@ -579,6 +579,12 @@ Partial Public Class SelectStm
             resultado.Append($"SELECT ")
             resultado.AppendLine(ColumnsClause.Code(config).EnUnaLinea)
             resultado.Append(SubSelectStm.Code(config))
+        ElseIf SubSelectStm IsNot Nothing And SelectPredicate IsNot Nothing AndAlso config.IsSql Then
+            ' SELECT WHERE in SQL: the rows of the query that the predicates keep.
+            resultado.AppendLine("SELECT *")
+            resultado.AppendLine("FROM (")
+            resultado.AppendLine(SubSelectStm.Code(config).ToString)
+            resultado.Append($") a WHERE {SelectPredicate.Code(config).EnUnaLinea}")
         ElseIf SubSelectStm IsNot Nothing And SelectPredicate IsNot Nothing Then
             'Caso Select Where
             resultado.Append($"SELECT WHERE ")

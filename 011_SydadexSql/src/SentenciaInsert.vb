@@ -44,12 +44,12 @@ Friend Class SentenciaInsert
 
         Dim sb As New StringBuilder
         ' An empty field list or a lone "*" drops the column list, so the selected values must
-        ' match the target's columns by position.
+        ' match the target's columns by position. INTO is written because ANSI dialects require it.
         If Campos.Count = 0 Or (Campos.Count = 1 AndAlso Campos.Single = "*") Then
-            sb.AppendLine(StringUtils.Format("INSERT {0}", tabla))
+            sb.AppendLine(StringUtils.Format("INSERT INTO {0}", tabla))
         Else
             ' Field names are bracketed according to the active dialect.
-            sb.AppendLine(StringUtils.Format("INSERT {0}({1})", tabla, String.Join(",", Campos.EncorchetaElementosSiToca(config.ActualDialect))))
+            sb.AppendLine(StringUtils.Format("INSERT INTO {0}({1})", tabla, String.Join(",", Campos.EncorchetaElementosSiToca(config.ActualDialect))))
         End If
         sb.AppendLine("SELECT")
         ' The values become the SELECT list, one per line, and their order must follow Campos.

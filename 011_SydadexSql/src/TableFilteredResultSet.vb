@@ -160,7 +160,7 @@ Friend Class TableFilteredResultSet
        ''' </summary>
        Public Overrides Function IsCronoView() As Boolean
            Return Me.TableIdentifier.Schema.IsNullOrEmpty AndAlso
-                  CronoViewNames.Contains(Me.TableIdentifier.Name)
+                  CronoViewNames.Contains(Me.TableIdentifier.Name) OrElse CronoViewType() IsNot Nothing
        End Function
 
        ''' <summary>
@@ -174,6 +174,8 @@ Friend Class TableFilteredResultSet
            Else
                If Not IsCronoView() Then
                    Return TableName(config)
+               ElseIf CronoViewType() IsNot Nothing Then
+                   Return CronoViewSql(CronoViewType(), config)
                Else
                    Dim sql As SqlString = GetSql(tableAlias, Me.ExpressionList, config.Dialect)
                    Return Parenthesis(sql)

@@ -204,6 +204,14 @@ Partial Friend MustInherit Class TemplateParser
                 Case 47
                     NewObject = CreateRule_Objectliteral(.Tokens, config)
 
+                ' SELECT *, x: all the columns and more after them.
+                Case 978
+                    NewObject = CreateRule_Columns_Times_Comma(.Tokens, config)
+
+                ' COLLATE DEFAULT: the collation named by the keyword, as the Identifier rule reads a name.
+                Case 979
+                    NewObject = CreateRule_Collationname_Identifier(.Tokens, config)
+
                 Case 48
                     NewObject = CreateRule_Objectliteral_Object_type(.Tokens, config)
 
@@ -3214,6 +3222,13 @@ Partial Friend MustInherit Class TemplateParser
 
                 Case 975
                     NewObject = CreateRule_Optionalstring2(.Tokens, config)
+
+                Case 976
+                    NewObject = CreateRule_Objectliteral_Lparen_Rparen(.Tokens, config)
+
+                ' FILE '..' / URI '..' as a value (FileInfoSerializer, UriLiteralValue write them so): the location itself.
+                Case 977
+                    NewObject = CreateRule_Objectliteral(.Tokens, config)
 
             End Select
 

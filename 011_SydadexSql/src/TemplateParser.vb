@@ -137,6 +137,7 @@ Protected MustOverride Function CreateRule_Objectliteral_Where_Lparen_Rparen(Tok
 Protected MustOverride Function CreateRule_Objectliteral2(Tokens As IEnumerable(Of Token), config As Config) As Object
 Protected MustOverride Function CreateRule_Objectliteral3(Tokens As IEnumerable(Of Token), config As Config) As Object
 Protected MustOverride Function CreateRule_Objectliteral4(Tokens As IEnumerable(Of Token), config As Config) As Object
+Protected MustOverride Function CreateRule_Objectliteral_Lparen_Rparen(Tokens As IEnumerable(Of Token), config As Config) As Object
 Protected MustOverride Function CreateRule_Genericliteral(Tokens As IEnumerable(Of Token), config As Config) As Object
 Protected MustOverride Function CreateRule_Genericliteral2(Tokens As IEnumerable(Of Token), config As Config) As Object
 Protected MustOverride Function CreateRule_Listvalue_Lparen_Rparen(Tokens As IEnumerable(Of Token), config As Config) As Object
@@ -380,6 +381,7 @@ Protected MustOverride Function CreateRule_Cutomizationname_Cronodollarfilesyste
 ''' </summary>
 Protected MustOverride Function CreateRule_Columns_Times(Tokens As IEnumerable(Of Token), config As Config) As Object
 Protected MustOverride Function CreateRule_Columns(Tokens As IEnumerable(Of Token), config As Config) As Object
+Protected MustOverride Function CreateRule_Columns_Times_Comma(Tokens As IEnumerable(Of Token), config As Config) As Object
 Protected MustOverride Function CreateRule_Tag_Ltlt_Gtgt(Tokens As IEnumerable(Of Token), config As Config) As Object
 Protected MustOverride Function CreateRule_Tag(Tokens As IEnumerable(Of Token), config As Config) As Object
 Protected MustOverride Function CreateRule_Columnnamelist_Comma(Tokens As IEnumerable(Of Token), config As Config) As Object

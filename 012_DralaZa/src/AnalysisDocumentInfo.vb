@@ -20,7 +20,7 @@ Public Class AnalysisDocumentInfo
         SheetsCount = rpts.Sum(Function(r) r.Sheets.EmptyIfNull.Count)
         PanelsCount = dashboard.AllPanels.Count
         ' Panels without a query or columns add 0.
-        ColumnsCount = dashboard.AllPanels.Sum(Function(p) (p.Query?.Columns?.Count).IfIsNull(0))
+        ColumnsCount = dashboard.AllPanels.Sum(Function(p) (p.Consulta?.Columns?.Count).IfIsNull(0))
         DocumentLocation = dashboard.ReportDefinition?.Localizator
         Guid = dashboard.Guid
     End Sub

@@ -28,11 +28,11 @@ Public Class BulkInsertAction
             ' At most one cleanup runs per table. Drop takes precedence over truncate, and
             ' truncate over delete.
             If Me.DropIfExists Then
-                _ActualDatasource.ExecuteNonQueryRenreVo($"DROP TABLE IF EXISTS {TableToLoad}", engine)
+                ExecuteNonQuery(_ActualDatasource, $"DROP TABLE IF EXISTS {TableToLoad}", engine)
             ElseIf Me.TruncateOnStart Then
-                _ActualDatasource.ExecuteNonQueryRenreVo($"TRUNCATE TABLE {TableToLoad}", engine)
+                ExecuteNonQuery(_ActualDatasource, $"TRUNCATE TABLE {TableToLoad}", engine)
             ElseIf Me.DeleteOnStart Then
-                _ActualDatasource.ExecuteNonQueryRenreVo($"DELETE FROM {TableToLoad}", engine)
+                ExecuteNonQuery(_ActualDatasource, $"DELETE FROM {TableToLoad}", engine)
             End If
 
         Next
@@ -41,7 +41,7 @@ Public Class BulkInsertAction
 
             Dim _Salida As StringDictionary(Of Object) = Consulta.Tags
             ' Single throws unless the query produces exactly one SQL statement.
-            Dim _Sql As String = Consulta.SentenciasSQL(engine).Single
+            Dim _Sql As String = Consulta.Transpile(engine).Single
 
             ' No null check is needed here because TablesToLoad has already rejected missing tags.
             Dim targetTable As String = _Salida.Eval(Of String)("targetTable")

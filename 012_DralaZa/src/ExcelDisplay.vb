@@ -5,10 +5,13 @@ Imports ClosedXML.Excel
 Imports ValmeZo
 Imports Sydadex.Sql
 
+' ValmeZo declares EXCEL DISPLAY too (its ChatQueryContent asks TypeOf obj Is ValmeZo.ExcelDisplay, and
+' ValmeZo has no ClosedXML for the workbook link). This one inherits it, Name included, and its
+' High priority makes an EXCEL DISPLAY (...) literal read into this class when DralaZa is loaded.
 <SDL("EXCEL DISPLAY")>
+<SerializationPriority(SerializationPriorities.High)>
 Public Class ExcelDisplay
-    Inherits HtmlDisplay
-    Public Property Name As String = "Sydadex AI.xlsx"
+    Inherits ValmeZo.ExcelDisplay
 
     Public Overrides Function GetContent() As XElement
         Dim div As New XElement("div")

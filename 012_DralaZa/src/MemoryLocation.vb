@@ -2,10 +2,10 @@ Imports ValmeZo
 Imports Sydadex.Sql
 
 ''' <summary>
-''' File location whose content is text held in memory. Only ReadAllBytes and ReadAllText return data.
+''' File location whose content is text held in memory. Only ReadAllBytes, ReadAllText and ReadStream return data.
 ''' </summary>
 Public Class MemoryLocation
-    Implements IFileLocation
+    Inherits FileLocation
 
     Private ReadOnly Content As Byte()
 
@@ -15,13 +15,13 @@ Public Class MemoryLocation
 
     End Sub
 
-    Public ReadOnly Property FileName As String Implements IFileLocation.FileName
+    Public Overrides ReadOnly Property FileName As String
         Get
             Throw New NotImplementedException
         End Get
     End Property
 
-    Public ReadOnly Property Localizator As String Implements IFileLocation.Localizator
+    Public Overrides ReadOnly Property Localizator As String
         Get
             Throw New NotImplementedException
         End Get
@@ -33,21 +33,21 @@ Public Class MemoryLocation
         End Get
     End Property
 
-    Public ReadOnly Property IsReadOnly As Boolean Implements IFileLocation.IsReadOnly
+    Public Overrides ReadOnly Property IsReadOnly As Boolean
         Get
             Throw New NotImplementedException
         End Get
     End Property
 
-    Public Sub WriteBytes(bytes() As Byte) Implements IFileLocation.WriteBytes
+    Public Overrides Sub WriteBytes(bytes() As Byte)
         Throw New NotImplementedException
     End Sub
 
-    Public Sub Delete() Implements IFileLocation.Delete
+    Public Overrides Sub Delete()
         Throw New NotImplementedException
     End Sub
 
-    Public Sub UpdateReadOnlyState() Implements IFileLocation.UpdateReadOnlyState
+    Public Overrides Sub UpdateReadOnlyState()
         Throw New NotImplementedException
     End Sub
 
@@ -55,21 +55,29 @@ Public Class MemoryLocation
     ''' Returns the same array that is held, not a copy, so changes to it show up in later
     ''' reads.
     ''' </summary>
-    Public Function ReadAllBytes() As Byte() Implements IFileLocation.ReadAllBytes
+    Public Overrides Function ReadAllBytes() As Byte()
 
         Return Content
 
     End Function
 
-    Public Function ReadAllText() As String Implements IFileLocation.ReadAllText
+    Public Overrides Function ReadAllText() As String
         Return Text.Encoding.UTF8.GetString(Content)
     End Function
 
-    Public Function Exists() As Boolean Implements IFileLocation.Exists
+    Public Overrides Function ReadStream() As IO.Stream
+        Return New IO.MemoryStream(Content, False)
+    End Function
+
+    Public Overrides Sub WriteStream(stream As IO.Stream)
+        Throw New NotImplementedException
+    End Sub
+
+    Public Overrides Function Exists() As Boolean
         Throw New NotImplementedException
     End Function
 
-    Public Function ParentDirectory() As IDirectoryLocation Implements IFileLocation.ParentDirectory
+    Public Overrides Function ParentDirectory() As IDirectoryLocation
         Throw New NotImplementedException
     End Function
 

@@ -84,6 +84,10 @@ Partial Class DataType
 		If TextLiteral IsNot Nothing Then
 			Return TextLiteral.Code(config)
 
+		ElseIf config.IsSql AndAlso (config.Dialect = SqlDialect.Postgres OrElse config.Dialect = SqlDialect.DuckDB) AndAlso TypeName IsNot Nothing AndAlso TypeName.NetType IsNot GetType(Object) AndAlso Not (IsAutoincrement AndAlso NumParams = 0) Then
+			' PostgreSQL and DuckDB spell the types their own way (datetime is timestamp, nvarchar(max) text...).
+			Dim arg1 = If(NumParams = 0, 0, If(Size = Integer.MaxValue, -1, If(NumParams = 2, Scale, Size)))
+			Return $"{TypeName.DialectFullName(config.Dialect, arg1, If(NumParams = 2, CType(Precision, Integer?), Nothing))}{cad}"
 		ElseIf Size = Integer.MaxValue Then
 			Return $"{Name()}(max){cad}"
 		ElseIf NumParams = 1 Then

@@ -34,7 +34,7 @@ Public Class DralaZaTests
         Return parquetFile
     End Function
 
-    <Fact(Skip:="failing at checkpoint: in progress")>
+    <Fact>
     Public Sub ImportParquet_LoadsTheFileIntoADuckDbTable()
         Dim dir = TempDirectory()
         Dim parquetFile = WriteParquet(dir)
@@ -47,12 +47,12 @@ Public Class DralaZaTests
             cnn.Open()
             Using cmd = cnn.CreateCommand
                 cmd.CommandText = "SELECT string_agg(product, ',' ORDER BY id) FROM sales"
-                Assert.Equal("pen,ink", cmd.ExecuteScalar())
+                Assert.Equal("pen,ink", CStr(cmd.ExecuteScalar()))
             End Using
         End Using
     End Sub
 
-    <Fact(Skip:="failing at checkpoint: in progress")>
+    <Fact>
     Public Sub ImportParquet_LoadsTheFileIntoAPostgreSqlTable()
         Dim parquetFile = WriteParquet(TempDirectory())
         Dim table = "sales_" & Guid.NewGuid.ToString("N").Substring(0, 8)
@@ -61,7 +61,7 @@ Public Class DralaZaTests
         engine.Execute(New ImportParquetAction With {.SourceLocation = parquetFile, .TableName = table})
 
         Try
-            Assert.Equal("pen,ink", PgScalar($"SELECT string_agg(product, ',' ORDER BY id) FROM {table}"))
+            Assert.Equal("pen,ink", CStr(PgScalar($"SELECT string_agg(product, ',' ORDER BY id) FROM {table}")))
         Finally
             PgScalar($"DROP TABLE IF EXISTS {table}")
         End Try
@@ -244,7 +244,7 @@ Public Class DralaZaTests
         Assert.Contains(buckets.Rows.Cast(Of DataRow), Function(r) CStr(r("BucketName")) = bucket)
     End Sub
 
-    <Fact(Skip:="failing at checkpoint: in progress")>
+    <Fact>
     Public Sub RdsBackup_BuildsTheRequestOfEachDatabaseBackup()
         UseMoto()
         Dim all As New BackupAmazonRdsAction With {.Bucket = "baks", .BakDate = New Date(2026, 3, 5)}
@@ -264,7 +264,7 @@ Public Class DralaZaTests
     ''' A release in NuGet mode of a small SDK project in a temporary folder: the pipeline plans version, build, combine,
     ''' package, copy and the two uploads to the company bucket, and its first step writes the version into the project.
     ''' </summary>
-    <Fact(Skip:="failing at checkpoint: in progress")>
+    <Fact>
     Public Sub ReleasePipeline_PlansTheStepsAndWritesTheVersionIntoTheProject()
         UseMoto()
         Dim dir = TempDirectory()
@@ -282,10 +282,190 @@ Public Class DralaZaTests
         Dim steps = release.SubActions.ToList
 
         Assert.Equal({"SquirrelVersionAction", "MsBuildAction", "SquirrelVersionAction", "SquirrelCombineAction", "SquirrelNugetAction",
-                      "CopyAction", "SquirrelUploadS3Action", "SquirrelUploadReleasesAction"}, steps.Select(Function(s) s.GetType.Name))
+                      "CopyAction", "SquirrelUploadS3Action", "SquirrelUploadReleasesAction", "CreateGitVersionTagAction",
+                      "SquirrelUpdateDeploydatabase", "DeployToLocalPublicAction", "DeployFirebaseAction"}, steps.Select(Function(s) s.GetType.Name))
         Assert.Matches("releases[./].*updates/Tiny/?$", release.UpdatesUri.ToString)
         Call New EngineContext().Execute(steps.First)
         Assert.Contains("<Version>1.2.3</Version>", File.ReadAllText(project.FullName))
+    End Sub
+
+    ''' <summary>
+    ''' The MSI release plans its WiX step, and the installer source it writes holds the release: version, company, upgrade
+    ''' code, a component per file of the combine directory, the registry values and the document extensions on the program.
+    ''' </summary>
+    <Fact>
+    Public Sub MsiRelease_WritesTheInstallerSourceOfTheRelease()
+        UseMoto()
+        Dim dir = TempDirectory()
+        Dim project As New FileInfo(Path.Combine(dir.FullName, "Tiny", "Tiny.vbproj"))
+        project.Directory.Create()
+        File.WriteAllText(project.FullName,
+            "<Project Sdk=""Microsoft.NET.Sdk""><PropertyGroup><AssemblyName>Tiny</AssemblyName><OutputType>WinExe</OutputType>" &
+            "<TargetFramework>net10.0</TargetFramework><Company>Acme</Company><Description>Tiny tool</Description></PropertyGroup></Project>")
+        Dim company As New FileInfo(Path.Combine(dir.FullName, "company.sdl"))
+        File.WriteAllText(company.FullName, ExtensionesDeObject_Sql.SydadexSerialize(New CompanyDeployConfiguration With {
+            .BucketName = "releases", .BuildDirectory = dir.CreateSubdirectory("build")}))
+        Dim combine = Directory.CreateDirectory(Path.Combine(dir.FullName, "build", "Tiny", "combine", "lib"))
+        File.WriteAllText(Path.Combine(combine.Parent.FullName, "Tiny.exe"), "exe")
+        File.WriteAllText(Path.Combine(combine.FullName, "Tiny.Core.dll"), "dll")
+        Dim upgradeCode = Guid.NewGuid.ToString("B").ToUpperInvariant
+        Dim release As New ReleaseProjectAction With {.ProjectFile = project, .CompanyConfiguration = company, .ReleaseName = "Tiny",
+            .ReleaseMode = ReleaseMode.MSI, .UpgradeCode = upgradeCode, .MachineWideMsi = True, .IsInitialRelease = True,
+            .Version = New System.Version(1, 2, 3),
+            .Keys = New List(Of WixRegistryKey) From {New WixRegistryKey With {.Root = "HKLM", .Key = "Software\Acme\Tiny", .Name = "Path", .Value = "[INSTALLFOLDER]"}},
+            .DocumentExtensions = {New DocumentExtension With {.Extension = ".tiny", .Description = "Tiny document"}}}
+
+        Dim msi = release.SubActions.OfType(Of CreateMsiAction).Single
+        Dim wix = msi.WixSource
+        Dim ns As XNamespace = "http://schemas.microsoft.com/wix/2006/wi"
+        Dim product = wix.Root.Element(ns + "Product")
+
+        Assert.Equal("Tiny-1.2.3-full.msi", msi.MsiFile.Name)
+        Assert.Equal("1.2.3", product.Attribute("Version").Value)
+        Assert.Equal("Acme", product.Attribute("Manufacturer").Value)
+        Assert.Equal(upgradeCode, product.Attribute("UpgradeCode").Value)
+        Assert.Equal("perMachine", product.Element(ns + "Package").Attribute("InstallScope").Value)
+        Dim files = wix.Descendants(ns + "File").Select(Function(f) Path.GetFileName(f.Attribute("Source").Value)).OrderBy(Function(n) n).ToList
+        Assert.Equal({"Tiny.Core.dll", "Tiny.exe"}, files)
+        Assert.Equal(3, product.Element(ns + "Feature").Elements(ns + "ComponentRef").Count)
+        Assert.Equal("Software\Acme\Tiny", wix.Descendants(ns + "RegistryValue").Single.Attribute("Key").Value)
+        Dim exe = wix.Descendants(ns + "File").Single(Function(f) f.Attribute("Source").Value.EndsWith("Tiny.exe"))
+        Dim verb = wix.Descendants(ns + "Extension").Single(Function(e) e.Attribute("Id").Value = "tiny").Element(ns + "Verb")
+        Assert.Equal(exe.Attribute("Id").Value, verb.Attribute("TargetFile").Value)
+    End Sub
+
+    ''' <summary>
+    ''' GET downloads the JSON of an address and turns it into the XML of the DataSet inferred from it (its Result, which
+    ''' the BULK DATASET of its body loads: that one writes with SqlBulkCopy, SQL Server only). The address is a file of
+    ''' the local HTTP replacement.
+    ''' </summary>
+    <Fact>
+    Public Sub GetAction_TurnsTheJsonOfTheAddressIntoADataset()
+        Dim server As New LocalServices.HttpServer
+        server.Start()
+        Try
+            server.Documents("files").Put("rates.json", "{""rates"":[{""code"":""EUR"",""rate"":""1.0""},{""code"":""USD"",""rate"":""1.1""}]}")
+            Dim url = New Uri(server.BaseUri, "files/rates.json").ToString
+            Dim download As New GetAction With {
+                .RequestUri = CType(GetType(IExpression(Of String)).CreateExpressionOrValue(url), IExpression(Of String)),
+                .TransformJsonTo = OutputFormats.Dataset}
+
+            Dim result = download.Get(New EngineContext)
+
+            Dim data As New DataSet
+            data.ReadXml(New StringReader(result))
+            Assert.Equal({"EUR", "USD"}, data.Tables("rates").Rows.Cast(Of DataRow).Select(Function(r) CStr(r("code"))))
+            Assert.Contains(server.Requests, Function(r) r.FullPath = "files/rates.json" AndAlso r.Headers("User-Agent") = "Sydadex")
+        Finally
+            server.Stop()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' The Excel export of a dashboard (BellaLin's export button): one workbook per report, one sheet and table per panel with
+    ''' the panel's rows on the dashboard's catalog (PostgreSQL).
+    ''' </summary>
+    <Fact>
+    Public Sub CreateExcel_ExportsEachPanelOfTheReportAsATableOfItsWorkbook()
+        Dim table = "dz_sales_" & Guid.NewGuid.ToString("N").Substring(0, 8)
+        PgScalar($"create table {table} (region varchar(10), amount int); insert into {table} values ('N', 1), ('N', 2), ('S', 5)")
+        Try
+            Dim pg = Postgres()
+            pg.Name = "pg"
+            Dim sales As New CommonTable With {.TableName = table, .TableAlias = "s", .TableColumns = New List(Of ITableColumn) From {
+                New CommonTableColumn With {.Name = "region", .DataType = "varchar(10)", .IsNullable = True},
+                New CommonTableColumn With {.Name = "amount", .DataType = "int", .IsNullable = True}}}
+            Dim catalog As New CommonCatalog With {.Name = "shop", .DataSource = pg, .Dialect = SqlDialect.Postgres, .LocalAuthenticationMode = SydadexAuthenticationMode.None,
+                .Tables = New List(Of ITable) From {sales}, .Items = New List(Of IBusinessItem) From {
+                    New CommonBusinessItem With {.Name = "Region", .Definition = "s.region".ToExpression},
+                    New CommonBusinessItem With {.Name = "Amount", .Definition = "SUM(s.amount)".ToExpression}}}
+            catalog.Initialize(New InitializationOptions)
+            Dim dashboard As New Dashboard With {.Catalogo = catalog}
+            Dim panel = dashboard.NewReport("Sales").Sheets.Single.NuevoPanel("SELECT [Region], [Amount] FROM DATABASE [shop]")
+            panel.Name = "byRegion"
+            Dim export As New CreateExcelAction With {.Document = dashboard, .OutputDirectory = TempDirectory()}
+
+            export.ExecuteDefault()
+
+            Dim file = export.CreatedFiles.Single
+            Assert.Equal("Sales.xlsx", file.Name)
+            Using wb As New ClosedXML.Excel.XLWorkbook(file.FullName)
+                Dim sheet = wb.Worksheet("byRegion")
+                Dim rows = sheet.Tables.Single.DataRange.Rows.Select(Function(r) $"{r.Cell(1).GetString}|{r.Cell(2).GetString}").OrderBy(Function(s) s)
+                Assert.Equal({"N|3", "S|5"}, rows)
+            End Using
+        Finally
+            PgScalar($"drop table if exists {table}")
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' The last step of a release records it in the deploy database of the company configuration (Deployments: name,
+    ''' version, updates folder, start and end).
+    ''' </summary>
+    <Fact>
+    Public Sub ReleaseRecord_IsWrittenInTheDeployDatabase()
+        UseMoto()
+        Dim dir = TempDirectory()
+        Dim project As New FileInfo(Path.Combine(dir.FullName, "Tiny", "Tiny.vbproj"))
+        project.Directory.Create()
+        File.WriteAllText(project.FullName, "<Project Sdk=""Microsoft.NET.Sdk""><PropertyGroup><AssemblyName>Tiny</AssemblyName><TargetFramework>net10.0</TargetFramework></PropertyGroup></Project>")
+        Dim company As New FileInfo(Path.Combine(dir.FullName, "company.sdl"))
+        File.WriteAllText(company.FullName, ExtensionesDeObject_Sql.SydadexSerialize(New CompanyDeployConfiguration With {
+            .BucketName = "releases", .BuildDirectory = dir.CreateSubdirectory("build"), .DeployDatabase = Postgres()}))
+        Dim name = "Tiny" & Guid.NewGuid.ToString("N").Substring(0, 6)
+        Dim release As New ReleaseProjectAction With {.ProjectFile = project, .CompanyConfiguration = company, .ReleaseName = name,
+            .ReleaseMode = ReleaseMode.Nuget, .IsInitialRelease = True, .Version = New System.Version(1, 2, 3)}
+        Dim record = release.SubActions.OfType(Of SquirrelUpdateDeploydatabase).Single
+        Dim engine As New EngineContext
+        Call New DeployDatabase(release.Config.DeployDatabase).Deploy(engine)
+
+        engine.Execute(record)
+
+        Dim rows = New DeployDatabase(release.Config.DeployDatabase).GetEntities(Of DeploymentsRow).Where(Function(r) r.Name = name).ToList
+        Assert.Equal("1.2.3", rows.Single.Version)
+        Assert.EndsWith($"updates/{name}", rows.Single.AmazonDirectory.TrimEnd("/"c))
+    End Sub
+
+    ''' <summary>
+    ''' CREATE STATIC WEB crawls a site from its pages (through the site router stand-in, a local folder): each page reached
+    ''' is written to the output, resource folders are copied, and the statistics page names the broken links.
+    ''' </summary>
+    <Fact>
+    Public Sub CreateStaticWeb_WritesThePagesItReachesAndReportsBrokenLinks()
+        Dim site = TempDirectory()
+        File.WriteAllText(Path.Combine(site.FullName, "index.html"), "<html><body><a href=""page2.html"">2</a><img src=""img/logo.png""/></body></html>")
+        File.WriteAllText(Path.Combine(site.FullName, "page2.html"), "<html><body><a href=""index.html"">1</a><a href=""missing.html"">x</a></body></html>")
+        Directory.CreateDirectory(Path.Combine(site.FullName, "img"))
+        File.WriteAllBytes(Path.Combine(site.FullName, "img", "logo.png"), {1, 2, 3})
+        Dim output = TempDirectory()
+
+        Call New EngineContext().Execute(New CreateStaticWebAction With {.Site = site, .OutputDirectory = output})
+
+        Assert.Contains("href=""page2.html""", File.ReadAllText(Path.Combine(output.FullName, "index.html")))
+        Assert.True(File.Exists(Path.Combine(output.FullName, "page2.html")))
+        Assert.Equal({1, 2, 3}, File.ReadAllBytes(Path.Combine(output.FullName, "img", "logo.png")).Select(Function(b) CInt(b)))
+        Assert.Contains("missing.html", File.ReadAllText(Path.Combine(output.FullName, "GenerationInfo.html")))
+    End Sub
+
+    ''' <summary>
+    ''' An SDL name that DralaZa declares beside a lower layer reads into one class: the declaring types stand in one line of
+    ''' inheritance (EXCEL DISPLAY: DralaZa's, with the workbook link, inherits ValmeZo's, which the chat content asks for).
+    ''' </summary>
+    <Fact>
+    Public Sub SdlNamesDralaZaShares_ReadIntoOneClass()
+        Dim dralaza = GetType(DralaZa.ExcelDisplay).Assembly
+        CurrentDomain.InitMemorizers()
+        Dim clashes = CurrentDomain.AllSdlTypes.Where(Function(t) t.HasNotInheritedAttribute(Of SDL)).
+                                                GroupBy(Function(t) t.SdlName).
+                                                Where(Function(g) g.Count > 1 AndAlso g.Any(Function(t) t.Assembly Is dralaza)).
+                                                Where(Function(g) Not g.Any(Function(b) g.All(Function(o) o.InheritsOrImplements(b)))).
+                                                Select(Function(g) $"{g.Key}: {String.Join(", ", g.Select(Function(t) t.FullName))}").ToList
+        Assert.Empty(clashes)
+        Assert.Same(GetType(DralaZa.ExcelDisplay), "EXCEL DISPLAY".DeserializationType)
+        Assert.IsAssignableFrom(Of ValmeZo.ExcelDisplay)(Activator.CreateInstance("EXCEL DISPLAY".DeserializationType))
+        Assert.Same(GetType(ValmeZo.DeployEnvironment), "DEPLOY ENVIRONMENT".DeserializationType)
+        Assert.Same(GetType(ValmeZo.ApiService), "API SERVICE".DeserializationType)
     End Sub
 
 End Class

@@ -130,4 +130,28 @@ Public Class GithubViewsTests
         Assert.Equal(5000 - CInt(core("used")), CInt(core("remaining")))
     End Sub
 
+    ''' <summary>
+    ''' The desktop calendar's dedication: a store mirrors the repository, a dedication is an empty commit on its tasks
+    ''' ("norteren") branch on GitHub, and after the fetch the store reads it back as the last dedication of its project.
+    ''' </summary>
+    <Fact>
+    Public Sub Dedication_IsCommittedOnTheTasksBranchAndReadBackFromTheStore()
+        Dim name = ServedRepository()
+        Dim client = Config.Common.GitHubToken.OctokitClient
+        Dim main = client.Git.Reference.Get("acme", name, "heads/main").GetAwaiter.GetResult.Object.Sha
+        client.Git.Reference.Create("acme", name, New Octokit.NewReference("refs/heads/norteren", main)).GetAwaiter.GetResult()
+        Dim store As New CronodoroDb(Directory.CreateTempSubdirectory("cronodoro-"))
+
+        Dim repo = store.GetOrAddRepo(New GitHubRepository("acme", name, Config.Common.GitHubToken))
+        Dim sha = repo.CommitDedication("Review of the load")
+        repo.FullFetch()
+
+        Assert.True(repo.HasTasksBranch)
+        Dim dedication = store.DedicationCommits.First
+        Assert.Equal(sha, dedication.Sha)
+        Assert.Equal("Review of the load", dedication.Message)
+        Assert.Equal(name, store.Projects.Single.ProjectName)
+        Assert.Equal({sha}, store.Projects.Single.DedicationCommits.Where(Function(c) c.Message = "Review of the load").Select(Function(c) c.Sha))
+    End Sub
+
 End Class

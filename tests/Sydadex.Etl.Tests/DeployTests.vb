@@ -8,6 +8,11 @@ Imports ValmeZo
 ''' </summary>
 Public Class DeployTests
 
+    Public Sub New()
+        ' Loads DralaZa, so its PostgreSQL provider is among the concrete DataProvider types.
+        Dim providers = GetType(DralaZa.DataProviderPostgreSql).Assembly
+    End Sub
+
     Private Shared Function NewFolder() As DirectoryInfo
         Return Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "etl-" & System.Guid.NewGuid.ToString("N")))
     End Function
@@ -86,7 +91,7 @@ Public Class DeployTests
         Assert.Throws(Of Sql.CronoException)(Function() New ExecuteChildrenProceduresAction(Nothing, main))
     End Sub
 
-    <Fact(Skip:="failing at checkpoint: in progress")>
+    <Fact>
     Public Sub DeployProject_OnPostgres_CreatesTheObjectsAndLoadsTheData()
         Dim schema = "etl_" & System.Guid.NewGuid.ToString("N").Substring(0, 10)
         Dim pg = Postgres()
@@ -102,7 +107,7 @@ Public Class DeployTests
         Try
             project.CreateEngineContext(pg).Execute(New DeployProjectAction(project))
 
-            Assert.Equal("Ann", PgScalar($"SELECT name FROM {schema}.vcustomers WHERE id = 1"))
+            Assert.Equal("Ann", CStr(PgScalar($"SELECT name FROM {schema}.vcustomers WHERE id = 1")))
         Finally
             PgScalar($"DROP SCHEMA IF EXISTS {schema} CASCADE")
         End Try

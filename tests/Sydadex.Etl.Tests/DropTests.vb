@@ -10,6 +10,11 @@ Imports Sydadex.Sql
 ''' </summary>
 Public Class DropTests
 
+    Public Sub New()
+        ' Loads DralaZa, so its PostgreSQL provider is among the concrete DataProvider types.
+        Dim providers = GetType(DralaZa.DataProviderPostgreSql).Assembly
+    End Sub
+
     Private Shared ReadOnly Property PgConnectionString As String
         Get
             Return System.Environment.GetEnvironmentVariable("BACKEND_PG")
@@ -36,7 +41,7 @@ Public Class DropTests
     End Function
 
     Private Shared Function Exists(qualifiedName As String) As Boolean
-        Return Not IsDBNull(PgScalar($"SELECT to_regclass('{qualifiedName}')"))
+        Return Not IsDBNull(PgScalar($"SELECT to_regclass('{qualifiedName}')::text"))
     End Function
 
     <Fact(Skip:="failing at checkpoint: in progress")>
@@ -55,7 +60,7 @@ Public Class DropTests
         End Try
     End Sub
 
-    <Fact(Skip:="failing at checkpoint: in progress")>
+    <Fact>
     Public Sub DropConstraints_OnPostgres_DropsOnlyTheChosenOnes()
         Dim schema As String = Nothing, pg As DataSourcePostgreSql = Nothing
         Dim engine = Setup("CREATE TABLE {s}.items (id INT CONSTRAINT items_pk PRIMARY KEY, code INT CONSTRAINT items_code_uq UNIQUE)", schema, pg)
@@ -65,7 +70,7 @@ Public Class DropTests
 
             engine.Execute(New DropTableConstraintsAction(id, table.GetConstraints().Where(Function(c) c.Name = "items_code_uq")))
 
-            Assert.Equal("items_pk", PgScalar($"SELECT string_agg(conname, ',') FROM pg_constraint WHERE conrelid = '{schema}.items'::regclass"))
+            Assert.Equal("items_pk", CStr(PgScalar($"SELECT string_agg(conname, ',') FROM pg_constraint WHERE conrelid = '{schema}.items'::regclass")))
         Finally
             PgScalar($"DROP SCHEMA IF EXISTS {schema} CASCADE")
         End Try

@@ -13,7 +13,7 @@ Public Class ProyectoTests
         File.WriteAllText(fi.FullName, code)
     End Sub
 
-    <Fact(Skip:="failing at checkpoint: in progress")>
+    <Fact>
     Public Sub CreateProject_WritesSettingsAndTheDefaultScripts()
         Dim dir = NewFolder()
 
@@ -21,7 +21,7 @@ Public Class ProyectoTests
 
         Assert.True(dir.EtlProjectFile.Exists)
         Assert.True(File.Exists(Path.Combine(dir.FullName, ".sydadex", "config.jsonc")))
-        Assert.Equal(EtlResources.DefaultInit, File.ReadAllText(Path.Combine(dir.FullName, "Procedures", "Initialization.sql")))
+        Assert.Equal(EtlResources.DefaultInit.ReplaceLineEndings.Trim, File.ReadAllText(Path.Combine(dir.FullName, "Procedures", "Initialization.sql")).ReplaceLineEndings.Trim)
         Assert.True(File.Exists(Path.Combine(dir.FullName, "Procedures", "Strategies.sql")))
         Assert.True(Directory.Exists(Path.Combine(dir.FullName, "Jobs")))
     End Sub
@@ -39,6 +39,17 @@ Public Class ProyectoTests
         Dim read = Assert.IsType(Of DatasourceSqlServer)(Assert.Single(project.Connections))
         Assert.Equal("etl", read.DatabaseName)
         Assert.Equal("Default", project.Environment.Name)
+    End Sub
+
+    <Fact>
+    Public Sub Read_OfAFolderWithoutProject_MakesTheDemoProjectThere()
+        Dim dir = NewFolder()
+
+        Dim project = Proyecto.Read(dir)
+
+        Assert.True(dir.EtlProjectFile.Exists)
+        Assert.Contains(project.SydadexFiles, Function(f) f.FileInfo.Name = "Strategies.sql")
+        Assert.IsType(Of DatasourceSqlServer)(Assert.Single(project.Connections))
     End Sub
 
     <Fact>

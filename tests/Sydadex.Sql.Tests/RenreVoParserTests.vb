@@ -219,4 +219,25 @@ select Name, Price from {table} where Price > 1 and Name in ('Pen', 'Book')"
         Assert.Contains("FROM (SELECT a,b FROM dbo.T) x", Lf(script.TranspileSingle))
     End Sub
 
+    <Fact>
+    Public Sub SelectWithoutFrom_MayEndTheInputWithoutItsSemicolon()
+        Assert.Equal("SELECT 'a' AS x,'b' AS y;", "SELECT 'a' AS x, 'b' AS y".TranspileSingle)
+        Assert.Equal({"UnionStatement", "UnionStatement"}, ("SELECT 5 AS five;" & vbLf & "SELECT 6 AS six").ParseScript.Items.Select(Function(i) i.GetType.Name))
+        ' A statement cut short is still an error, at its last token.
+        Assert.Equal("Line 1: Incorrect syntax near 'FROM'", Assert.Throws(Of SyntaxErrorException)(Sub() Call "SELECT 1 AS a FROM".ParseScript).Message)
+    End Sub
+
+    <Fact>
+    Public Sub MetadataViewForms_AllColumnsAndMore_SemiJoinFilterAndCollateDefault_AreRead()
+        ' The forms of ValmeZo's crono$columns, crono$foreign_keys and crono$databaseusers views.
+        Dim script = "select *, YES k from a semi join b filter (f = TRUE) x using (id) left join c using (id)" & vbLf &
+                     "select 'x' Name collate default from t"
+        Dim renreVo = Lf(script.ParseScript.RenreVo)
+        Assert.Contains("SEMI LOOKUP JOIN b FILTER (f=YES) x USING a(id)", renreVo)
+        Assert.Equal(renreVo, Lf(renreVo.ParseScript.RenreVo))
+        Dim sql = Lf(script.Transpile(SqlDialect.SQLServer).First)
+        Assert.StartsWith("SELECT" & vbLf & vbTab & "*," & vbLf & vbTab & "1 AS k" & vbLf & "FROM a" & vbLf & "LEFT JOIN c ON (a.id=c.id)", sql)
+        Assert.Contains("WHERE EXISTS (SELECT 1 FROM (SELECT * FROM b WHERE f=1) x WHERE a.id=x.id)", sql)
+    End Sub
+
 End Class

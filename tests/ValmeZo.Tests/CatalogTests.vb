@@ -16,7 +16,7 @@ Public Class CatalogTests
 
     Private Shared Function Postgres() As IDataSource
         Dim cs As New Npgsql.NpgsqlConnectionStringBuilder(If(Environment.GetEnvironmentVariable("BACKEND_PG"), "Host=127.0.0.1;Port=54329;Username=postgres;Database=postgres"))
-        Return $"[POSTGRES CONNECTION] (Name='pg', Host='{cs.Host}', Port={cs.Port}, Username='{cs.Username}', Database='{cs.Database}')".SydadexDeserialize(Of IDataSource)()
+        Return $"[POSTGRES CONNECTION] (Name='pg', Host='{cs.Host}', Port={cs.Port}, Username='{cs.Username}', [Database]='{cs.Database}')".SydadexDeserialize(Of IDataSource)()
     End Function
 
     Private Shared Sub Execute(ds As IDataSource, sql As String)
@@ -39,7 +39,7 @@ Public Class CatalogTests
         Return New QueryExecutionAction(ds, sql).ExecuteQuery(engine)
     End Function
 
-    <Fact(Skip:="failing at checkpoint: in progress")>
+    <Fact>
     Public Sub VirtualViews_InMemoryViewsGiveTheirRows()
         Dim context As New TranspileContext With {.EngineContext = New EngineContext}
 
@@ -57,8 +57,8 @@ Public Class CatalogTests
         Assert.Equal({"a.txt|0", "b.csv|1"}, Rows(files).Select(Function(r) $"{r("Name")}|{r("Level")}").OrderBy(Function(s) s))
     End Sub
 
-    <Fact(Skip:="failing at checkpoint: in progress")>
-    Public Sub VirtualViews_DatabaseViewsReadTheTablesColumnsAndKeysOfPostgreSql()
+    <Fact>
+    Public Sub VirtualViews_InformationSchemaViewsReadTheTablesColumnsAndKeysOfPostgreSql()
         Dim pg = Postgres()
         Dim suffix = Guid.NewGuid.ToString("N").Substring(0, 8)
         Dim parent = $"vzs_parent_{suffix}"
@@ -68,24 +68,25 @@ Public Class CatalogTests
             Dim tables = Run(New TablesCronoView, pg)
             Assert.Contains(Rows(tables), Function(r) CStr(r(TablesCronoView.TableNameColumnName)) = child)
 
-            Dim columns = Run(New ColumnsCronoView, pg)
-            Assert.Equal({"id", "parent_id"}, Rows(columns).Where(Function(r) CStr(r(ColumnsCronoView.TableNameColumnName)) = child).Select(Function(r) CStr(r(ColumnsCronoView.ColumnNameColumnName))).OrderBy(Function(s) s))
+            Dim columns = Run(New AnsiColumnsCronoView, pg)
+            Assert.Equal({"id", "parent_id"}, Rows(columns).Where(Function(r) CStr(r(AnsiColumnsCronoView.TableNameColumnName)) = child).Select(Function(r) CStr(r(AnsiColumnsCronoView.ColumnNameColumnName))).OrderBy(Function(s) s))
 
-            Dim keys = Run(New ForeignKeysCronoView, pg)
-            Assert.Contains(Rows(keys), Function(r) CStr(r(ForeignKeysCronoView.TableNameColumnName)) = child AndAlso CStr(r(ForeignKeysCronoView.ReferencedTableNameColumnName)) = parent)
+            Dim keys = Rows(Run(New TableConstraintsCronoView, pg)).Where(Function(r) CStr(r(TableConstraintsCronoView.TableNameColumnName)) = child).ToList
+            Assert.Single(keys, Function(r) CBool(r(TableConstraintsCronoView.IsPrimaryKeyColumnName)))
+            Assert.Single(keys, Function(r) CBool(r(TableConstraintsCronoView.IsForeignKeyColumnName)))
         Finally
             Execute(pg, $"drop table if exists {child}; drop table if exists {parent}")
         End Try
     End Sub
 
-    <Fact(Skip:="failing at checkpoint: in progress")>
+    <Fact>
     Public Sub MarkdownBuilder_InterpolatesRunsTableBlocksAndPointsAssetsAtTheSiteRoot()
         Dim site = Directory.CreateTempSubdirectory("vzserver-site")
         File.WriteAllText(Path.Combine(site.FullName, "site.config"), "")
         Dim docs = site.CreateSubdirectory("docs")
         File.WriteAllBytes(Path.Combine(docs.CreateSubdirectory("img").FullName, "logo.png"), {1, 2, 3})
         Dim page As New FileInfo(Path.Combine(docs.FullName, "page.md"))
-        Dim md = String.Join(vbLf, "# Total {{40 + 2}}", "![logo](img/logo.png)", "```table", "SELECT 5 AS n", "```")
+        Dim md = String.Join(vbLf, "# Total {{40 + 2}}", "![logo](img/logo.png)", "```table", "SELECT 5 AS five;", "```")
         File.WriteAllText(page.FullName, md)
         Dim duck As New DatasourceDuckDb With {.Name = "duck", .File = Path.Combine(site.FullName, "md.duckdb")}
 
@@ -94,7 +95,7 @@ Public Class CatalogTests
 
         Assert.Contains("# Total 42", builder.Markdown)
         Assert.Contains("![logo](/docs/img/logo.png)", builder.Markdown)
-        Assert.Contains("<td>5</td>", builder.Markdown)
+        Assert.Matches("<td[^>]*>5</td>", builder.Markdown)
         Assert.Equal("logo.png", builder.Files.Single.FileName)
     End Sub
 

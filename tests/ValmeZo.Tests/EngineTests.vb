@@ -44,6 +44,33 @@ Public Class EngineTests
     End Sub
 
     <Fact>
+    Public Sub DataSources_OfTheOtherServersBuildTheirConnectionAsTheCodeDoes()
+        Dim sqlServer = "[SQL SERVER CONNECTION] (Name='dw', Server='srv', DatabaseName='DW', Username='u', Password='p')".SydadexDeserialize(Of IDataSource)()
+        Assert.StartsWith("Data Source=srv;Initial Catalog=DW;Integrated Security=False;User ID=u;Password=p", sqlServer.ConnectionString)
+
+        Dim snowflake = "[SNOWFLAKE CONNECTION] (Name='sf', Account='ab1', [Database]='DB1', Warehouse='wh', Username='u', Password='p')".SydadexDeserialize(Of IDataSource)()
+        Assert.Equal("account=ab1;db=DB1;warehouse=wh;user=u;password=p", snowflake.ConnectionString)
+
+        Dim databricks = "[DATABRICKS CONNECTION] (Name='dbx', Host='h.example', HttpPath='/sql/1.0/w', Token='tok', [Catalog]='main')".SydadexDeserialize(Of IDataSource)()
+        Assert.Equal("Driver=Databricks ODBC Driver;Host=h.example;Port=443;HTTPPath=/sql/1.0/w;SSL=1;AuthMech=3;ThriftTransport=2;UID=token;PWD=tok;Catalog=main;", databricks.ConnectionString)
+
+        Dim fabric = "[FABRIC CONNECTION] (Name='fb', Server='srv', [Database]='wh', ClientId='id', ClientSecret='s')".SydadexDeserialize(Of IDataSource)()
+        Assert.StartsWith("Data Source=srv;Authentication=", fabric.ConnectionString)
+        Assert.EndsWith(";Encrypt=True;User Id=id;Password=s;Database=wh;", fabric.ConnectionString)
+
+        ' Redshift signs in with temporary credentials; the connection is then a PostgreSQL one.
+        Dim redshift = CType("[REDSHIFT CONNECTION] (Name='rs', Host='wg1.abc.example', Port=5439, [Database]='dev')".SydadexDeserialize(Of IDataSource)(), DataSourceRedshift)
+        Dim cs As New Npgsql.NpgsqlConnectionStringBuilder(redshift.BuildConnectionString("tmpuser", "tmppw"))
+        Assert.Equal(("wg1.abc.example", 5439, "dev", "tmpuser"), (cs.Host, cs.Port, cs.Database, cs.Username))
+
+        ' A generic connection keeps the string it is given; its text tells the provider.
+        Dim generic = "[GENERIC CONNECTION] (Name='odbc', ConnectionString='DSN=excel;Dbq=book.xlsx')".SydadexDeserialize(Of IDataSource)()
+        Assert.Equal("DSN=excel;Dbq=book.xlsx", generic.ConnectionString)
+        Assert.Equal(DataProviderType.ODBC, CType(generic, DataSourceBase).DataProviderType)
+        Assert.Equal(DataProviderType.SqlServer, New DatasourceGeneric With {.ConnectionString = "Data Source=srv;Initial Catalog=db"}.DataProviderType)
+    End Sub
+
+    <Fact>
     Public Sub ExecuteSql_RunsItsStatementsOnTheConnectionOfTheEngine()
         Dim pg = Postgres()
         Dim table = $"vz_exec_{Guid.NewGuid:N}"
@@ -67,7 +94,7 @@ Public Class EngineTests
         Return table
     End Function
 
-    <Fact(Skip:="failing at checkpoint: in progress")>
+    <Fact>
     Public Sub ForEach_RunsItsActionsOnceARowWithTheRowColumnsAsVariables()
         Dim pg = Postgres()
         Dim source = PgTable(pg, "vz_src", 1, 2, 3)
@@ -83,7 +110,7 @@ Public Class EngineTests
         End Try
     End Sub
 
-    <Fact(Skip:="failing at checkpoint: in progress")>
+    <Fact>
     Public Sub LetAndIf_RunTheActionsOnlyWhenTheConditionOnTheLetVariablesHolds()
         Dim pg = Postgres()
         Dim source = PgTable(pg, "vz_src", 1, 2, 3)
@@ -101,6 +128,81 @@ Public Class EngineTests
             Assert.Throws(Of CronoException)(Sub() twoRows.Invoke(New EngineContext With {.Connection = pg}))
         Finally
             Scalar(pg, $"drop table if exists {source}; drop table if exists {target}")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub BulkTable_CopiesATableFromOneDataSourceToAnother()
+        Dim pg = Postgres()
+        Dim duck As New DatasourceDuckDb With {.Name = "duck", .File = Path.Combine(TempDir.FullName, "bulk.duckdb")}
+        Dim source = PgTable(pg, "vz_bulk", 4, 5, 6)
+        Try
+            Dim engine As New EngineContext With {.Connection = duck, .Environment = New EtlEnvironment With {.Connections = New List(Of IDataSource) From {pg, duck}}}
+            Dim action = $"[BULK TABLE] (SourceConnectionName='pg', SchemaName='public', TableName='{source}', TargetSchemaName='main', TargetTableName='copied')".SydadexDeserialize(Of EngineAction)()
+            action.Invoke(engine)
+            Assert.Equal(15L, Convert.ToInt64(Scalar(duck, "select cast(sum(n) as bigint) from main.copied")))
+
+            ' The default clean mode (Drop) finds the copy through the metadata views and drops it: a second run does not append.
+            Dim again = action.SydadexSerialize.SydadexDeserialize(Of EngineAction)()
+            again.Invoke(engine)
+            Assert.Equal(15L, Convert.ToInt64(Scalar(duck, "select cast(sum(n) as bigint) from main.copied")))
+        Finally
+            Scalar(pg, $"drop table if exists {source}")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ExportCsv_WritesTheRowsOfTheQuery()
+        Dim pg = Postgres()
+        Dim source = PgTable(pg, "vz_csv", 7, 8)
+        Dim file = Path.Combine(TempDir.FullName, "out.csv")
+        Try
+            Dim action = $"CSV (FileName='{file}', Query=(SELECT n FROM {source} ORDER BY n))".SydadexDeserialize(Of EngineAction)()
+            action.Invoke(New EngineContext With {.Connection = pg})
+
+            Assert.Equal({"n", "7", "8"}, IO.File.ReadAllLines(file).Select(Function(l) l.Trim(""""c)).ToArray)
+        Finally
+            Scalar(pg, $"drop table if exists {source}")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ExportDataset_WritesTheTablesOfTheConnectionToADatasetFile()
+        Dim pg = Postgres()
+        Dim source = PgTable(pg, "vz_ds", 2, 3)
+        Dim file = Path.Combine(TempDir.FullName, "tables.xml")
+        Try
+            Dim export = $"[EXPORT DATASET] ([Output]='{file}', IncludeTables=('public.{source}'))".SydadexDeserialize(Of EngineAction)()
+            export.Invoke(New EngineContext With {.Connection = pg})
+
+            ' The file BULK DATASET reads back (it loads it through SqlBulkCopy: SQL Server only).
+            Dim table = Assert.Single(New FileInfo(file).ReadDataset.Tables.Cast(Of DataTable))
+            Assert.Equal(source, table.TableName)
+            Assert.Equal({2, 3}, table.Rows.Cast(Of DataRow).Select(Function(r) Convert.ToInt32(r("n"))).OrderBy(Function(n) n).ToArray)
+        Finally
+            Scalar(pg, $"drop table if exists {source}")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ExecuteFile_RunsTheStatementsOfASqlFileAndTheActionOfAJobFile()
+        Dim pg = Postgres()
+        Dim target = PgTable(pg, "vz_file")
+        Dim dir = TempDir()
+        Dim sqlFile = Path.Combine(dir.FullName, "load.sql")
+        Dim jobFile = Path.Combine(dir.FullName, "load.job")
+        File.WriteAllText(sqlFile, $"INSERT INTO {target} (n) VALUES (1)")
+        File.WriteAllText(jobFile, $"[EXECUTE ACTIONS] (Actions=([EXECUTE SQL] (Code=(INSERT INTO {target} (n) VALUES (2);)), [EXECUTE SQL] (Code=(INSERT INTO {target} (n) VALUES (3);))))")
+        Try
+            Dim engine As New EngineContext With {.Connection = pg}
+            For Each file In {sqlFile, jobFile}
+                Dim action = $"[EXECUTE FILE] (Name='{file}')".SydadexDeserialize(Of EngineAction)()
+                action.Invoke(engine)
+            Next
+
+            Assert.Equal("1,2,3", CStr(Scalar(pg, $"select string_agg(n::text, ',' order by n) from {target}")))
+        Finally
+            Scalar(pg, $"drop table if exists {target}")
         End Try
     End Sub
 
@@ -143,6 +245,21 @@ Public Class EngineTests
 
         Dim failing = "[SHELL COMMAND] (Executable='/bin/sh', Arguments=('-c', 'exit 3'))".SydadexDeserialize(Of EngineAction)()
         Assert.Throws(Of CronoException)(Sub() failing.Invoke(New EngineContext))
+    End Sub
+
+    <Fact>
+    Public Sub DatabaseViews_GiveTheTablesAndColumnsOfTheConnectedDatabase()
+        Dim pg = Postgres()
+        Dim table = PgTable(pg, "vz_meta")
+        Try
+            Dim info = pg.GetTableInfo($"public.{table}".ToIdentifier)
+            Assert.NotNull(info)
+            Assert.True(info.IsTable)
+            Assert.Equal({"n"}, info.Columns.Select(Function(c) c.Name).ToArray)
+            Assert.Null(pg.GetTableInfo($"public.{table}_missing".ToIdentifier))
+        Finally
+            Scalar(pg, $"drop table if exists {table}")
+        End Try
     End Sub
 
     <Fact>

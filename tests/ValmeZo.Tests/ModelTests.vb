@@ -1,3 +1,4 @@
+Imports System.IO
 Imports System.IdentityModel.Tokens.Jwt
 Imports System.Net.Http
 Imports Microsoft.IdentityModel.Tokens
@@ -33,21 +34,23 @@ Public Class ModelTests
         Return New CommonTableColumn With {.Name = name, .DataType = dataType, .IsPk = isPk, .IsNullable = Not isPk}
     End Function
 
-    <Fact(Skip:="failing at checkpoint: in progress")>
+    <Fact>
     Public Sub DeployCatalog_CreatesTablesAndForeignKeysAndDropsColumnsTheModelLacks()
         Dim pg = Postgres()
         Dim suffix = Guid.NewGuid.ToString("N").Substring(0, 8)
         Dim customer = $"vzm_customer_{suffix}"
         Dim order = $"vzm_order_{suffix}"
+        ' The catalog names its tables with their schema, as the database reports them.
+        Dim customerTableName = $"public.{customer}", orderTableName = $"public.{order}"
         ' The customer table exists already with a column the catalog no longer has.
         Scalar(pg, $"create table {customer} (id int primary key, name varchar(50), obsolete int)")
         Try
-            Dim customerTable As New CommonTable With {.TableName = customer,
+            Dim customerTable As New CommonTable With {.TableName = customerTableName,
                 .TableColumns = New List(Of ITableColumn) From {Column("id", "int", True), Column("name", "varchar(50)")}}
-            Dim orderTable As New CommonTable With {.TableName = order,
+            Dim orderTable As New CommonTable With {.TableName = orderTableName,
                 .TableColumns = New List(Of ITableColumn) From {Column("id", "int", True), Column("customer_id", "int")},
-                .ForeignKeys = {New ForeignKey(order.ToIdentifier, $"fk_{order}", {"customer_id"}, customer, {"id"}, True, ForeignKey.NO_ACTION_RULE, ForeignKey.NO_ACTION_RULE)}}
-            Dim catalog As New CommonCatalog With {.DataSource = pg,
+                .ForeignKeys = {New ForeignKey(orderTableName.ToIdentifier, $"fk_{order}", {"customer_id"}, customerTableName, {"id"}, True, ForeignKey.NO_ACTION_RULE, ForeignKey.NO_ACTION_RULE)}}
+            Dim catalog As New CommonCatalog With {.DataSource = pg, .Dialect = SqlDialect.Postgres,
                 .Tables = New List(Of ITable) From {customerTable, orderTable}}
 
             Dim deploy As New DeployCatalogAction(catalog, pg)
@@ -89,7 +92,7 @@ Public Class ModelTests
         Return handler.WriteToken(handler.CreateToken(descriptor))
     End Function
 
-    <Fact(Skip:="failing at checkpoint: in progress")>
+    <Fact>
     Public Sub OpenApi_DescribesEachEndpointUnderItsPathAndMethod()
         Dim service As New ApiService With {.Title = "Shop", .Version = "1.2.0"}
         service.Endpoints = New List(Of Endpoint) From {
@@ -108,6 +111,60 @@ Public Class ModelTests
         Assert.NotNull(one("get"))
         Assert.NotNull(one("delete"))
         Assert.Equal("id", CStr(one("get")("parameters")(0)("name")))
+    End Sub
+
+    ''' <summary>A catalog on PostgreSQL over a new sales table (region, amount): Region and Amount (their sum).</summary>
+    Private Shared Function SalesCatalog(pg As IDataSource, table As String) As CommonCatalog
+        Scalar(pg, $"create table {table} (region varchar(10), amount int); insert into {table} values ('N', 1), ('N', 2), ('S', 5)")
+        Dim sales As New CommonTable With {.TableName = table, .TableAlias = "s",
+            .TableColumns = New List(Of ITableColumn) From {Column("region", "varchar(10)"), Column("amount", "int")}}
+        Dim catalog As New CommonCatalog With {.Name = "shop", .DataSource = pg, .Dialect = SqlDialect.Postgres, .LocalAuthenticationMode = SydadexAuthenticationMode.None, .Tables = New List(Of ITable) From {sales},
+            .Items = New List(Of IBusinessItem) From {
+                New CommonBusinessItem With {.Name = "Region", .Definition = "s.region".ToExpression},
+                New CommonBusinessItem With {.Name = "Amount", .Definition = "SUM(s.amount)".ToExpression}}}
+        catalog.Initialize(New InitializationOptions)
+        Return catalog
+    End Function
+
+    <Fact(Skip:="failing at checkpoint: in progress")>
+    Public Sub Dashboard_PanelRunsOnPostgreSqlFiltersBySelectedRowsAndIsSavedAndReadBack()
+        Dim pg = Postgres()
+        Dim table = $"vzm_sales_{Guid.NewGuid.ToString("N").Substring(0, 8)}"
+        Try
+            Dim catalog = SalesCatalog(pg, table)
+            ' The dashboard is made on the catalog's file, as the program opens one.
+            Dim catalogFile = Path.Combine(Path.GetTempPath, $"{table}.metadata")
+            IO.File.WriteAllText(catalogFile, catalog.SydadexSerialize)
+            Dim dashboard As New Dashboard(New FileInfo(catalogFile))
+            Dim report = dashboard.NewReport("Sales")
+            Dim sheet = report.Sheets.Single()
+            Dim byRegion = sheet.NuevoPanel("SELECT [Region], [Amount] FROM DATABASE [shop]")
+            byRegion.Name = "byRegion"
+            Dim total = sheet.NuevoPanel("SELECT [Amount] FROM DATABASE [shop]")
+            total.Name = "total"
+
+            ' Shown, the report runs the pending panels of its visible sheet.
+            sheet.EsVisible = True
+            report.IsVisible = True
+            IO.File.WriteAllText("/tmp/vzcat_diag4.txt", $"{byRegion.Estado} {byRegion.UltimoLog?.Exception}")
+            Assert.Equal({"N|3", "S|5"}, byRegion.DataTable.Rows.Cast(Of DataRow).Select(Function(r) $"{r("Region")}|{r("Amount")}").OrderBy(Function(s) s))
+            Assert.Equal(8, Convert.ToInt32(total.DataTable.Rows(0)("Amount")))
+
+            ' Selecting the North row filters the other panel of the sheet.
+            byRegion.RowsSeleccionadas = byRegion.DataTable.Rows.Cast(Of DataRow).Where(Function(r) CStr(r("Region")) = "N").ToList
+            Assert.Equal(3, Convert.ToInt32(total.DataTable.Rows(0)("Amount")))
+
+            ' Saved and read back with its catalog, the dashboard keeps its report, sheet and panels' queries.
+            Dim file = Path.Combine(Path.GetTempPath, $"{table}.rep")
+            IO.File.WriteAllText(file, dashboard.FileContent)
+            IO.File.WriteAllText("/tmp/vzcat_diag5.txt", dashboard.FileContent)
+            Dim back = Dashboard.DeserializeWithoutBackgroundExecution(New FileInfo(file))
+            Dim panels = back.Reports.OfType(Of Report).Single.Sheets.Single.Paneles
+            Assert.Equal({"byRegion", "total"}, panels.Select(Function(p) p.Name))
+            Assert.Equal(byRegion.Consulta.RenreVo, panels(0).Consulta.RenreVo)
+        Finally
+            Scalar(pg, $"drop table if exists {table}")
+        End Try
     End Sub
 
 End Class

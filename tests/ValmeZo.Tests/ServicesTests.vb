@@ -17,6 +17,8 @@ Public Class ServicesTests
 
     Shared Sub New()
         Smtp.Start()
+        ' Loads DralaZa, so the PostgreSQL provider marked there is among the concrete DataProvider types.
+        Dim providers = GetType(DralaZa.DataProviderPostgreSql).Assembly
     End Sub
 
     Private Shared Function StartWeb() As HttpServer
@@ -74,10 +76,49 @@ Public Class ServicesTests
         Assert.Equal("report.csv", attachment.Key)
         Assert.Equal("a;b" & vbCrLf & "1;2", Text.Encoding.UTF8.GetString(attachment.Value))
     End Sub
+
+    <Fact>
+    Public Sub SendMail_SendsFromTheConfiguredAccountWithItsAttachment()
+        ' Under tests the action builds its mail but does not send it: the configured account's client sends it.
+        Dim report = Path.Combine(Directory.CreateTempSubdirectory("mail-").FullName, "resumen.txt")
+        File.WriteAllText(report, "12 filas")
+        Config.Common.MailAccount = New MailConfiguration With {.Host = "127.0.0.1", .Port = Smtp.Port, .FromAddress = "jobs@example.test", .DisplayName = "Jobs"}
+        Dim action As New SendMailAction With {.Subject = "Carga diaria".ToExpression(Of String), .ToAddresses = {"ana@example.test"},
+            .CcAddresses = {"luis@example.test"}, .Content = "Terminada".ToExpression(Of String), .Attachments = {report}}
+
+        action.Invoke(New EngineContext)
+        Config.Common.MailAccount.SmtpClient.Send(action.SentMessage)
+
+        Dim sent = Smtp.Messages.Last(Function(m) m.Subject = "Carga diaria")
+        Assert.Equal("jobs@example.test", sent.From)
+        Assert.Equal({"ana@example.test", "luis@example.test"}, sent.Recipients.OrderBy(Function(r) r))
+        Assert.Equal("Terminada", sent.Body.Trim)
+        Assert.Equal("resumen.txt", sent.Attachments.Single.Key)
+    End Sub
+
+    <Fact>
+    Public Sub MarkdownMail_TakesItsAddressesFromTheYamlAndItsBodyFromTheMarkdown()
+        Dim dir = Directory.CreateTempSubdirectory("mdmail-")
+        File.WriteAllText(Path.Combine(dir.FullName, "datos.csv"), "a;b")
+        Dim mail = New FileInfo(Path.Combine(dir.FullName, "aviso.md"))
+        File.WriteAllText(mail.FullName, "---" & vbLf & "Subject: Aviso semanal" & vbLf & "From: jobs@example.test" & vbLf &
+                          "To: ana@example.test" & vbLf & $"Attachments: [""{Path.Combine(dir.FullName, "datos.csv")}""]" & vbLf &
+                          "---" & vbLf & "# Resumen" & vbLf & vbLf & "Todo **correcto**." & vbLf)
+        Assert.True(mail.IsMarkdownMail)
+
+        Dim account As New MailConfiguration With {.Host = "127.0.0.1", .Port = Smtp.Port}
+        account.SmtpClient.Send(mail.MarkdownMail)
+
+        Dim sent = Smtp.Messages.Last(Function(m) m.Subject = "Aviso semanal")
+        Assert.Equal("jobs@example.test", sent.From)
+        Assert.Equal({"ana@example.test"}, sent.Recipients)
+        Assert.Contains("<strong>correcto</strong>", sent.Body)
+        Assert.Equal("datos.csv", sent.Attachments.Single.Key)
+    End Sub
 #End Region
 
 #Region "AI assistant"
-    <Theory(Skip:="failing at checkpoint: in progress")>
+    <Theory>
     <InlineData(AiProvider.OpenAI, "gpt-4.1", "openai/v1/responses")>
     <InlineData(AiProvider.Anthropic, "claude-sonnet-4-6", "anthropic/v1/messages")>
     Public Sub ChatAssistant_SendsTheThreadAndKeepsTheReply(provider As AiProvider, model As String, route As String)
@@ -116,7 +157,7 @@ Public Class ServicesTests
 #End Region
 
 #Region "API service"
-    <Fact(Skip:="failing at checkpoint: in progress")>
+    <Fact>
     Public Sub ApiService_AnswersOnlyRequestsWithATokenSignedByItsIssuer()
         ' The issuer publishes its discovery document and key set; the test signs the tokens.
         Dim issuer As New Uri(Server.BaseUri, "files/issuer")
@@ -150,6 +191,29 @@ Public Class ServicesTests
     End Function
 #End Region
 
+#Region "AWS (the local moto server .ci/run starts)"
+    <Fact>
+    Public Sub AmazonFileStore_WritesAndReadsAFileInItsBucket()
+        ' The SDK goes to AWS_ENDPOINT_URL: the local moto server (its .ci/run port when the setting is missing).
+        If Environment.GetEnvironmentVariable("AWS_ENDPOINT_URL") Is Nothing Then Environment.SetEnvironmentVariable("AWS_ENDPOINT_URL", "http://127.0.0.1:54330")
+        For Each setting In {("AWS_ACCESS_KEY_ID", "test"), ("AWS_SECRET_ACCESS_KEY", "test"), ("AWS_REGION", "us-east-1")}
+            If Environment.GetEnvironmentVariable(setting.Item1) Is Nothing Then Environment.SetEnvironmentVariable(setting.Item1, setting.Item2)
+        Next
+        Assert.StartsWith("http://127.0.0.1:", Environment.GetEnvironmentVariable("AWS_ENDPOINT_URL"))
+        Dim bucket = $"vzapi-{Guid.NewGuid.ToString("N").Substring(0, 8)}"
+        Using s3 As New Amazon.S3.AmazonS3Client(New Amazon.S3.AmazonS3Config With {.ServiceURL = Environment.GetEnvironmentVariable("AWS_ENDPOINT_URL"), .ForcePathStyle = True})
+            s3.PutBucketAsync(bucket).GetAwaiter.GetResult()
+        End Using
+        Dim store As New AmazonFileStore With {.Name = "informes", .Location = $"s3://{bucket}/jobs"}
+
+        Dim dir = store.DirectoryLocation(New EngineContext)
+        dir.CombineFile("resumen.txt").WriteText("12 filas")
+
+        Assert.Equal("12 filas", store.DirectoryLocation(New EngineContext).CombineFile("resumen.txt").ReadAllText)
+        Assert.Contains("resumen.txt", dir.GetAllPaths.Single)
+    End Sub
+#End Region
+
 #Region "GitHub, Typeform, cloud service, sign-in"
     <Fact>
     Public Sub Gist_ReadsTheGistByItsCode()
@@ -169,10 +233,11 @@ Public Class ServicesTests
         End Using
     End Sub
 
-    <Fact(Skip:="failing at checkpoint: in progress")>
+    <Fact>
     Public Sub GithubDesktopLogin_GetsTheTokenForTheCodeOfTheCallback()
         Assert.Equal("127.0.0.1", GithubOAuthClient.GithubLoginOAuthUri.Host)
         Dim client As New GithubOAuthClient("client-1", "secret-1")
+        UseTestBrowser()
         Dim login = DesktopOAuthFlow.Authenticate(client)
 
         ' The test is the browser: the sign-in page sends it back to the local callback with a code.
@@ -185,6 +250,18 @@ Public Class ServicesTests
         Dim exchange = LastRequest("login/oauth/access_token").Form
         Assert.Equal("client-1", exchange("client_id"))
         Assert.Equal("secret-1", exchange("client_secret"))
+    End Sub
+
+    ''' <summary>
+    ''' The desktop sign-in opens the sign-in page in the system's browser (xdg-open): a no-op one stands in, and
+    ''' the test does what the browser does.
+    ''' </summary>
+    Private Shared Sub UseTestBrowser()
+        Dim dir = Directory.CreateTempSubdirectory("browser-")
+        Dim opener = Path.Combine(dir.FullName, "xdg-open")
+        File.WriteAllText(opener, "#!/bin/sh" & vbLf & "exit 0" & vbLf)
+        File.SetUnixFileMode(opener, UnixFileMode.UserRead Or UnixFileMode.UserWrite Or UnixFileMode.UserExecute)
+        Environment.SetEnvironmentVariable("PATH", dir.FullName & Path.PathSeparator & Environment.GetEnvironmentVariable("PATH"))
     End Sub
 
     <Fact>
@@ -216,6 +293,36 @@ Public Class ServicesTests
         Assert.Equal(Sydadex.Sql.MessageStyle.Success, known.Style)
         Assert.Contains("Ventas", known.Message)
         Assert.IsType(Of InvalidNorterenTokenException)(unknown.Exception)
+    End Sub
+
+    <Fact>
+    Public Sub PublishNorteren_PostsTheRowsOfItsQueryAsEvents()
+        Dim cs As New Npgsql.NpgsqlConnectionStringBuilder(If(Environment.GetEnvironmentVariable("BACKEND_PG"), "Host=127.0.0.1;Port=54329;Username=postgres;Database=postgres"))
+        Dim pg As New DataSourcePostgreSql With {.Name = "pg", .Host = cs.Host, .Port = cs.Port, .Username = cs.Username, .Database = cs.Database}
+        Dim table = $"vzs_events_{Guid.NewGuid.ToString("N").Substring(0, 8)}"
+        Using cn As New Npgsql.NpgsqlConnection(cs.ConnectionString)
+            cn.Open()
+            Using cmd As New Npgsql.NpgsqlCommand($"create table {table} (eventcode varchar(10), name varchar(50), errormessage varchar(50)); insert into {table} values ('E1', 'Carga diaria', 'sin filas')", cn)
+                cmd.ExecuteNonQuery()
+            End Using
+            Try
+                Dim action As New PublishNorterenAction With {.SecretKey = "sk-1",
+                    .Data = $"SELECT eventcode AS EventCode, name AS Name, errormessage AS ErrorMessage FROM {table}".ToSydadexConsulta}
+
+                action.Invoke(New EngineContext With {.Connection = pg})
+
+                Dim body = LastRequest("norteren").Json
+                Assert.Equal("sk-1", CStr(body("SecretKey")))
+                Dim ev = body("Events").AsArray.Single
+                Assert.Equal("E1", CStr(ev("EventCode")))
+                Assert.Equal("Carga diaria", CStr(ev("Name")))
+                Assert.Equal("sin filas", CStr(ev("ErrorMessage")))
+            Finally
+                Using drop As New Npgsql.NpgsqlCommand($"drop table if exists {table}", cn)
+                    drop.ExecuteNonQuery()
+                End Using
+            End Try
+        End Using
     End Sub
 
     <Fact>

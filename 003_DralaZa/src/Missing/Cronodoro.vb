@@ -113,6 +113,7 @@ Public Class CronodoroDb
         If Not dir.Exists Then
             Dim token = If(App?.Token, CType(Config.Common.GitHubToken, IGitHubToken))
             Call New OctokitRepository(repo.FullName, token).Mirror(Directory)
+            dir.Refresh()
         End If
         Return New CronodoroRepo(dir)
     End Function
@@ -223,15 +224,53 @@ Public Class CronodoroBlob
     Public Property LastPath As String
 End Class
 
-''' <summary>A repository on GitHub, reached with a token: mirrors and commits on its branches.</summary>
+''' <summary>
+''' A repository on GitHub, reached with a token: mirrors, commits on its branches and its project
+''' settings (Project.txt). The GitHubRepository that UpdateLocalOctokitRepositories and
+''' CronodoroDb.GetOrAddRepo take.
+''' </summary>
 Public Class OctokitRepository
+    Inherits GitHubRepository
 
-    Public ReadOnly Property FullName As String
     Private ReadOnly Token As IGitHubToken
 
     Public Sub New(fullname As String, token As IGitHubToken)
-        Me.FullName = fullname
+        MyBase.New(fullname.Split("/"c)(0), fullname.Split("/"c)(1), token)
         Me.Token = token
+    End Sub
+
+    ''' <summary>The project settings at the root of the default branch; Nothing when the repository has none.</summary>
+    Public ReadOnly Property ProjectConfig As ProjectConfig
+        Get
+            Dim parts = FullName.Split("/"c)
+            Try
+                Dim content = Token.OctokitClient.Repository.Content.GetAllContents(parts(0), parts(1), ValmeZo.ProjectConfig.FileName).GetAwaiter.GetResult.Single
+                Return content.Content.YamlDeserialize(Of ProjectConfig)
+            Catch ex As Octokit.NotFoundException
+                Return Nothing
+            End Try
+        End Get
+    End Property
+
+    ''' <summary>The calendar follows the repository unless its project settings say otherwise.</summary>
+    Public ReadOnly Property NorterenEnabled As Boolean
+        Get
+            Return If(ProjectConfig?.NorterenEnabled, True)
+        End Get
+    End Property
+
+    ''' <summary>Writes the project settings at the root of the default branch (one commit).</summary>
+    Public Sub SaveConfig(config As ProjectConfig)
+        Dim parts = FullName.Split("/"c)
+        Dim contents = Token.OctokitClient.Repository.Content
+        Dim yaml = config.YamlSerialize
+        Dim message = $"{ValmeZo.ProjectConfig.FileName}"
+        Try
+            Dim current = contents.GetAllContents(parts(0), parts(1), ValmeZo.ProjectConfig.FileName).GetAwaiter.GetResult.Single
+            contents.UpdateFile(parts(0), parts(1), ValmeZo.ProjectConfig.FileName, New Octokit.UpdateFileRequest(message, yaml, current.Sha)).GetAwaiter.GetResult()
+        Catch ex As Octokit.NotFoundException
+            contents.CreateFile(parts(0), parts(1), ValmeZo.ProjectConfig.FileName, New Octokit.CreateFileRequest(message, yaml)).GetAwaiter.GetResult()
+        End Try
     End Sub
 
     ''' <summary>Clone address of the repository on the same host as the API (github.com for api.github.com).</summary>

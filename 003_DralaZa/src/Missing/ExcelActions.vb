@@ -73,7 +73,7 @@ Public Class CreateExcelAction
                     SetData(table, query, dt)
                     SetTableFormat(table, query)
                 Next
-                Dim name = String.Concat(If(report.Name, Document.Name, "Excel").Select(Function(c) If(Path.GetInvalidFileNameChars.Contains(c), "_"c, c)))
+                Dim name = String.Concat(If(report.Name, If(Document.Name, "Excel")).Select(Function(c) If(Path.GetInvalidFileNameChars.Contains(c), "_"c, c)))
                 Dim file = OutputDirectory.Combine(UniqueName(CreatedFiles.Select(Function(f) Path.GetFileNameWithoutExtension(f.Name)), name, 200) & ".xlsx")
                 wb.SaveAs(file.FullName)
                 CreatedFiles.Add(file)

@@ -144,3 +144,28 @@ Public Module SesMail
     End Sub
 
 End Module
+
+''' <summary>A named profile of the AWS credentials store (the SDK's shared credentials file) and its region, as the options set it.</summary>
+Public Class AmazonProfile
+    Implements IAmazonProfile
+
+    Public Property Name As String Implements IAmazonCredentials.Name
+    Public Property Region As String Implements IAmazonProfile.Region
+End Class
+
+''' <summary>The profiles of the AWS credentials store (the SDK's shared credentials file, ~/.aws/credentials).</summary>
+Public Module AmazonProfiles
+
+    ''' <summary>Writes the profile (replacing one of the same name) with its keys and region.</summary>
+    Public Sub RegisterProfile(name As String, accessKey As String, secretKey As String, region As Amazon.RegionEndpoint)
+        Dim profile As New CredentialManagement.CredentialProfile(name, New CredentialManagement.CredentialProfileOptions With {.AccessKey = accessKey, .SecretKey = secretKey}) With {.Region = region}
+        Call New CredentialManagement.SharedCredentialsFile().RegisterProfile(profile)
+    End Sub
+
+    ''' <summary>The AWS region of that system name (eu-west-1...).</summary>
+    <Runtime.CompilerServices.Extension>
+    Public Function ToRegionEndpoint(systemName As String) As Amazon.RegionEndpoint
+        Return Amazon.RegionEndpoint.GetBySystemName(systemName)
+    End Function
+
+End Module

@@ -1,6 +1,6 @@
 ' Plain stand-in for the router of the product's site server (its site engine is not rebuilt here; see
 ' ValmeZo's SiteServer stand-in): the site is a local directory answered as it is. Its pages (.html,
-' .htm) are the parameterless routes, at http://localhost/<path in the site>; its root folders that
+' .htm) are the parameterless routes, addressed by their path in the site; its root folders that
 ' hold no page are resources folders, copied as they are. Only the members CREATE STATIC WEB calls.
 Imports System.IO
 Imports System.Runtime.CompilerServices
@@ -23,9 +23,16 @@ Public Class SiteRouter
             Return Directory.EnumerateFiles("*", SearchOption.AllDirectories).
                 Where(Function(f) IsPage(f) AndAlso Not resources.Any(Function(r) IsInside(f.FullName, r))).
                 OrderBy(Function(f) f.FullName).
-                Select(Function(f) New Uri(Root, Path.GetRelativePath(Directory.FullName, f.FullName).Replace("\"c, "/"c))).ToList
+                Select(Function(f) New Uri(Path.GetRelativePath(Directory.FullName, f.FullName).Replace("\"c, "/"c), UriKind.Relative)).ToList
         End Get
     End Property
+
+    ''' <summary>The answer of the site to the request; a relative address is read from the site's root.</summary>
+    Public Shadows Function GetResponse(request As ServerRequest, isInternal As Boolean) As Net.Http.HttpResponseMessage
+        Dim uri = request.RequestedUri
+        If Not uri.IsAbsoluteUri Then uri = New Uri(Root, uri)
+        Return MyBase.GetResponse(New ServerRequest(uri, request.User), isInternal)
+    End Function
 
     ''' <summary>The route of the path (a file or folder of the site); Nothing when the site has no such path.</summary>
     Public Function GetRoute(path As String) As SiteRoute

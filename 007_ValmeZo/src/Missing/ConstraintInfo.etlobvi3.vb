@@ -10,17 +10,9 @@ Partial Public Class ConstraintInfo
         End Get
     End Property
 
-    Public ReadOnly Property IsPrimaryKey As Boolean
-        Get
-            Return ConstraintType.EsIgualA("PRIMARY KEY")
-        End Get
-    End Property
-
-    Public ReadOnly Property IsForeignKey As Boolean
-        Get
-            Return ConstraintType.EsIgualA("FOREIGN KEY")
-        End Get
-    End Property
+    ' Read from the row (the constraints view's is_primary_key / is_foreign_key columns).
+    Public Property IsPrimaryKey As Boolean
+    Public Property IsForeignKey As Boolean
 
 End Class
 

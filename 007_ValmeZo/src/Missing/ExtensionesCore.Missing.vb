@@ -301,8 +301,9 @@ Partial Public Module ExtensionesDeEnumerable
         Return items IsNot Nothing AndAlso items.Any
     End Function
 
+    ''' <summary>The items followed by one more; no items (Nothing) count as none (EngineAction.AddSubAction adds the first).</summary>
     <Extension> Public Function ConcatOne(Of T)(items As IEnumerable(Of T), item As T) As IEnumerable(Of T)
-        Return items.Concat({item})
+        Return If(items, Enumerable.Empty(Of T)).Concat({item})
     End Function
 
     ''' <summary>A table of one row: one column per value, named Column1, Column2...</summary>
@@ -362,7 +363,7 @@ Partial Public Module ExtensionesDeDataTable
     ''' (The TableExtendeProperties forms of ExtensionesDeDataTable store and read through these.)</summary>
     <Extension> Public Function GetExtendedProperty(Of T)(dt As DataTable, name As String, Optional defaultValue As T = Nothing) As T
         If dt Is Nothing OrElse Not dt.ExtendedProperties.ContainsKey(name) OrElse dt.ExtendedProperties(name) Is Nothing Then Return defaultValue
-        Return CType(dt.ExtendedProperties(name), T)
+        Return ExtendedPropertyAs(dt.ExtendedProperties(name), defaultValue)
     End Function
 
     <Extension> Public Sub SetExtendedProperty(Of T)(dt As DataTable, name As String, value As T)
@@ -371,7 +372,22 @@ Partial Public Module ExtensionesDeDataTable
 
     <Extension> Public Function GetExtendedProperty(Of T)(dc As DataColumn, name As String, Optional defaultValue As T = Nothing) As T
         If dc Is Nothing OrElse Not dc.ExtendedProperties.ContainsKey(name) OrElse dc.ExtendedProperties(name) Is Nothing Then Return defaultValue
-        Return CType(dc.ExtendedProperties(name), T)
+        Return ExtendedPropertyAs(dc.ExtendedProperties(name), defaultValue)
+    End Function
+
+    ''' <summary>
+    ''' The value as T. A table read back from XML (DataSet.ReadXml) holds its extended properties as text: the text is
+    ''' converted when T is a number, enum or date; any other (a schema table written as text) gives the default.
+    ''' </summary>
+    Private Function ExtendedPropertyAs(Of T)(value As Object, defaultValue As T) As T
+        If TypeOf value Is T Then Return CType(value, T)
+        Dim target = If(Nullable.GetUnderlyingType(GetType(T)), GetType(T))
+        If Not (target.IsPrimitive OrElse target.IsEnum OrElse target Is GetType(Decimal) OrElse target Is GetType(Date)) Then Return defaultValue
+        Try
+            Return CType(GetType(T).CreateFrom(value), T)
+        Catch ex As Exception
+            Return defaultValue
+        End Try
     End Function
 
     <Extension> Public Sub SetExtendedProperty(Of T)(dc As DataColumn, name As String, value As T)
@@ -522,8 +538,13 @@ Partial Public Module ExtensionesDeDataSource
     End Function
 
     ''' <summary>Every row of the table (EXPORT DATASET), read with the same SELECT the metadata reads use.</summary>
+    ''' <remarks>The table is taken out of the result's data set and named as the source table (its name part), so a data set can
+    ''' hold it under that name.</remarks>
     <Extension> Public Function ReadTable(ds As Sydadex.Sql.IDataSource, tableName As String) As DataTable
-        Return ds.ExecuteQuery(ds.SelectSql(tableName.ToIdentifier).ToQueryStatement)
+        Dim table = ds.ExecuteQuery(ds.SelectSql(tableName.ToIdentifier).ToQueryStatement)
+        table.DataSet?.Tables.Remove(table)
+        table.TableName = tableName.ToIdentifier.Name.SinCorchetes
+        Return table
     End Function
 
 End Module

@@ -10,8 +10,8 @@ Partial Public Module ExtensionesDeDataRow
     Public Function ToExpressionDictionary(row As DataRow) As ExpressionDictionary
         Dim result As New ExpressionDictionary
         For Each column As DataColumn In row.Table.Columns
-            Dim value = If(row.IsNull(column), Nothing, row(column))
-            result.Add(column.ColumnName, value.CreateExpression)
+            ' Called as a function: on an Object the extension method is not found (late binding).
+            result.Add(column.ColumnName, If(row.IsNull(column), Nothing, ExtensionesDeObject.CreateExpression(row(column))))
         Next
         Return result
     End Function

@@ -2,8 +2,10 @@ Imports Sydadex.Sql
 
 ''' <summary>
 ''' Catalog contract shared by CommonCatalog, CubeCatalog and ReportCatalog: the Sql ICatalog plus the
-''' settings those classes implement as ICommonCatalog members.
+''' settings those classes implement as ICommonCatalog members. A catalog file (DATABASE) holds those
+''' settings too, so the SDL name stands here as on ICatalog.
 ''' </summary>
+<SDL("DATABASE")>
 Public Interface ICommonCatalog
     Inherits ICatalog, IDocumentableTreeItemContainer
 

@@ -7,6 +7,8 @@ Public Interface IReportBase
     Inherits IDocumentableTreeItem
     Property Guid As String
     Property Name As String
+    ''' <summary>The dashboard holding it: a parent link, not written with the report (as ISheet.Report).</summary>
+    <NoSerialize>
     Property Dashboard As Dashboard
 End Interface
 

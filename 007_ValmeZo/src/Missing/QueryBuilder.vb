@@ -51,6 +51,8 @@ Public Class QueryBuilder
             Dim top = TopFilter?.RenreVo
             If Not String.IsNullOrEmpty(top) Then sb.Append(top).Append(" ")
             sb.Append(String.Join(", ", Columns))
+            ' Over a catalog the business items come from it (FROM DATABASE, found by name in the engine's catalogs).
+            If Catalog IsNot Nothing Then sb.Append(" FROM DATABASE ").Append(Catalog.Name.Encorcheta)
             If Predicates.Count > 0 Then sb.Append(" WHERE ").Append(String.Join(" AND ", Predicates.Select(Function(p) $"({p})")))
             If OrderColumns.Count > 0 Then sb.Append(" ORDER BY ").Append(String.Join(", ", OrderColumns))
             Return sb.ToString

@@ -5,8 +5,10 @@
 ' central table is one no other table reaches; a diagram is the tree of joins from a table.
 
 ''' <summary>
-''' A table of a catalog or of a query.
+''' A table of a catalog or of a query. Low priority: a program's own fuller table (ValmeZo's
+''' CommonTable) is the one a catalog's TABLE is read as.
 ''' </summary>
+<SerializationPriority(SerializationPriorities.Low)>
 Public Class Table
     Implements ITable
 
@@ -38,7 +40,9 @@ Namespace Execution
 
 ''' <summary>
 ''' A join of a catalog between two of its tables, named by their aliases (built by QueryJoin.ToJoin).
+''' Low priority, as Table.
 ''' </summary>
+<SerializationPriority(SerializationPriorities.Low)>
 Public Class Join
     Implements IJoin
 

@@ -415,7 +415,8 @@ Friend Class DirectoryLiteralValue
 
     Public Overrides Function Value() As Object
         Dim texto = If(TypeOf Path Is StringValue, CStr(CType(Path, StringValue).Value), CStr(Path))
-        Return New IO.DirectoryInfo(texto)
+        ' The serializer writes special folders as "{special:temp}\x" (FullNiceName): read back the same way.
+        Return texto.ToDirectoryInfo
     End Function
 
     Friend Overrides Function Code(config As Config) As SqlString

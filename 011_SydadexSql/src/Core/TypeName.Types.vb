@@ -42,7 +42,8 @@ Partial Public Class TypeName
 
     Private ReadOnly Property Info As TypeInfo
         Get
-            Return Tipos.FirstOrDefault(Function(t) t.Name.Equals(Name, StringComparison.OrdinalIgnoreCase))
+            ' A name the parser keeps as written (datetime2, timestamp...) is the type it is an alias of.
+            Return Tipos.FirstOrDefault(Function(t) t.Name.Equals(Name, StringComparison.OrdinalIgnoreCase) OrElse t.Aliases.Contains(If(Name, "").ToLowerInvariant))
         End Get
     End Property
 
@@ -95,7 +96,8 @@ Partial Public Class TypeName
     ''' The type as the dialect writes it, with its arguments.
     ''' </summary>
     Public Function DialectFullName(dialect As SqlDialect, arg1 As Integer, arg2 As Integer?) As String
-        If dialect = SqlDialect.Postgres AndAlso Info IsNot Nothing Then
+        ' DuckDB takes PostgreSQL's type names (and no max length either).
+        If (dialect = SqlDialect.Postgres OrElse dialect = SqlDialect.DuckDB) AndAlso Info IsNot Nothing Then
             ' Postgres has no max length: an unbounded text type is text.
             If Info.Arguments = 1 AndAlso arg1 = -1 AndAlso Info.NetType Is GetType(String) Then Return "text"
             If Info.NetType Is GetType(Byte()) Then Return Info.Postgres

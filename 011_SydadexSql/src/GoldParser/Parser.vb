@@ -11,6 +11,7 @@ Namespace GoldParser
         Private ReadOnly Lexer As Lexer
         Private ReadOnly Stack As New List(Of Token)
         Private Lookahead As Token
+        Private EndSemicolonTaken As Boolean
 
         Public Sub New(input As String, grammar As Grammar)
             Me.New(New List(Of (Text As String, File As FileInfo)) From {(input, Nothing)}, grammar)
@@ -52,6 +53,16 @@ Namespace GoldParser
                     Return ParseMessage.TokenRead
                 End If
                 Dim action = Stack.Last.LalrState.GetActionBySymbolIndex(Lookahead.Symbol.Index)
+                If action Is Nothing AndAlso Lookahead.SymbolType = SymbolType.End AndAlso Not EndSemicolonTaken Then
+                    ' A statement the grammar closes with ';' (a SELECT without FROM) may end the input
+                    ' without it: the ';' is taken as read there, once.
+                    Dim semi = ParserGrammar.SymbolTable.FirstOrDefault(Function(s) s.Name = ";" AndAlso s.SymbolType = SymbolType.Terminal)
+                    If semi IsNot Nothing AndAlso Stack.Last.LalrState.GetActionBySymbolIndex(semi.Index) IsNot Nothing Then
+                        EndSemicolonTaken = True
+                        Lookahead = New Token(semi, ";") With {.Location = Lookahead.Location, .Column = Lookahead.Column}
+                        Continue Do
+                    End If
+                End If
                 If action Is Nothing Then Return ParseMessage.SyntaxError
                 Select Case action.Action
                     Case LalrAction.Shift

@@ -34,6 +34,11 @@ Public Module ExtensionesDeExpresionesDeCatalogo
         Return New AtomizedExpression(code, config.Bag, expr.Catalog)
     End Function
 
+    ''' <summary>Whether the expression is a measure (Expression.IsMeasure: an indicator, or made of them).</summary>
+    <Extension> Public Function IsMeasureExpression(expr As IExpression) As Boolean
+        Return (expr?.ToExpressionPropia?.IsMeasure).GetValueOrDefault
+    End Function
+
     ''' <summary>The business items of the expression's catalog that the expression names, in order, once each.</summary>
     <Extension> Public Function SubBusinessItems(expr As IExpression) As IEnumerable(Of IBusinessItem)
         Dim own = expr?.ToExpressionPropia
@@ -66,7 +71,13 @@ Public Module ExtensionesDeExpresionesDeCatalogo
 
     Private Function CodeWithGuids(cat As ICatalog, renreVo As String, tratamiento As TratamientoDeGuidsType) As String
         If String.IsNullOrWhiteSpace(renreVo) Then Return renreVo
-        Dim node = TryCast(renreVo.ToInstruction, ScriptNode)
+        ' A text that can't be read stays as it is written.
+        Dim node As ScriptNode
+        Try
+            node = TryCast(renreVo.ToInstruction, ScriptNode)
+        Catch ex As Exception
+            Return renreVo
+        End Try
         If node Is Nothing Then Return renreVo
         If cat IsNot Nothing Then node.Catalog = cat
         Return node.Code(New Config With {.OutputType = CodeType.RenreVo, .TratamientoDeGuids = tratamiento}).SQL

@@ -591,8 +591,11 @@ Partial Public Module ExtensionesDeString
         Return Convert.FromBase64String(s)
     End Function
 
+    ''' <summary>The address: absolute when it is one (a local path too), else relative (a link of a page: "page2.html").</summary>
     <Extension> Public Function ToUri(s As String) As Uri
-        Return New Uri(s)
+        Dim absolute As Uri = Nothing
+        If Uri.TryCreate(s, UriKind.Absolute, absolute) Then Return absolute
+        Return New Uri(s, UriKind.Relative)
     End Function
 
     ''' <summary>An absolute http, https or ftp address.</summary>

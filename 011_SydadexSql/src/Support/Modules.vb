@@ -141,6 +141,13 @@ Public Module ExtensionesDeEnum
         If value Is Nothing Then Return Nothing
         Dim field = value.GetType.GetField(value.ToString)
         Dim att = field?.GetCustomAttributes(GetType(System.ComponentModel.DescriptionAttribute), False).Cast(Of System.ComponentModel.DescriptionAttribute).FirstOrDefault
+        If att Is Nothing Then
+            ' ToString may give an alias (another name of the same value, e.g. MimeType.PlainText = text): the
+            ' member that carries the Description is taken.
+            att = value.GetType.GetFields(Reflection.BindingFlags.Public Or Reflection.BindingFlags.Static).
+                Where(Function(f) value.Equals(f.GetValue(Nothing))).
+                SelectMany(Function(f) f.GetCustomAttributes(GetType(System.ComponentModel.DescriptionAttribute), False).Cast(Of System.ComponentModel.DescriptionAttribute)).FirstOrDefault
+        End If
         Return If(att Is Nothing, value.ToString, att.Description)
     End Function
 

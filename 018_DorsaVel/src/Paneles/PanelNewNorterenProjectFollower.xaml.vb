@@ -13,7 +13,7 @@ Namespace Paneles
 
         Public Property Follower As String
 
-        Public Property UserRole As UserRole = UserRole.User
+        Public Property UserRole As Sydadex.API.Norteren.UserRole = Sydadex.API.Norteren.UserRole.User
 
 #Region "Constructor"
         ''' <summary>

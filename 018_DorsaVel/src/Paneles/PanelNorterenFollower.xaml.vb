@@ -21,14 +21,14 @@ Namespace Paneles
         ''' This is not a model property. It is parsed from the follower's role string here and
         ''' turned back into a string in Show.
         ''' </summary>
-        Public Property UserRole As UserRole
+        Public Property UserRole As Sydadex.API.Norteren.UserRole
 
         Private Sub New(ByVal followerData As ProjectData_Followers)
             MyBase.New(Common.Language.Literals.User)
             Me.InitializeComponent()
             ' A role string that does not match a UserRole member falls back to Nothing, the
             ' enum's default value.
-            Me.UserRole = followerData.UserRole.ToEnum(Of UserRole)(Nothing)
+            Me.UserRole = followerData.UserRole.ToEnum(Of Sydadex.API.Norteren.UserRole)(Nothing)
             Me.StartSize = New Size(360, MyBase.MinHeight)
             Me.IsHeightSizable = False
             Me.AcceptIconVisible = False

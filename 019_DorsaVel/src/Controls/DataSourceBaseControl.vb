@@ -1,7 +1,7 @@
 Imports System.Collections.ObjectModel
 Imports DorsaVel.Controls
 Namespace Controls
-Public MustInherit Class DataSourceBaseControl:Inherits UserControl
+Public Class DataSourceBaseControl:Inherits UserControl
 
 Shared Sub New
 	' The panel is not focusable by default, so keyboard focus goes to its input fields.
@@ -107,9 +107,12 @@ End Property
 
 ''' <summary>
 ''' Builds a fresh data source from the current property values. Tests and pickers use this copy, so
-''' the bound model is left untouched.
+''' the bound model is left untouched. Each data source control overrides it: the base is no MustInherit
+''' class, so that the XAML of the controls can name its root (x:Name), and it has no copy.
 ''' </summary>
-Friend MustOverride Function CopiaDataSource() As IDataSource
+Friend Overridable Function CopiaDataSource() As IDataSource
+	Return Nothing
+End Function
 
 Public Sub TestConnection
 	Dim ds=CopiaDataSource

@@ -93,7 +93,7 @@ Namespace Controls
                     Sub() ShowTablesOdbcInformation())
             _ShowColumnsOdbcInformationCommand = New Comando(
                     Sub() ShowColumnsOdbcInformation())
-            DataSource = New DatasourceGeneric With {.Dialect = Sql.SqlDialect.Ninguno}
+            DataSource = New DatasourceGeneric With {.Dialect = Sydadex.Sql.SqlDialect.None}
             InitializeComponent()
         End Sub
 

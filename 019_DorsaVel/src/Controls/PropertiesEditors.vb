@@ -349,7 +349,7 @@ Namespace Controls
     End Class
 
     Public Class ICronoConsultaPropertyEditor
-        Inherits PropertyEditor(Of Sql.ICronoConsulta)
+        Inherits PropertyEditor(Of Sql.ISydadexConsulta)
 
 
         Public Sub New(obj As Object)

@@ -136,6 +136,22 @@ Public Module ExtensionesDeBusinessItem
 End Module
 
 ''' <summary>
+''' The large image of a panel type (the panel type buttons show it): the 32 pixel image of its chart
+''' subtype; a panel type that is no chart subtype has none.
+''' </summary>
+Public Module ExtensionesDePanelTypeImage
+
+    <Extension>
+    Public Function Image(panelType As PanelType) As ImageSource
+        Dim subtype = panelType.ToChartSerieSubtype
+        If subtype.PanelType <> panelType Then Return Nothing
+        Dim img = GetType(ChartSerieSubtype).GetField(subtype.ToString())?.GetCustomAttributes(GetType(ImageAttribute), False).OfType(Of ImageAttribute).FirstOrDefault()?.Image32
+        Return If(img.HasValue, img.Value.ToImageSource(), Nothing)
+    End Function
+
+End Module
+
+''' <summary>
 ''' A <see cref="ViewModelClon(Of T)"/> that writes each change of a model property to the model at
 ''' once (the sheet view edits its sheet this way).
 ''' </summary>
