@@ -157,7 +157,7 @@ Partial Public MustInherit Class FileLocation
         Return Nothing
     End Function
 
-    Public Sub WriteHeaderProperty(Of T)(name As String, value As T)
+    Public Sub WriteHeaderProperty(Of T)(name As String, value As T) Implements IFileLocation.WriteHeaderProperty
         ' Starts from the existing header so that setting one property keeps all the others.
         Dim dic = Me.SydadexHeader.IfIsNull(New Sql.ExpressionDictionary)
         dic.SetItemOrNull(name, value)
@@ -240,7 +240,7 @@ Partial Public MustInherit Class FileLocation
     End Function
 
 
-    Public Sub CreateIfNotExists()
+    Public Sub CreateIfNotExists() Implements IFileLocation.CreateIfNotExists
         If Not Exists() Then
             WriteText(String.Empty)
         End If

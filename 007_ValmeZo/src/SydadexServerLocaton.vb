@@ -184,6 +184,14 @@ Public Class SydadexServerLocation
         Throw New NotImplementedException
     End Sub
 
+    Public Sub CreateIfNotExists() Implements IFileLocation.CreateIfNotExists
+        Throw New NotImplementedException
+    End Sub
+
+    Public Sub WriteHeaderProperty(Of T)(name As String, value As T) Implements IFileLocation.WriteHeaderProperty
+        Throw New NotImplementedException
+    End Sub
+
 
     Public Function Exists() As Boolean Implements IFileLocation.Exists
         Throw New NotImplementedException

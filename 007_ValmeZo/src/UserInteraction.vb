@@ -52,6 +52,10 @@ Public MustInherit Class UserInteraction
 		Mensaje(New Message(msg, MessageType.Error))
 	End Sub
 
+	Public Shared Sub BoxError(ByVal ex As Exception)
+		Mensaje(New Message(ex))
+	End Sub
+
 	Public Shared Sub Box(ByVal msg As String)
 		Mensaje(New Message(msg, MessageType.Info))
 	End Sub

@@ -222,6 +222,7 @@ Partial Public Class Column
                         If d IsNot Nothing Then
                             s = $"cast({s} AS {d.Code(config)})"
                         End If
+                        If Me.ColumnDefinition?.Collation IsNot Nothing Then s = $"{s} {Me.ColumnDefinition.Collation.Code(config)}"
                         Return s
                     End Function)
 

@@ -153,8 +153,8 @@ Friend Class ColumnDefinition
     End Function
 
     Public Function DataTypeAndCollate(config As Config) As String
-        ' With no data type the collation is dropped too.
-        If Me.DataType Is Nothing Then Return ""
+        ' With no data type only the collation is written (a select column's "AS alias COLLATE x").
+        If Me.DataType Is Nothing Then Return If(Me.Collation Is Nothing, "", Me.Collation.Code(config).SQL)
         Dim collationScript As String = If(Me.Collation Is Nothing, "", " " & Me.Collation.Code(config))
         Return (Me.DataType.Code(config) & collationScript).Trim
     End Function

@@ -23,7 +23,7 @@ Friend Class CombineStm
         End If
         Dim pl = Me.WhereClause?.PredicateList
         If pl IsNot Nothing Then
-            q.ClausulasWhere = New ClausulaWhere(pl)
+            q.ClausulasWhere = New ClausulaWhere({pl.Code(config).SQL})
         End If
         Return q
     End Function
@@ -158,7 +158,7 @@ Friend Class CombineStm
                 For Each crit In Me.CombineBy.ColumNames
                     ' A BY name that the first subquery lacks is skipped without error. If none
                     ' match, Code throws for lack of keys.
-                    Dim c = columnas.Where(Function(cn) cn.ColumName.FullName.EsIgualA(crit)).FirstOrDefault
+                    Dim c = columnas.Where(Function(cn) cn.AliasName.EsEquivalente(crit)).FirstOrDefault
                     If c IsNot Nothing Then Yield c
                 Next
 

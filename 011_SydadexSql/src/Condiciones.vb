@@ -45,9 +45,10 @@ Friend Class IfStatement
 
 
       ' With an ELSE branch, each branch goes on its own indented line under IF and ELSE. A
-      ' semicolon may not end the first branch: ELSE must follow its statement.
+      ' semicolon may not end the first branch: ELSE must follow its statement. In RenreVo a select
+      ' without FROM keeps the ';' that its rule reads with it.
       builder.AppendLine($"IF {conditionCode}".EnUnaLinea)
-      builder.AppendLine(stm.TrimCrLf.TrimEnd(";"c).Tabulado)
+      builder.AppendLine(If(TypeOf Me.Statement Is UnionStatement AndAlso Not config.IsSql, stm.TrimCrLf, stm.TrimCrLf.TrimEnd(";"c)).Tabulado)
       builder.AppendLine("ELSE")
       builder.AppendLine(elseStm.Tabulado)
       Return builder.ToString

@@ -246,6 +246,14 @@ Public Module ExtensionesDeDirectoryInfo
 	End Function
 
 	''' <summary>
+	''' Relative path inside the base, or Nothing when the file is not contained.
+	''' </summary>
+	<Extension> Public Function RelativePathOrNothing(base As DirectoryInfo, fileinfo As FileInfo) As String
+		If Not base.Contains(fileinfo) Then Return Nothing
+		Return base.RelativePath(fileinfo)
+	End Function
+
+	''' <summary>
 	''' Creates a file with a type DirectoryContent in the given directory
 	''' </summary>
 	<Extension> Public Sub CreateContentDirectoryFile(base As DirectoryInfo, name As String, Optional description As String = Nothing)

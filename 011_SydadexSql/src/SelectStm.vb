@@ -591,7 +591,8 @@ Partial Public Class SelectStm
             resultado.AppendLine(SelectPredicate.Code(config).EnUnaLinea)
             resultado.Append(SubSelectStm.Code(config))
         ElseIf FromClause Is Nothing Then
-            resultado.Append($"SELECT {ColumnsClause.Code(config).EnUnaLinea};")
+            ' RenreVo needs the ';' that closes it; SQL has it only where the statement ends.
+            resultado.Append($"SELECT {ColumnsClause.Code(config).EnUnaLinea}{If(config.IsSql AndAlso Not TerminaSentencia(), "", ";")}")
         Else
             Dim sentencia = SentenciaSelect(config)
             ' SentenciaSelect leaves the ORDER BY out of SQL (the database path adds it in SentenciaOrderBy); a
@@ -768,6 +769,15 @@ Partial Public Class SelectStm
 #End Region '
     Private Function IsDmlSource() As Boolean
         Return TypeOf Padre?.Padre Is Source
+    End Function
+
+    ''' <summary>
+    ''' False for a subquery, a WITH or COMBINE item, the query of an IN or EXISTS, and the source of an
+    ''' INSERT (which writes its own ';').
+    ''' </summary>
+    Private Function TerminaSentencia() As Boolean
+        Return Not (TypeOf Padre Is SubqueryValue OrElse TypeOf Padre?.Padre Is SubqueryResultSet OrElse TypeOf Padre?.Padre Is WithItem OrElse
+            TypeOf Padre?.Padre Is Predicate OrElse TypeOf Padre?.Padre Is InsertValues)
     End Function
 
 

@@ -24,4 +24,6 @@ Public Enum SerializationPriorities
 	MultiPredicate = Normal
 	ReferencedObjects = Normal
 	VeryLow = Low
+	' Authorization (TalviRia's AuthorizationVM; its other copy in 010 gives Low).
+	Authorization = Low
 End Enum

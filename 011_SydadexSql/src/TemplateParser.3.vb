@@ -1075,11 +1075,13 @@ Partial Friend MustInherit Class TemplateParser
 		Rule_Optionalstring = 974
 		Rule_Optionalstring2 = 975
 		''' <summary>
-		''' Last index, 976 (statements as a property value: Items=(SELECT ...), Code=(INSERT ...;), as the
+		''' Index 976 (statements as a property value: Items=(SELECT ...), Code=(INSERT ...;), as the
 		''' SDL writer puts them). A rule added to the grammar needs its index added here, and a rule
 		''' inserted anywhere before the end moves every index after it by one.
 		''' </summary>
 		Rule_Objectliteral_Lparen_Rparen = 976
+		''' <summary>977: FILE '..' / URI '..' as a value (read by the Objectliteral builder).</summary>
+		Rule_Objectliteral_Filelocation = 977
 		''' <summary>978: all the columns and more after them (SELECT *, x).</summary>
 		Rule_Columns_Times_Comma = 978
 		''' <summary>979: COLLATE DEFAULT (read by the Identifier rule's builder).</summary>

@@ -19,10 +19,10 @@ Friend Class AuthorizationVM : Implements IAuthorization
     ''' </summary>
     Private ReadOnly Property RootGroup() As IUserGroup
         Get
-            ' A missing binding configuration is treated like Ldap mode, so users are checked
+            ' A missing binding configuration is treated like Active Directory mode, so users are checked
             ' against the directory service.
             If BindingConfiguration Is Nothing OrElse
-                BindingConfiguration.AuthenticationMode = CronoAuthenticationMode.Ldap Then
+                BindingConfiguration.AuthenticationMode = CronoAuthenticationMode.ActiveDirectory Then
                 Return ActiveDirectory.CurrentUserRootGroup
             Else
                 Return BindingConfiguration.Properties.Users
@@ -47,8 +47,7 @@ Friend Class AuthorizationVM : Implements IAuthorization
     ''' <summary>
     ''' Tiene la autorización actual.
     ''' </summary>
-    Public Property Authorization() As IAuthorization _
-    Implements IAuthorization.Authorization
+    Public Property Authorization() As IAuthorization
         Get
             Return _Authorization
         End Get
@@ -65,8 +64,7 @@ Friend Class AuthorizationVM : Implements IAuthorization
     ''' Tiene un texto que describe la ruta relativa del archivo del que se obtiene la 
     ''' autorización.
     ''' </summary>
-    Public Property RutaRelativa() As String _
-    Implements IAuthorization.RutaRelativa
+    Public Property RutaRelativa() As String
         Get
             Return _RutaRelativa
         End Get
@@ -95,7 +93,7 @@ Friend Class AuthorizationVM : Implements IAuthorization
     ''' Tiene el nombre del usuario al que hace referencia la autorización.
     ''' </summary>
     Public Property UserName() As String _
-    Implements IHasUserName.UserName
+    Implements IAuthorization.UserName
         Get
             ' Like Access, a change here changes the wrapped authorization itself.
             Return Authorization.UserName
@@ -120,7 +118,7 @@ Friend Class AuthorizationVM : Implements IAuthorization
     ''' Tiene el nombre descriptivo del usuario al cual hace referencia la autorización.
     ''' </summary>
     Public ReadOnly Property DisplayName() As String _
-    Implements IUser.DisplayName
+    Implements IAuthorization.DisplayName
         Get
             Return UserName
         End Get

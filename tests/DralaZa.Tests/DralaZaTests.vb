@@ -332,6 +332,10 @@ Public Class DralaZaTests
         Dim exe = wix.Descendants(ns + "File").Single(Function(f) f.Attribute("Source").Value.EndsWith("Tiny.exe"))
         Dim verb = wix.Descendants(ns + "Extension").Single(Function(e) e.Attribute("Id").Value = "tiny").Element(ns + "Verb")
         Assert.Equal(exe.Attribute("Id").Value, verb.Attribute("TargetFile").Value)
+        ' Read back as a WiX project, the source is of the release's version.
+        Dim wxs As New FileInfo(Path.Combine(dir.FullName, "Tiny.wxs"))
+        wix.Save(wxs.FullName)
+        Assert.True(New WixProject(wxs).Es(New System.Version(1, 2, 3, 7)))
     End Sub
 
     ''' <summary>
@@ -466,6 +470,60 @@ Public Class DralaZaTests
         Assert.IsAssignableFrom(Of ValmeZo.ExcelDisplay)(Activator.CreateInstance("EXCEL DISPLAY".DeserializationType))
         Assert.Same(GetType(ValmeZo.DeployEnvironment), "DEPLOY ENVIRONMENT".DeserializationType)
         Assert.Same(GetType(ValmeZo.ApiService), "API SERVICE".DeserializationType)
+    End Sub
+
+    ''' <summary>
+    ''' The chat's EXCEL DISPLAY shows its table as a download link that carries the workbook itself (a base64 data URL
+    ''' named after the display, cut at its first dot) and lists the columns it holds.
+    ''' </summary>
+    <Fact>
+    Public Sub ExcelDisplay_LinksTheWorkbookAsADataUrl()
+        Dim dt As New DataTable("sales")
+        dt.Columns.Add("Region", GetType(String))
+        dt.Columns.Add("Amount", GetType(Integer))
+        dt.Rows.Add("N", 3)
+        dt.Rows.Add("S", 5)
+        Dim display As New DralaZa.ExcelDisplay With {.Name = "q1.report", .DataTable = dt}
+
+        Dim content = display.GetContent()
+
+        Dim link = content.Descendants("a").Single()
+        Assert.Equal("q1.xlsx", link.Attribute("download").Value)
+        Dim href = link.Attribute("href").Value
+        Const prefix = "data:application/vnd.openxmlformats-officedocument.spreadsheetml.sheet;base64,"
+        Assert.StartsWith(prefix, href)
+        Using ms As New MemoryStream(Convert.FromBase64String(href.Substring(prefix.Length))),
+              wb As New ClosedXML.Excel.XLWorkbook(ms)
+            Dim cells = wb.Worksheets.First().RangeUsed().Rows().Select(Function(r) String.Join("|", r.Cells().Select(Function(c) c.GetString()))).ToList
+            Assert.Equal({"Region|Amount", "N|3", "S|5"}, cells)
+        End Using
+        Assert.Contains("- Amount", content.Descendants("pre").Single().Value)
+    End Sub
+
+    ''' <summary>
+    ''' BULK XML SET plans one BULK XML per file of its folder, oldest first and numbered with one digit more than the count
+    ''' has, and then the merge view over them.
+    ''' </summary>
+    <Fact>
+    Public Sub BulkXmlSet_PlansABulkXmlPerFileAndTheMergeView()
+        Dim dir = TempDirectory()
+        Dim older = New FileInfo(Path.Combine(dir.FullName, "b.xml"))
+        File.WriteAllText(older.FullName, "<r/>")
+        older.LastWriteTime = Date.Now.AddHours(-1)
+        File.WriteAllText(Path.Combine(dir.CreateSubdirectory("sub").FullName, "a.xml"), "<r/>")
+        File.WriteAllText(Path.Combine(dir.FullName, "notes.txt"), "x")
+
+#Disable Warning BC40000 ' BULK XML is obsolete
+        Dim action As New BulkXmlSetAction With {.Directory = dir, .TargetSchema = "xml"}
+        Dim steps = action.SubActions.ToList
+
+        Dim bulks = steps.OfType(Of BulkXmlAction).ToList
+#Enable Warning BC40000
+        Assert.Equal({"b.xml", "a.xml"}, bulks.Select(Function(b) b.File.Name))
+        Assert.Equal({"01", "02"}, bulks.Select(Function(b) b.TablePrefix))
+        Assert.All(bulks, Sub(b) Assert.Equal("xml", b.TargetSchema))
+        Assert.Equal("CreateMergeViewAction", steps.Last.GetType.Name)
+        Assert.Equal(3, steps.Count)
     End Sub
 
 End Class

@@ -41,10 +41,10 @@ Public Class DropTests
     End Function
 
     Private Shared Function Exists(qualifiedName As String) As Boolean
-        Return Not IsDBNull(PgScalar($"SELECT to_regclass('{qualifiedName}')::text"))
+        Return TypeOf PgScalar($"SELECT to_regclass('{qualifiedName}')::text") Is String
     End Function
 
-    <Fact(Skip:="failing at checkpoint: in progress")>
+    <Fact>
     Public Sub DropTables_OnPostgres_DropsTheForeignKeysThatReferThemFirst()
         Dim schema As String = Nothing, pg As DataSourcePostgreSql = Nothing
         Dim engine = Setup("CREATE TABLE {s}.parent (id INT PRIMARY KEY); CREATE TABLE {s}.child (id INT, parent_id INT REFERENCES {s}.parent (id))", schema, pg)
@@ -80,7 +80,7 @@ Public Class DropTests
     ''' Routines, columns and indexes are dropped with T-SQL (brackets, sys views, DROP INDEX .. ON): read from the
     ''' PostgreSQL catalogue, they are checked by the statements the actions hold.
     ''' </summary>
-    <Fact(Skip:="failing at checkpoint: in progress")>
+    <Fact>
     Public Sub DropRoutinesColumnsAndIndexes_HoldOneTSqlDropForEachChosenObject()
         Dim schema As String = Nothing, pg As DataSourcePostgreSql = Nothing
         Setup("CREATE FUNCTION {s}.one() RETURNS INT LANGUAGE SQL AS $$ SELECT 1 $$;" &

@@ -223,6 +223,8 @@ select Name, Price from {table} where Price > 1 and Name in ('Pen', 'Book')"
     Public Sub SelectWithoutFrom_MayEndTheInputWithoutItsSemicolon()
         Assert.Equal("SELECT 'a' AS x,'b' AS y;", "SELECT 'a' AS x, 'b' AS y".TranspileSingle)
         Assert.Equal({"UnionStatement", "UnionStatement"}, ("SELECT 5 AS five;" & vbLf & "SELECT 6 AS six").ParseScript.Items.Select(Function(i) i.GetType.Name))
+        ' Nor its closing parenthesis.
+        Assert.Contains("FROM" & vbLf & vbTab & "(SELECT 2 AS b;", Lf("select b from (select 2 b) q".ParseScript.RenreVo))
         ' A statement cut short is still an error, at its last token.
         Assert.Equal("Line 1: Incorrect syntax near 'FROM'", Assert.Throws(Of SyntaxErrorException)(Sub() Call "SELECT 1 AS a FROM".ParseScript).Message)
     End Sub
@@ -238,6 +240,69 @@ select Name, Price from {table} where Price > 1 and Name in ('Pen', 'Book')"
         Dim sql = Lf(script.Transpile(SqlDialect.SQLServer).First)
         Assert.StartsWith("SELECT" & vbLf & vbTab & "*," & vbLf & vbTab & "1 AS k" & vbLf & "FROM a" & vbLf & "LEFT JOIN c ON (a.id=c.id)", sql)
         Assert.Contains("WHERE EXISTS (SELECT 1 FROM (SELECT * FROM b WHERE f=1) x WHERE a.id=x.id)", sql)
+    End Sub
+
+    <Fact>
+    Public Sub Combine_OfNamedQueries_IsReadBackAndUnited()
+        ' As DatabaseUsersCronoView writes it: the named queries follow the options, with no WITH of their own.
+        Dim script = "combine with union all" & vbLf & "[a]]1] as (select n, s from t1)," & vbLf & "[b] as (select n, s from t2)"
+        Dim renreVo = Lf(script.ParseScript.RenreVo)
+        Assert.StartsWith("COMBINE WITH UNION ALL" & vbLf & "[a]]1] AS (", renreVo)
+        Assert.Equal(renreVo, Lf(renreVo.ParseScript.RenreVo))
+        Dim sql = Lf(script.TranspileSingle)
+        Assert.Contains(") [a]]1]" & vbLf, sql)
+        Assert.Contains("UNION ALL SELECT n,s" & vbLf, sql)
+    End Sub
+
+    ''' <summary>Runs the statements on BACKEND_PG and gives the first column of every row.</summary>
+    Private Shared Function PgRows(statements As IEnumerable(Of String)) As List(Of String)
+        Dim rows As New List(Of String)
+        Using connection As New NpgsqlConnection(Environment.GetEnvironmentVariable("BACKEND_PG"))
+            connection.Open()
+            For Each statement In statements
+                Using command As New NpgsqlCommand(statement, connection), reader = command.ExecuteReader()
+                    While reader.Read()
+                        rows.Add(reader.GetValue(0).ToString)
+                    End While
+                End Using
+            Next
+        End Using
+        Return rows
+    End Function
+
+    <Fact>
+    Public Sub SelectWithoutFrom_EndsItsStatementWithSemicolon_ButNotInParentheses()
+        Dim script = "select b from (select 2 b) q where b in (select 2 c) and exists (select 1 d)" & vbLf & "select (select 3 a) c;" & vbLf & "select 4 d"
+        Dim sql = script.Transpile(SqlDialect.Postgres).ToList
+        Assert.DoesNotContain(";", sql(0))
+        Assert.Equal("SELECT (SELECT 3 AS a) AS c;", sql(1))
+        Assert.Equal({"2", "3", "4"}, PgRows(sql))
+        ' A COMBINE WITH UNION ALL branch too.
+        Dim combine = "combine with union all [a] as (select n from t1), [b] as (select 5 n)".TranspileSingle
+        Assert.Contains("SELECT 5 AS n" & vbLf, Lf(combine))
+        Assert.DoesNotContain(";", combine)
+        ' In RenreVo the first branch of an IF keeps it, before ELSE.
+        Dim ifElse = "if @n > 0 select 1 a; else select 2 b;".ParseScript.RenreVo
+        Assert.Contains("SELECT 1 AS a;" & vbLf & "ELSE", Lf(ifElse))
+        Assert.Equal(ifElse, ifElse.ParseScript.RenreVo)
+    End Sub
+
+    <Fact>
+    Public Sub CombineBy_JoinsTheNamedQueriesOnTheirKey()
+        Dim sql = Lf("combine by n [a] as (select n, s from t1), [b] as (select n, t from t2) calculate s + t as u where u > 1".TranspileSingle)
+        Assert.Contains("coalesce([a].n,[b].n) AS n," & vbLf & vbTab & "[a].s AS s," & vbLf & vbTab & "[b].t AS t," & vbLf & vbTab & "[a].s+[b].t AS u", sql)
+        Assert.Contains("FROM t2) AS [b] ON ([a].n=[b].n)" & vbLf & "WHERE ([a].s+[b].t)>1", sql)
+    End Sub
+
+    <Fact>
+    Public Sub CollateAfterAColumnAlias_IsWrittenBack()
+        Dim script = "select 'b' Name collate ucs_basic, 'a' as x varchar(5) collate ucs_basic"
+        Dim renreVo = script.ParseScript.RenreVo
+        Assert.Equal("SELECT 'b' AS Name COLLATE ucs_basic,'a' AS x varchar(5) COLLATE ucs_basic;", renreVo.Trim)
+        Assert.Equal(renreVo, renreVo.ParseScript.RenreVo)
+        Dim sql = script.Transpile(SqlDialect.Postgres).ToList
+        Assert.Contains("'b' COLLATE ucs_basic AS Name,cast('a' AS varchar(5)) COLLATE ucs_basic AS x", sql.Single)
+        Assert.Equal({"b"}, PgRows(sql))
     End Sub
 
 End Class

@@ -192,14 +192,22 @@ Public Class ServicesTests
 #End Region
 
 #Region "AWS (the local moto server .ci/run starts)"
-    <Fact>
-    Public Sub AmazonFileStore_WritesAndReadsAFileInItsBucket()
-        ' The SDK goes to AWS_ENDPOINT_URL: the local moto server (its .ci/run port when the setting is missing).
+    ''' <summary>
+    ''' The SDK goes to AWS_ENDPOINT_URL: the local moto server (its .ci/run port when the setting is missing).
+    ''' </summary>
+    Private Shared Function UseMoto() As String
         If Environment.GetEnvironmentVariable("AWS_ENDPOINT_URL") Is Nothing Then Environment.SetEnvironmentVariable("AWS_ENDPOINT_URL", "http://127.0.0.1:54330")
         For Each setting In {("AWS_ACCESS_KEY_ID", "test"), ("AWS_SECRET_ACCESS_KEY", "test"), ("AWS_REGION", "us-east-1")}
             If Environment.GetEnvironmentVariable(setting.Item1) Is Nothing Then Environment.SetEnvironmentVariable(setting.Item1, setting.Item2)
         Next
-        Assert.StartsWith("http://127.0.0.1:", Environment.GetEnvironmentVariable("AWS_ENDPOINT_URL"))
+        Dim endpoint = Environment.GetEnvironmentVariable("AWS_ENDPOINT_URL")
+        Assert.StartsWith("http://127.0.0.1:", endpoint)
+        Return endpoint
+    End Function
+
+    <Fact>
+    Public Sub AmazonFileStore_WritesAndReadsAFileInItsBucket()
+        UseMoto()
         Dim bucket = $"vzapi-{Guid.NewGuid.ToString("N").Substring(0, 8)}"
         Using s3 As New Amazon.S3.AmazonS3Client(New Amazon.S3.AmazonS3Config With {.ServiceURL = Environment.GetEnvironmentVariable("AWS_ENDPOINT_URL"), .ForcePathStyle = True})
             s3.PutBucketAsync(bucket).GetAwaiter.GetResult()

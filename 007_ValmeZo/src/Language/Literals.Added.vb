@@ -616,5 +616,323 @@ Partial Public Class Literals
         End Get
     End Property
 
+    Public Shared ReadOnly Property AccessKey() As String
+        Get
+            Return ResourceManager.GetString("AccessKey", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property ActiveSite() As String
+        Get
+            Return ResourceManager.GetString("ActiveSite", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property Advanced() As String
+        Get
+            Return ResourceManager.GetString("Advanced", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property AskEnsureWantUpdateSydadexServerToVersionParameter() As String
+        Get
+            Return ResourceManager.GetString("AskEnsureWantUpdateSydadexServerToVersionParameter", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property AutenticationMode() As String
+        Get
+            Return ResourceManager.GetString("AutenticationMode", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property AutomaticDiskOrServerLocation() As String
+        Get
+            Return ResourceManager.GetString("AutomaticDiskOrServerLocation", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property BbddTarget() As String
+        Get
+            Return ResourceManager.GetString("BbddTarget", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property CatalogsLocation() As String
+        Get
+            Return ResourceManager.GetString("CatalogsLocation", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property Change() As String
+        Get
+            Return ResourceManager.GetString("Change", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property ClientSecret() As String
+        Get
+            Return ResourceManager.GetString("ClientSecret", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property DoCheck() As String
+        Get
+            Return ResourceManager.GetString("DoCheck", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property DocumentInformation() As String
+        Get
+            Return ResourceManager.GetString("DocumentInformation", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property EditEndpoint() As String
+        Get
+            Return ResourceManager.GetString("EditEndpoint", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property EditProperties() As String
+        Get
+            Return ResourceManager.GetString("EditProperties", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property Expression() As String
+        Get
+            Return ResourceManager.GetString("Expression", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property GlobalSqlHistory() As String
+        Get
+            Return ResourceManager.GetString("GlobalSqlHistory", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property Home() As String
+        Get
+            Return ResourceManager.GetString("Home", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property Host() As String
+        Get
+            Return ResourceManager.GetString("Host", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property Indexes() As String
+        Get
+            Return ResourceManager.GetString("Indexes", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property InstallationVerification() As String
+        Get
+            Return ResourceManager.GetString("InstallationVerification", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property JsonApiService() As String
+        Get
+            Return ResourceManager.GetString("JsonApiService", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property LocationOfCatalogs() As String
+        Get
+            Return ResourceManager.GetString("LocationOfCatalogs", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property NamedDirectories() As String
+        Get
+            Return ResourceManager.GetString("NamedDirectories", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property NamedDirectory() As String
+        Get
+            Return ResourceManager.GetString("NamedDirectory", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property NewDedication() As String
+        Get
+            Return ResourceManager.GetString("NewDedication", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property NewVariable() As String
+        Get
+            Return ResourceManager.GetString("NewVariable", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property Password() As String
+        Get
+            Return ResourceManager.GetString("Password", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property ProfileName() As String
+        Get
+            Return ResourceManager.GetString("ProfileName", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property Region() As String
+        Get
+            Return ResourceManager.GetString("Region", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property RenreVo() As String
+        Get
+            Return ResourceManager.GetString("RenreVo", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property ReportsFromCubesAreNotYetAvailable() As String
+        Get
+            Return ResourceManager.GetString("ReportsFromCubesAreNotYetAvailable", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property RibbonGroupRequestOptions() As String
+        Get
+            Return ResourceManager.GetString("RibbonGroupRequestOptions", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property SecretKey() As String
+        Get
+            Return ResourceManager.GetString("SecretKey", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property SelectDiskLocation() As String
+        Get
+            Return ResourceManager.GetString("SelectDiskLocation", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property SelectDocumentsServerLocation() As String
+        Get
+            Return ResourceManager.GetString("SelectDocumentsServerLocation", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property ShowValues() As String
+        Get
+            Return ResourceManager.GetString("ShowValues", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property SiteProperties() As String
+        Get
+            Return ResourceManager.GetString("SiteProperties", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property SqlHistory() As String
+        Get
+            Return ResourceManager.GetString("SqlHistory", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property Start() As String
+        Get
+            Return ResourceManager.GetString("Start", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property StartDate() As String
+        Get
+            Return ResourceManager.GetString("StartDate", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property StartDateColon() As String
+        Get
+            Return ResourceManager.GetString("StartDateColon", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property Status() As String
+        Get
+            Return ResourceManager.GetString("Status", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property THeCarlsDirectoryLocationMustPointToTheDirectoryInWhichTheCatalogs() As String
+        Get
+            Return ResourceManager.GetString("THeCarlsDirectoryLocationMustPointToTheDirectoryInWhichTheCatalogs", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property TableValues() As String
+        Get
+            Return ResourceManager.GetString("TableValues", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property Tables() As String
+        Get
+            Return ResourceManager.GetString("Tables", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property TheDedicationMustBeWritten() As String
+        Get
+            Return ResourceManager.GetString("TheDedicationMustBeWritten", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property TheFileMustBeInsideParameterBetweenQuotes() As String
+        Get
+            Return ResourceManager.GetString("TheFileMustBeInsideParameterBetweenQuotes", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property UpdatingElipsis() As String
+        Get
+            Return ResourceManager.GetString("UpdatingElipsis", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property UserInformation() As String
+        Get
+            Return ResourceManager.GetString("UserInformation", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property UserMail() As String
+        Get
+            Return ResourceManager.GetString("UserMail", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property UserRole() As String
+        Get
+            Return ResourceManager.GetString("UserRole", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property Variables() As String
+        Get
+            Return ResourceManager.GetString("Variables", resourceCulture)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property _Public() As String
+        Get
+            Return ResourceManager.GetString("_Public", resourceCulture)
+        End Get
+    End Property
+
 End Class
 End Namespace

@@ -9,4 +9,6 @@ Public Interface IFileLocation
     Sub UpdateReadOnlyState()
     Function ReadAllBytes() As Byte()
     Function ReadAllText() As String
+    Sub CreateIfNotExists()
+    Sub WriteHeaderProperty(Of T)(name As String, value As T)
 End Interface

@@ -11,7 +11,8 @@ Namespace GoldParser
         Private ReadOnly Lexer As Lexer
         Private ReadOnly Stack As New List(Of Token)
         Private Lookahead As Token
-        Private EndSemicolonTaken As Boolean
+        ''' <summary>The token a ';' was taken as read before, read again once the ';' is shifted.</summary>
+        Private SemicolonTakenBefore, Resumed As Token
 
         Public Sub New(input As String, grammar As Grammar)
             Me.New(New List(Of (Text As String, File As FileInfo)) From {(input, Nothing)}, grammar)
@@ -53,12 +54,12 @@ Namespace GoldParser
                     Return ParseMessage.TokenRead
                 End If
                 Dim action = Stack.Last.LalrState.GetActionBySymbolIndex(Lookahead.Symbol.Index)
-                If action Is Nothing AndAlso Lookahead.SymbolType = SymbolType.End AndAlso Not EndSemicolonTaken Then
+                If action Is Nothing AndAlso (Lookahead.SymbolType = SymbolType.End OrElse Lookahead.Name = ")") AndAlso SemicolonTakenBefore IsNot Lookahead Then
                     ' A statement the grammar closes with ';' (a SELECT without FROM) may end the input
-                    ' without it: the ';' is taken as read there, once.
+                    ' or a parenthesis without it: the ';' is taken as read there, once.
                     Dim semi = ParserGrammar.SymbolTable.FirstOrDefault(Function(s) s.Name = ";" AndAlso s.SymbolType = SymbolType.Terminal)
                     If semi IsNot Nothing AndAlso Stack.Last.LalrState.GetActionBySymbolIndex(semi.Index) IsNot Nothing Then
-                        EndSemicolonTaken = True
+                        SemicolonTakenBefore = Lookahead : Resumed = Lookahead
                         Lookahead = New Token(semi, ";") With {.Location = Lookahead.Location, .Column = Lookahead.Column}
                         Continue Do
                     End If
@@ -68,7 +69,7 @@ Namespace GoldParser
                     Case LalrAction.Shift
                         Lookahead.LalrState = ParserGrammar.LalrStateTable(action.Value)
                         Stack.Add(Lookahead)
-                        Lookahead = Nothing
+                        Lookahead = Resumed : Resumed = Nothing
                     Case LalrAction.Reduce
                         Dim rule = ParserGrammar.RuleTable(action.Value)
                         Dim tokens = Stack.GetRange(Stack.Count - rule.Count, rule.Count)

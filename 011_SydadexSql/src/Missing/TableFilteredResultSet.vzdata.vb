@@ -1,8 +1,8 @@
 Partial Friend Class TableFilteredResultSet
 
     ''' <summary>
-    ''' The view class a crono view name stands for (crono.tables or crono$tables: the ICronoView whose NameAttribute is
-    ''' crono$tables), among the views of every loaded assembly (ValmeZo's before Sydadex.Sql's shorter copies);
+    ''' The view class a crono view name stands for (crono.tables, crono$tables or sydadex.tables: the ICronoView whose
+    ''' NameAttribute is crono$tables, else Sydadex$tables), among the views of every loaded assembly (ValmeZo's before Sydadex.Sql's shorter copies);
     ''' Nothing for any other table. Names of the fixed list (CronoViewNames) keep their own scripts (GetSql).
     ''' </summary>
     Friend Function CronoViewType() As Type
@@ -12,9 +12,17 @@ Partial Friend Class TableFilteredResultSet
         Dim key = If(id.Schema.IsNullOrEmpty, id.Name?.SinCorchetes, $"{id.Schema.SinCorchetes}${id.Name?.SinCorchetes}")
         If key Is Nothing OrElse Not key.Contains("$") Then Return Nothing
         If id.Schema.IsNullOrEmpty AndAlso CronoViewNames.Contains(id.Name) Then Return Nothing
-        Return GetType(ICronoView).ConcreteTypes.
-            Where(Function(t) String.Equals(t.GetName, key.SinCorchetes, StringComparison.OrdinalIgnoreCase)).
-            OrderBy(Function(t) If(t.Assembly Is GetType(ICronoView).Assembly, 1, 0)).FirstOrDefault
+        ' The views are named crono$x or Sydadex$x (the files write either schema for the same view: sydadex.indexes).
+        Dim parts = key.SinCorchetes.Split("$"c)
+        Dim keys = {key.SinCorchetes}
+        If {"crono", "sydadex"}.Contains(parts.First.ToLowerInvariant) Then keys = {key.SinCorchetes, "crono$" & parts.Last, "sydadex$" & parts.Last}
+        For Each k In keys
+            Dim found = GetType(ICronoView).ConcreteTypes.
+                Where(Function(t) String.Equals(t.GetName, k, StringComparison.OrdinalIgnoreCase)).
+                OrderBy(Function(t) If(t.Assembly Is GetType(ICronoView).Assembly, 1, 0)).FirstOrDefault
+            If found IsNot Nothing Then Return found
+        Next
+        Return Nothing
     End Function
 
     ''' <summary>

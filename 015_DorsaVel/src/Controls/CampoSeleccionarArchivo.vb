@@ -85,7 +85,7 @@ Public Class CampoSeleccionarArchivo
         If f IsNot Nothing Then
             ' The check applies only when a Directory is set; without one, any file is accepted.
             If AllowDiferentDirectory = False AndAlso Directory IsNot Nothing Then
-                Dim d = Directory.RutaRelativaONada(f)
+                Dim d = Directory.RelativePathOrNothing(f)
                 ' An empty or rooted relative path is taken to mean the file lies outside
                 ' Directory.
                 If d.IsNullOrEmpty OrElse IO.Path.IsPathRooted(d) Then
@@ -120,7 +120,7 @@ Public Class CampoSeleccionarArchivo
         ' Relative text requires all three conditions; otherwise the base text, the FullName, is
         ' shown.
         If UseRelativePathIfPossible AndAlso Directory IsNot Nothing AndAlso TypeOf Value Is IO.FileInfo Then
-            Return Directory.RutaRelativa(CType(Value, IO.FileInfo))
+            Return Directory.RelativePath(CType(Value, IO.FileInfo))
         Else
             Return MyBase.TextoDelValue
         End If

@@ -75,7 +75,7 @@ Public Class CampoSeleccionarCarpeta
         ' Relative text is shown only for folders inside RelativePathFromDirectory; any other
         ' folder shows its full path.
         If RelativePathFromDirectory IsNot Nothing AndAlso dir IsNot Nothing AndAlso RelativePathFromDirectory.Contains(dir) Then
-            Return RelativePathFromDirectory.RutaRelativa(dir)
+            Return RelativePathFromDirectory.RelativePath(dir)
         Else
             Return MyBase.TextoDelValue
         End If

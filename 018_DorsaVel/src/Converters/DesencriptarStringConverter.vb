@@ -16,7 +16,7 @@ Public Class DesencriptarStringConverter
     ''' </summary>
     Public Function Convert(value As Object, targetType As Type, parameter As Object, culture As CultureInfo) As Object Implements IValueConverter.Convert
         Try
-            Return Encryption.Decrypt(CStr(value))
+            Return CStr(value).Decrypt()
         Catch ex As Exception
             Return value
         End Try
@@ -27,7 +27,7 @@ Public Class DesencriptarStringConverter
     ''' </summary>
     Public Function ConvertBack(value As Object, targetType As Type, parameter As Object, culture As CultureInfo) As Object Implements IValueConverter.ConvertBack
         Try
-            Return Encryption.Encrypt(CStr(value))
+            Return CStr(value).Encrypt()
         Catch ex As Exception
             Return value
         End Try

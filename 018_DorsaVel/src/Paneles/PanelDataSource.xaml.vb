@@ -29,7 +29,7 @@ Namespace Paneles
 
         Public ReadOnly Property ShowNameField As Boolean
             Get
-                Return EsNamedDataSource AndAlso TipoConexionSeleccionado IsNot GetType(DatasourceNamed)
+                Return EsNamedDataSource AndAlso TipoConexionSeleccionado IsNot GetType(ValmeZo.DatasourceNamed)
             End Get
         End Property
 
@@ -54,7 +54,7 @@ Namespace Paneles
             Dim defSource = options.DefaultValue
             ' With no default, the first allowed type is created; DatasourceSqlServer is appended
             ' so an empty type list still yields a source.
-            If defSource Is Nothing Then defSource = DirectCast(AvailableDatasourceTypes.EmptyIfNull.ConcatOne(GetType(DatasourceSqlServer)).FirstOrDefault()?.Create(Nothing), IDataSource)
+            If defSource Is Nothing Then defSource = DirectCast(AvailableDatasourceTypes.EmptyIfNull.ConcatOne(GetType(ValmeZo.DatasourceSqlServer)).FirstOrDefault()?.Create(Nothing), IDataSource)
             DataSourceName = defSource.Name
             TipoConexionSeleccionado = defSource.GetType()
             ' DataContext is set before InitializeComponent so the container binding on
@@ -105,7 +105,7 @@ Namespace Paneles
             If EsNamedDataSource Then
                 ' A DatasourceNamed needs no name of its own, which is also why ShowNameField
                 ' hides the field for it.
-                If String.IsNullOrEmpty(DataSourceName) AndAlso Not TypeOf (DataSource) Is DatasourceNamed Then
+                If String.IsNullOrEmpty(DataSourceName) AndAlso Not TypeOf (DataSource) Is ValmeZo.DatasourceNamed Then
                     UserInteraction.Box(Literals.YouMustSpecifyConnectionName)
                     Return False
                 End If
@@ -118,7 +118,7 @@ Namespace Paneles
 
         Public Shared Sub CrearNuevoNamedDataSource(nombre As String)
             ' DatasourceNamed is left out of the choices for this dialog.
-            Dim r = ShowDialog(New PanelDataSourceOptions() With {.DefaultValue = New DatasourceSqlServer() With {.Name = nombre}, .IsNamedDataSource = True, .IsSpecificNamedDataSource = True, .AvailableDataSourceTypes = AllDataSourceTypes().ExceptOne(GetType(DatasourceNamed))})
+            Dim r = ShowDialog(New PanelDataSourceOptions() With {.DefaultValue = New ValmeZo.DatasourceSqlServer() With {.Name = nombre}, .IsNamedDataSource = True, .IsSpecificNamedDataSource = True, .AvailableDataSourceTypes = AllDataSourceTypes().ExceptOne(GetType(ValmeZo.DatasourceNamed))})
             If r.IsAccepted Then Config.Common.AddConnection(r.Value)
         End Sub
 

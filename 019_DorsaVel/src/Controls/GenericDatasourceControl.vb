@@ -93,7 +93,7 @@ Namespace Controls
                     Sub() ShowTablesOdbcInformation())
             _ShowColumnsOdbcInformationCommand = New Comando(
                     Sub() ShowColumnsOdbcInformation())
-            DataSource = New DatasourceGeneric With {.Dialect = Sydadex.Sql.SqlDialect.None}
+            DataSource = New ValmeZo.DatasourceGeneric With {.Dialect = Sydadex.Sql.SqlDialect.None}
             InitializeComponent()
         End Sub
 
@@ -141,7 +141,7 @@ Namespace Controls
         ''' untouched. Callers may change the copy freely.
         ''' </summary>
         Friend Overrides Function CopiaDataSource() As Sql.IDataSource
-            Return New DatasourceGeneric With {.ConnectionString = ConnectionString,
+            Return New ValmeZo.DatasourceGeneric With {.ConnectionString = ConnectionString,
                                                .Dialect = Dialect,
                                                .UseInformationSchemaMetadata = UseInformationSchemaMetadata}
         End Function
