@@ -224,6 +224,14 @@ Public Enum RenreVoValidationType
     CreateFunction
     VirtualStatements
     JsonStatements
+    Manual
+    Sentence
+    SqlExpression
+    ScriptOrSelect
+    Statements
+    GetStatements
+    Collection
+    ColumnsAndParameters
 End Enum
 Public Enum DisplayType As Integer
     Table

@@ -193,7 +193,7 @@ Namespace Sydadex.Etl
             ' If reading the indexes fails, the error is shown and indexes stays Nothing. The
             ' overload called below then exits without opening a panel.
             If Not CheckAndNotifyCanExecute Then Return
-            Dim indexes As IEnumerable(Of TableIndex) = Nothing
+            Dim indexes As IEnumerable(Of IndexInfo) = Nothing
             Try
                 Dim table = instruccion.NameToIdentifier
                 indexes = CurrentDataSource().GetTableInfo(table, Nothing).GetIndexes()
@@ -205,14 +205,14 @@ Namespace Sydadex.Etl
             instruccion.Project.ExecutionHandler().DropTableIndexes(instruccion.MainIdentifier, indexes)
         End Sub
 
-        Public Sub DropTableIndexes(table As IIdentifier, availableIndexes As IEnumerable(Of TableIndex), Optional selectAll As Boolean = False)
+        Public Sub DropTableIndexes(table As IIdentifier, availableIndexes As IEnumerable(Of IndexInfo), Optional selectAll As Boolean = False)
             If availableIndexes Is Nothing OrElse Not CheckAndNotifyCanExecute() Then Exit Sub
-            Dim panelOptions = New PanelSeleccionObjetoOptions(Of TableIndex)(availableIndexes) With {
+            Dim panelOptions = New PanelSeleccionObjetoOptions(Of IndexInfo)(availableIndexes) With {
                 .Title = SelectTheIndexesToDelete,
                 .StartSize = New Size(450, 350),
-                .DisplayTextPath = NameOf(TableIndex.Name),
+                .DisplayTextPath = NameOf(IndexInfo.Name),
                 .ImagePath = "/Resources/img/16x16/key_db_blue.png",
-                .ImageSelectors = {New KeyValuePair(Of String, String)(NameOf(TableIndex.IsPrimary), "/Resources/img/16x16/icon_databasecolumnpk.png")},
+                .ImageSelectors = {New KeyValuePair(Of String, String)(NameOf(IndexInfo.IsPrimary), "/Resources/img/16x16/icon_databasecolumnpk.png")},
                 .ShowAllItem = True
             }
             ' selectAll preselects every index, so the user deselects the ones to keep.
@@ -243,7 +243,7 @@ Namespace Sydadex.Etl
             If Not CheckAndNotifyCanExecute Then Return
             ' On a failed read, constraints stays Nothing and the overload called below exits
             ' without a panel.
-            Dim constraints As IEnumerable(Of TableConstraint) = Nothing
+            Dim constraints As IEnumerable(Of ConstraintInfo) = Nothing
             Try
                 Dim table = instruccion.NameToIdentifier
                 constraints = CurrentDataSource().GetTableInfo(table, Nothing).GetConstraints()
@@ -256,20 +256,20 @@ Namespace Sydadex.Etl
         ''' <summary>
         ''' Elimina el conjunto de claves seleccionadas para una tabla indicada en la base de datos del servidor
         ''' </summary>
-        Public Sub DropTableConstraints(table As IIdentifier, availableConstraints As IEnumerable(Of TableConstraint), Optional selectAll As Boolean = False)
+        Public Sub DropTableConstraints(table As IIdentifier, availableConstraints As IEnumerable(Of ConstraintInfo), Optional selectAll As Boolean = False)
             If availableConstraints Is Nothing OrElse Not CheckAndNotifyCanExecute() Then Exit Sub
 
             ' Primary keys are filtered out, so they can never be chosen here. ToList fixes the
             ' filtered list so that selectAll preselects exactly the items shown.
             availableConstraints = availableConstraints.Where(Function(c) Not c.IsPrimaryKey).ToList
 
-            Dim panelOptions = New PanelSeleccionObjetoOptions(Of TableConstraint)(availableConstraints) With {
+            Dim panelOptions = New PanelSeleccionObjetoOptions(Of ConstraintInfo)(availableConstraints) With {
                 .Title = SelectTheKeysToDelete,
                 .StartSize = New Size(450, 350),
-                .DisplayTextPath = NameOf(TableConstraint.Name),
+                .DisplayTextPath = NameOf(ConstraintInfo.Name),
                 .ImagePath = "/Resources/img/16x16/key_db_blue.png",
-                .ImageSelectors = {New KeyValuePair(Of String, String)(NameOf(TableConstraint.IsPrimaryKey), "/Resources/img/16x16/icon_databasecolumnpk.png"),
-                                   New KeyValuePair(Of String, String)(NameOf(TableConstraint.IsForeignKey), "/Resources/img/16x16/key_db.png")},
+                .ImageSelectors = {New KeyValuePair(Of String, String)(NameOf(ConstraintInfo.IsPrimaryKey), "/Resources/img/16x16/icon_databasecolumnpk.png"),
+                                   New KeyValuePair(Of String, String)(NameOf(ConstraintInfo.IsForeignKey), "/Resources/img/16x16/key_db.png")},
                 .ShowAllItem = True
             }
             If selectAll Then

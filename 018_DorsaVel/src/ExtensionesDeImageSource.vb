@@ -16,7 +16,7 @@ Public Module ExtensionesDeImageSource
         Select Case ext
             Case FileExtensions.Bmp
                 Return New BmpBitmapEncoder
-            Case FileExtensions.Jpg
+            Case FileExtensions.jpeg
                 Return New JpegBitmapEncoder
             Case FileExtensions.Png
                 Return New PngBitmapEncoder

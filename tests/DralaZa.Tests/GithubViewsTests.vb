@@ -154,4 +154,17 @@ Public Class GithubViewsTests
         Assert.Equal({sha}, store.Projects.Single.DedicationCommits.Where(Function(c) c.Message = "Review of the load").Select(Function(c) c.Sha))
     End Sub
 
+    <Fact>
+    Public Sub GitHubFileStore_ReadsAndWritesTheFilesOfItsBranchFolder()
+        Dim name = ServedRepository()
+        Assert.NotNull(GetType(GitHubDirectoryLocation).Assembly) ' DralaZa loaded, as the program loads it: its github:// locations are found by their mark
+        Dim store As New GitHubFileStore With {.Name = "scripts", .Location = $"github://acme.{name}.main/src"}
+
+        Dim dir = store.DirectoryLocation(New EngineContext)
+        dir.CombineFile("c.sql").WriteText("select 3")
+
+        Assert.Equal("select 1", store.DirectoryLocation(New EngineContext).CombineFile("a.sql").ReadAllText)
+        Assert.Equal("select 3", store.DirectoryLocation(New EngineContext).CombineFile("c.sql").ReadAllText)
+    End Sub
+
 End Class

@@ -204,7 +204,12 @@ Public Class AmazonS3DirectoryLocation
         If Key <> "" AndAlso Not Key.EndsWith("/") Then Key &= "/"
     End Sub
 
-    Public Sub New(uri As Uri, Optional isGenericS3Service As Boolean = False)
+    ''' <summary>Also the constructor Type.Create(uri) finds (SessionBucket's location): one Uri argument.</summary>
+    Public Sub New(uri As Uri)
+        Me.New(uri, False)
+    End Sub
+
+    Public Sub New(uri As Uri, isGenericS3Service As Boolean)
         Me.New(New AmazonS3BucketPath(uri, isGenericS3Service))
     End Sub
 

@@ -176,7 +176,7 @@ Friend Class NodeConstraintsFolder
     MyBase.New(table)
     Me._Project = pyto
     Me.DataSource = ds
-    Me.ConstructorNodos = Function(index) New NodeTableConstraint(CType(index, TableConstraint), table, pyto, ds)
+    Me.ConstructorNodos = Function(index) New NodeTableConstraint(CType(index, ConstraintInfo), table, pyto, ds)
     Comandos = Comandos.Concat({DeleteAllCommand})
   End Sub
 
@@ -200,7 +200,7 @@ Friend Class NodeTableConstraint
   Private ReadOnly DescriptionCommand As New Comando(Literals.Properties, Sub() Wpf.Paneles.PanelTexto.Show(Literals.Restriction, Me.Constraint.Description))
   Private ReadOnly DropCommand As New Comando(Literals.Delete, Sub() DropConstraint()) With {.Icono = Wpf.Recursos.BitmapImage("/Resources/img/16x16/delete2.png")}
 
-  Public Sub New(constraint As TableConstraint, table As TableInfo, proj As Proyecto, ds As IDataSource)
+  Public Sub New(constraint As ConstraintInfo, table As TableInfo, proj As Proyecto, ds As IDataSource)
     MyBase.New(constraint)
     Me.Table = table
     Me.Project = proj
@@ -240,7 +240,7 @@ Friend Class NodeIndexesFolder
     MyBase.New(table)
     Me._Project = pyto
     Me.DataSource = ds
-    Me.ConstructorNodos = Function(index) New NodeTableIndex(CType(index, TableIndex), table, pyto, ds)
+    Me.ConstructorNodos = Function(index) New NodeTableIndex(CType(index, IndexInfo), table, pyto, ds)
     Comandos = Comandos.Concat({DeleteAllCommand})
   End Sub
 
@@ -259,7 +259,7 @@ Friend Class NodeTableIndex
   Private ReadOnly DataSource As IDataSource
   Private ReadOnly DropCommand As New Comando(Literals.Delete, Sub() DropIndex()) With {.Icono = Wpf.Recursos.BitmapImage("/Resources/img/16x16/delete2.png")}
 
-  Public Sub New(index As TableIndex, table As TableInfo, proj As Proyecto, ds As IDataSource)
+  Public Sub New(index As IndexInfo, table As TableInfo, proj As Proyecto, ds As IDataSource)
     MyBase.New(index)
     Me.Table = table
     Me.Project = proj
@@ -278,7 +278,7 @@ Friend Class NodeTableIndex
                                                              End Sub)
 
     ' The index supplies its own drop action, given the full table name.
-    Handler.ExecuteInteractive(Me.Index.DropAction(Me.Table.FullTableName))
+    Handler.ExecuteInteractive(Me.Index.DropAction(Me.Table.Identifier))
   End Sub
 
 End Class

@@ -113,7 +113,7 @@ Public Class PanelEmergencyStart
             If UpdateInfo IsNot Nothing Then
                 ' The executable is named after the install root, with the executable extension,
                 ' inside this version directory. It stays Nothing when UpdateInfo is Nothing.
-                _ExeFile = InstallDirectory.Combine(InstallDirectory.Parent.Name, FileExtensions.Executable)
+                _ExeFile = InstallDirectory.Combine(InstallDirectory.Parent.Name, FileExtensions.exe)
             End If
         End Sub
 

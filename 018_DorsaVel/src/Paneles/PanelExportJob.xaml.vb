@@ -14,8 +14,7 @@ Namespace Paneles
         Property Description As String
         <ModelProperty>
         Property Source As ExportSource
-        <ModelProperty>
-        Property Target As ExportTarget
+        Property Target As DatabaseTarget
         Property Catalogs As ObservableCollection(Of ICatalogDefinition)
         ReadOnly Property ExistTarget As Boolean
             Get
@@ -23,7 +22,9 @@ Namespace Paneles
             End Get
         End Property
 
-        Private Sub New(job As ExportJobAction)
+        Private ReadOnly Job As ExportJobAction
+
+        Private Sub New(job As ExportJobAction, catalogs As IEnumerable(Of ICatalogDefinition))
             MyBase.New(ValmeZo.Language.Literals.Export)
             InitializeComponent()
             StartSize = New Size(600, 350)
@@ -31,10 +32,12 @@ Namespace Paneles
             ' The panel edits clones of the job's target and source, so cancelling leaves the job
             ' unchanged. A missing source becomes an empty one, so the next line never reads
             ' Nothing.
-            Target = job.Target?.CronoClone
+            Me.Job = job
+            ' The job keeps its target as the schema name (SchemaTarget); the panel edits it as a DatabaseTarget.
+            Target = If(job.SchemaTarget Is Nothing, Nothing, New DatabaseTarget With {.SchemaTarget = job.SchemaTarget})
             Source = If(job.Source Is Nothing, New ExportSource(), job.Source.CronoClone)
-            ' Catalog edits stay in this collection until GuardarCambios copies them back.
-            Catalogs = New ObservableCollection(Of ICatalogDefinition)(EmptyIfNull(Source.Catalogs))
+            ' The catalogs are the caller's (the project's), listed for the queries.
+            Catalogs = New ObservableCollection(Of ICatalogDefinition)(EmptyIfNull(catalogs))
             ' The queries tree: the root node is the source, so NewQuery finds a container with nothing selected.
             TreeViewQueries.NodoPadre = New NodeExportSource(Source)
             AcceptIconVisible = True
@@ -80,14 +83,16 @@ Namespace Paneles
         End Sub
 
         Public Overrides Function GuardarCambios() As Boolean
-            ' The catalogs must be copied into Source before the base save runs, or the catalog
-            ' edits are lost.
-            Source.Catalogs = Catalogs.ToList()
+            Job.SchemaTarget = Target?.SchemaTarget
             Return MyBase.GuardarCambios()
         End Function
 
         Public Shared Function Show(job As ExportJobAction) As Boolean
-            Return ExtensionesDePanelBase.ShowDialog(New PanelExportJob(job))
+            Return Show(job, Nothing)
+        End Function
+
+        Public Shared Function Show(job As ExportJobAction, catalogs As IEnumerable(Of ICatalogDefinition)) As Boolean
+            Return ExtensionesDePanelBase.ShowDialog(New PanelExportJob(job, catalogs))
         End Function
     End Class
 End Namespace

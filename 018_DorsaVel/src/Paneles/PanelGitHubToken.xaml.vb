@@ -32,7 +32,7 @@ Public Class PanelGitHubToken : Inherits PanelBase
         End If
         ' The panel edits a clone, so cancelling leaves the caller's instance untouched; copying
         ' the clone back is what makes accepted values visible to the caller.
-        GitHubToken.CronoSerialize.CronoDeserializeInto(OriginalToken, Nothing)
+        GitHubToken.CronoSerialize.CronoDeserializeInto(OriginalToken)
         Return True
     End Function
 

@@ -31,11 +31,11 @@ Namespace Paneles
         Public Overrides Function GuardarCambios() As Boolean
             ' Whitespace-only names are rejected as well as empty ones; the message names the
             ' missing field in lower case.
-            If Me.ApplicationName.IsNullOrWhiteSpace Then
+            If Me.ApplicationName.IsNullOrEmptyOrSpaces Then
                 UserInteraction.Box(String.Format(ValmeZo.Language.Literals.YouMustSpecifyTheParameter, ValmeZo.Language.Literals.ApplicationName.ToLower))
                 Return False
             End If
-            If Me.BranchName.IsNullOrWhiteSpace Then
+            If Me.BranchName.IsNullOrEmptyOrSpaces Then
                 UserInteraction.Box(String.Format(ValmeZo.Language.Literals.YouMustSpecifyTheParameter, ValmeZo.Language.Literals.BranchName.ToLower))
                 Return False
             End If

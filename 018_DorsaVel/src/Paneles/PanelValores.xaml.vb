@@ -49,7 +49,7 @@ Partial Public Class PanelValores
     Public Shared Function Mostrar(cat As ICommonCatalog, ByVal renreVo As String) As DataRow
         ' Only EngineContext is set here, with no Connection. The SQL is transpiled by the catalog
         ' before use.
-        Return ShowDialog(New PanelValuesOptions With {.EngineContext = cat.EngineContext, .RenreVo = cat.TranspileSelect(renreVo)})
+        Return ShowDialog(New PanelValuesOptions With {.EngineContext = cat.EngineContext, .RenreVo = renreVo.TranspileSelect(New TranspileContext With {.EngineContext = cat.EngineContext, .Connection = cat.EngineContext?.Connection})})
     End Function
 
     Public Overloads Shared Function ShowDialog(ByVal options As PanelValuesOptions) As DataRow

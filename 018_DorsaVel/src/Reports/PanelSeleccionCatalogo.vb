@@ -385,7 +385,7 @@ Partial Public Class PanelSeleccionCatalogo
     Public Sub SeleccionarLocal()
 
         Dim options As New OpenFileDialogOptions()
-        options.Extensions = {FileExtensions.SydadexCatalog}
+        options.Extensions = {FileExtensions.metadata}
         Dim f = OpenFileDialog.SelectFile(options)
         ' A cancelled file dialog leaves the current selection untouched.
         If f IsNot Nothing Then

@@ -162,7 +162,7 @@ Public Class NodeDatabaseConstraintsFolder
         Me.Table = table
         Texto = Literals.Restrictions
         ObtenedorHijos = Function() table.GetConstraints()
-        ConstructorNodos = Function(c) New NodeDatabaseTableConstraint(DirectCast(c, TableConstraint))
+        ConstructorNodos = Function(c) New NodeDatabaseTableConstraint(DirectCast(c, ConstraintInfo))
     End Sub
 
     Public ReadOnly Property Table As TableInfo
@@ -172,13 +172,13 @@ End Class
 Public Class NodeDatabaseTableConstraint
     Inherits Nodo
 
-    Public Sub New(constraint As TableConstraint)
+    Public Sub New(constraint As ConstraintInfo)
         Me.Constraint = constraint
-        Texto = constraint?.ToString
+        Texto = constraint?.Name
         ObtenedorHijos = Nothing
     End Sub
 
-    Public ReadOnly Property Constraint As TableConstraint
+    Public ReadOnly Property Constraint As ConstraintInfo
 End Class
 
 ''' <summary>The indexes of a table.</summary>
@@ -189,7 +189,7 @@ Public Class NodeDatabaseIndexesFolder
         Me.Table = table
         Texto = Literals.Indexes
         ObtenedorHijos = Function() table.GetIndexes()
-        ConstructorNodos = Function(i) New NodeTableIndex(DirectCast(i, TableIndex))
+        ConstructorNodos = Function(i) New NodeTableIndex(DirectCast(i, IndexInfo))
     End Sub
 
     Public ReadOnly Property Table As TableInfo
@@ -199,7 +199,7 @@ End Class
 Public Class NodeTableIndex
     Inherits Nodo
 
-    Public Sub New(index As TableIndex)
+    Public Sub New(index As IndexInfo)
         Me.Index = index
         Texto = index?.Name
         ObtenedorHijos = Nothing
@@ -207,10 +207,10 @@ Public Class NodeTableIndex
         Comandos = {DescriptionCommand}
     End Sub
 
-    Public ReadOnly Property Index As TableIndex
+    Public ReadOnly Property Index As IndexInfo
     Protected ReadOnly DescriptionCommand As Comando
 
-    Private Shared Function Describe(index As TableIndex) As String
-        Return String.Join(", ", index.Columns.EmptyIfNull) & If(index.IsPrimary, " (PRIMARY KEY)", If(index.IsUnique, " (UNIQUE)", String.Empty))
+    Private Shared Function Describe(index As IndexInfo) As String
+        Return index.SqlDescription
     End Function
 End Class

@@ -6,6 +6,7 @@ Namespace Norteren
 
 Public Module ExtensionesDeCronodoroCommit
 
+    <Runtime.CompilerServices.Extension>
     Public Function ApplyFilter(items As IEnumerable(Of CronodoroCommit), filter As TimeFilter) As IEnumerable(Of CronodoroCommit)
         Return items.Where(Predicate(filter))
     End Function

@@ -126,7 +126,7 @@ Public Class MainWindowViewModel
     ' temp folder, created on demand.
     Dim cronodoroConfig As CronodoroConfig = Files.NorterenDesktopConfiguration.TryYamlDeserialize(Of CronodoroConfig)
     If cronodoroConfig Is Nothing Then
-      Dim dir As IO.DirectoryInfo = CreateIfNotExists(CombineDirectory(SydadexDirectories.TempDirectory, "CronodoroClient"))
+      Dim dir As IO.DirectoryInfo = SydadexDirectories.TempDirectory.CombineDirectory("CronodoroClient").CreateIfNotExists
       cronodoroConfig = New CronodoroConfig({dir})
     End If
     ' The token always comes from the common configuration, overwriting any value read from the

@@ -118,7 +118,7 @@ Partial Public Class PanelDatabaseConfiguration
             Return Db.Directory
         End Get
     End Property
-    Public ReadOnly Property OpenDbLocationCommand As New Comando(Sub() DbLocation.AbrirUbicacion())
+    Public ReadOnly Property OpenDbLocationCommand As New Comando(Sub() DbLocation.OpenInExplorer())
 
 #End Region
 
