@@ -188,6 +188,9 @@ Public Enum FileExtensions
     ''' </summary>
     Unknown
 
+    ''' <summary>A folder, not a file (picking a directory); like Unknown it has no label or pattern.</summary>
+    Directory
+
 End Enum
 
 Public Class ExtensionDescription

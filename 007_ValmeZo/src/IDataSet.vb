@@ -8,6 +8,12 @@ Public Enum DirectoryKind
     Array
     Scalar
     Dictionary
+    ''' <summary>Kinds of the API tree's folders (icons in NodeApiDataDirectory; FieldList keeps an expression).</summary>
+    Package
+    DirectoryOfFlows
+    SchemeUml
+    Text
+    FieldList
 End Enum
 
 <SDL("API DATA")>

@@ -34,7 +34,7 @@ Partial Public Class NorterenClient
         Return [Get](Of IEnumerable(Of NorterenFollower))($"followers/project/{projectId}")
     End Function
 
-    Public Function AddFollower(projectId As String, username As String) As NorterenFollower
+    Public Overloads Function AddFollower(projectId As String, username As String) As NorterenFollower
         Return Post(Of NorterenFollower, NorterenFollower)($"project/{projectId}/users", New NorterenFollower With {.Follower = username})
     End Function
 

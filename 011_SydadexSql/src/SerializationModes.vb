@@ -25,5 +25,6 @@ Public Enum SerializationModes
 	Full = Normal
 	NameOnly = Normal
 	Catalog = Normal
+	Elements = Normal
 	OneLineValuesWithDelimiter = [InOneLine]
 End Enum

@@ -1,6 +1,6 @@
 Imports System.Runtime.CompilerServices
 
-Public Module ExtensionesDeObject_Sql
+Partial Public Module ExtensionesDeObject_Sql
 
 #Region "Serializacion"
     <Extension()>

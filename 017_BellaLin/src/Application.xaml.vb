@@ -243,7 +243,7 @@ Partial Public Class [Application]
 
             ' The mode switches are filtered out first so they are never taken for a file. Index 0
             ' is the executable, so the file is the first argument after it.
-            Dim args = Environment.GetCommandLineArgs().EmptyIfNull().Where(Function(param) param.IsNotIn(FORCE_ANALYSIS_MODE_PARAM_NAME, FORCE_VIEWER_MODE_PARAM_NAME))
+            Dim args = Environment.GetCommandLineArgs().EmptyIfNull().Where(Function(param) Not param.IsIn(FORCE_ANALYSIS_MODE_PARAM_NAME, FORCE_VIEWER_MODE_PARAM_NAME))
 
             If args.Count > 1 Then
                 filename = args.ElementAt(1)

@@ -99,7 +99,7 @@ Public Class MiddlewarePlugin
     Sub VerifyNorterenToken()
         If WebToken.ReadToken() Is Nothing Then
             PanelAuthenticate.ShowDialogNorteren(ValmeZo.Language.Literals.CouldNotConnectToNorteren,
-                                                 ValmeZo.Language.Literals.NorterenIsSydadexProjectManagerItAllowsIncidentManagementFacilitatesTheMonitoringOfLoadsAndServesAsRepositoryForDocumentsAndCatalogs)
+                                                 ValmeZo.Language.Literals.NorterenIsCronoProjectManagerItAllowsIncidentManagementFacilitatesTheMonitoringOfLoadsAndServesAsRepositoryForDocumentsAndCatalogs)
         End If
     End Sub
 End Class

@@ -4,7 +4,9 @@ Imports Sydadex.Sql
 ''' Members read off the classes that implement it.
 ''' </summary>
 Public Interface ICommonTableColumn
-    Property Name As String
+    Inherits ITableColumn
+
+    Shadows Property Name As String
     Property IsPk As Boolean
     Property IsNullable As Boolean
     Property DataType As String

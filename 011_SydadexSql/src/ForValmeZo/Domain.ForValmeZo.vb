@@ -30,6 +30,9 @@ Partial Public Module Directories
                 Dim folder = GetSpecialDirectory(special)
                 If folder IsNot Nothing Then result(special.DescriptionAttribute) = folder.FullName
             Next
+            For Each pair In SavedNamedDirectories().EmptyIfNull
+                result(pair.Key) = pair.Value
+            Next
             Return result
         End Get
     End Property

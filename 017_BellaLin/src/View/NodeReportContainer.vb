@@ -214,7 +214,7 @@ Public Class NodeReportFolder
 
     Private Sub RefreshView()
         If Item.Icon16 IsNot Nothing Then
-            Icono = Item.Icon16.ToImageSource()
+            Icono = Item.Icon16.Value.ToImageSource()
         Else
             ' A folder without its own icon gets the default closed-folder image.
             Icono = Recursos.BitmapImage("/Resources/img/16x16/folder_closed.png")

@@ -147,7 +147,7 @@ Public Class PanelDashboardProperties
     Public Overrides Function GuardarCambios() As Boolean
         ' Without a catalog nothing is written back, including parameters, fonts and actions.
         If CatalogDefinition Is Nothing Then
-            UserInteraction.Box(TheCatalogPathCannotBeLeftBlank)
+            UserInteraction.Box(Literals.TheCatalogPathCannotBeLeftBlank)
             Return False
         Else
             ' The panel's own collection becomes the dashboard's, so later edits through this

@@ -37,7 +37,7 @@ Partial Public Class PanelReportContainerProperties
     Public Overrides Function GuardarCambios() As Boolean
         ' A blank or whitespace-only name returns False before MyBase.GuardarCambios runs, so the
         ' base save never sees it and the dialog stays open.
-        If Name.IsNullOrWhiteSpace Then
+        If String.IsNullOrWhiteSpace(Name) Then
             Call Common.UserInteraction.Box(Common.Language.Literals.YouMustSpecifyANameForThisFolder)
             Return False
         End If

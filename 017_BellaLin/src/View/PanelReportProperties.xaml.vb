@@ -38,7 +38,7 @@ Partial Public Class PanelReportProperties
     Public Overrides Function GuardarCambios() As Boolean
         ' A blank or whitespace-only name returns False before MyBase.GuardarCambios runs, so the
         ' base save never sees it.
-        If Name.IsNullOrWhiteSpace Then
+        If String.IsNullOrWhiteSpace(Name) Then
             Call Common.UserInteraction.Box(Common.Language.Literals.YouMustChooseTheNameOfTheReport)
             Return False
         End If

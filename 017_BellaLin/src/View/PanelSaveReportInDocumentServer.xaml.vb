@@ -175,7 +175,7 @@ Partial Public Class PanelSaveReportInDocumentServer
             End If
             Me.Dashboard.ReportDefinition = newDashboardReportDefinition
             If Dashboard.Save Then
-                SelectedServer.RefreshServerItemsAndSave(DocumentServerItemKind.None)
+                SelectedServer.RefreshServerItemsAndSave(DocumentServerItemKind.Report)
                 ' The locally built tree is replaced by the server's own entry, matched by Guid.
                 ' If none matches, this is Nothing.
                 Me.Dashboard.ReportDefinition = SelectedServer.Reports.AllReports.FirstOrDefault(Function(rep) rep.Guid = Me.Dashboard.Guid)

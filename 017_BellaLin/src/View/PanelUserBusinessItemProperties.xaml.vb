@@ -109,9 +109,9 @@ Public Class PanelUserBusinessItemProperties
 
     Sub ReceiveFunction(bi As ICommonBusinessItem, op As CustomSqlFunctions) Implements IExpressionReceiver.ReceiveFunction
         Dim pattern As String = Nothing
-        ' The FechaCadena pattern uses the unique name twice, as {0} and {1}; the other patterns
+        ' The countdistinct pattern uses the unique name twice, as {0} and {1}; the other patterns
         ' use only {0}.
-        If op = CustomSqlFunctions.FechaCadena Then
+        If op = CustomSqlFunctions.countdistinct Then
             pattern = String.Format(op.GetEnumAttribute(Of PatternAttribute).Pattern, bi.UniqueName, bi.UniqueName)
         Else
             pattern = String.Format(op.GetEnumAttribute(Of PatternAttribute).Pattern, bi.UniqueName)

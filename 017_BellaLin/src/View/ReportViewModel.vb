@@ -84,7 +84,7 @@ Namespace BellaLin.View
             Get
                 ' The parent chain is reversed and its first element dropped, then the report's
                 ' own name is appended. For example, reversed parents A, B give "B/ReportName".
-                Return (Report.AllParents.Reverse.Skip(1).Concat({Report})).Select(Function(item) item.Name).Join("/")
+                Return (Report.AllParents.Reverse.Skip(1).Concat({Report})).Select(Function(item) Common.Documentables.Name(item)).Join("/")
             End Get
         End Property
 

@@ -119,7 +119,7 @@ Namespace BellaLin.View
 
         Private Sub RefreshView()
             If Item.Icon16 IsNot Nothing Then
-                Icono = Item.Icon16.ToImageSource
+                Icono = Item.Icon16.Value.ToImageSource
             Else
                 Icono = Wpf.Recursos.BitmapImage("/Resources/img/16x16/document_chart.png")
             End If

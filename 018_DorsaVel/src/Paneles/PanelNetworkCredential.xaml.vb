@@ -139,7 +139,7 @@ Namespace Paneles
                                                 Try
                                                     ' The downloaded content is discarded; only whether
                                                     ' the request completes matters.
-                                                    testUri.DownloadString(Nothing)
+                                                    testUri.DownloadString(CType(Nothing, HttpClientOptions))
                                                     testResult = New ExecutionResult(
                                                         String.Format(ValmeZo.Language.Literals.ParameterHasBeenAccessedSuccessfully, testUri.ToString),
                                                         MessageStyle.Ok)
