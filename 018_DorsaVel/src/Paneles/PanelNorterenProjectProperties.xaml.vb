@@ -42,7 +42,7 @@ Namespace Paneles
         Public Property IsOwned As Boolean
 
         <ModelProperty>
-        Public Property LastEvent As HomeData_Projects_LastEvent
+        Public Property LastEvent As ProjectData_LastEvents
 
         Public Property RepositoryLocation As String
 
