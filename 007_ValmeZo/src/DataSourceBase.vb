@@ -47,7 +47,8 @@ Public MustInherit Class DataSourceBase
         End Get
     End Property
 
-    Public Overridable Property Dialect As SqlDialect? Implements IDataSource.Dialect
+    ' SQL Server unless the source sets its own (the SQL Server sources set none: the non-nullable property gave SQLServer).
+    Public Overridable Property Dialect As SqlDialect? = SqlDialect.SQLServer Implements IDataSource.Dialect
 
     ''' <summary>
     ''' Picks the DataProvider subclass in DataProvider.Create, so it is excluded from JSON.

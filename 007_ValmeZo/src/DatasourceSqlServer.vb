@@ -5,7 +5,10 @@ Imports Sydadex.Sql
 ''' <summary>
 ''' Implements Microsoft SQL Server as a IDataSource
 ''' </summary>
+' SerializationPriority: Sydadex.Sql keeps a shorter DatasourceSqlServer under the same SDL name; this one, which DataProvider.Create
+' and the bulk loads take, is the one a SQL SERVER CONNECTION is read as.
 <SDL("SQL SERVER CONNECTION", SerializationModes.Json)>
+<SerializationPriority(SerializationPriorities.High)>
 <Image(Images16.SqlServer, Images32.SqlServer)>
 Public Class DatasourceSqlServer
     Inherits DataSourceBase

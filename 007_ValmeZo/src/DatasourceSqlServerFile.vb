@@ -7,7 +7,10 @@ Imports System.Text.Json.Serialization
 
 Imports ValmeZo.Language
 
+' SerializationPriority: Sydadex.Sql keeps a shorter DatasourceSqlServerFile under the same SDL name; this one, which DataProvider.Create
+' and the bulk loads take, is the one a SQL SERVER FILE CONNECTION is read as.
 <SDL("SQL SERVER FILE CONNECTION", SerializationModes.Json)>
+<SerializationPriority(SerializationPriorities.High)>
 <Image(Images16.Document, Images32.Document)>
 Public Class DatasourceSqlServerFile
     Inherits DataSourceBase

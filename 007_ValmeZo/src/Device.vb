@@ -1005,6 +1005,8 @@ Public MustInherit Class Device
             ' This converter is added to the new instance on every call, so no two options objects
             ' share a converter list.
             R.Converters.Add(New SydadexJsonEnumConverter)
+            ' Members marked JsonEncrypted are written encrypted and read decrypted.
+            R.TypeInfoResolver = JsonEncryptedConverter.TypeInfoResolver
             Return R
         End Get
     End Property

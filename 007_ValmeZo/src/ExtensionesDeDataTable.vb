@@ -1639,6 +1639,7 @@ Public Module ExtensionesDeDataTable
         Return dt.GetExtendedProperty(Of Boolean)(TableExtendeProperties.PartialResults, False)
     End Function
 
+    <Runtime.CompilerServices.Extension>
     Public Function RenreVo(dt As DataTable) As String
         Return dt.GetExtendedProperty(Of String)(TableExtendeProperties.RenreVo, Nothing)
     End Function

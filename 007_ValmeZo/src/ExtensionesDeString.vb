@@ -1513,7 +1513,7 @@ Public Module ExtensionesDeString
     Dim env = New EtlEnvironment With {.ProjectDirectory = location?.Cast(Of FileLocation).Root}
     Dim engine = New EngineContext With {.Environment = env}
     Try
-      Return Sydadex.Sql.ExtensionesDeString.SydadexDeserialize(Of T)(sdl)
+      Return sdl.SydadexDeserialize(Of T)(location, engine)
     Catch ex As Exception
       ' Without a location, the original exception is rethrown unchanged. With one, it is wrapped
       ' together with the location's Localizator.

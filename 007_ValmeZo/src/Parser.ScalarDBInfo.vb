@@ -35,6 +35,7 @@ Public Module ExtensionesDeDataModel
     End Function
 
 
+    <Extension()>
     Public Function FindTableChildren(model As IDataModel, table As ITableModel) As List(Of ITableModel)
         ' Children are tables with a join that names this table as parent. A table whose Joins is
         ' Nothing counts as having none.

@@ -182,7 +182,7 @@ Public Class MultiPredicate
 
         ' The column expression is the first pattern argument and the formatted value is the
         ' second.
-        Dim cronoS As String = op.ApplyPatternTo({col.SydadexExpression.RenreVoWithGuids, ObjectToSqlFormat(value)})
+        Dim cronoS As String = op.ApplyPatternTo({col.SydadexExpression.RenreVoWithGuids, ExtensionesGenerales.ObjectToSqlFormat(value)})
         Return Predicate.CreatePredicate(cronoS.ToExpression(Catalog))
     End Function
 

@@ -12,7 +12,7 @@ Namespace Sydadex.Etl
     Property JobColumns As JobColumns
 End Interface
 
-<SDL("GRID COLUMN INFO", SerializationModes.Simple)> Public Interface IGridColumnInfo
+<SDL("GRID COLUMN INFO", SerializationModes.InOneLine)> Public Interface IGridColumnInfo
     Property Id As String
     ''' <summary>
     ''' SortOrder uses the DevExpress grid enum directly, so stored values follow that library's

@@ -32,9 +32,9 @@ Public Class DataSourceViewModel
     Public ReadOnly Property Icon16 As ImageSource
         Get
             Dim result As ImageSource = Me.DataSource.GetType.Image16
-            ' The default source gets a marker drawn over the top-left corner of its type icon.
+            ' The default source gets a marker drawn over the corner of its type icon.
             If IsDefault Then
-                result = result.AddImageAtCorner(Recursos.BitmapImage("/Resources/img/16x16/new_mark.png"), System.Drawing.ContentAlignment.TopLeft)
+                result = result.AddImageAtCorner(Recursos.BitmapImage("/Resources/img/16x16/new_mark.png"))
             End If
             Return result
         End Get
@@ -44,7 +44,7 @@ Public Class DataSourceViewModel
         Get
             Dim result As ImageSource = Me.DataSource.GetType.Image32
             If IsDefault Then
-                result = result.AddImageAtCorner(Recursos.BitmapImage("/Resources/img/16x16/new_mark.png"), System.Drawing.ContentAlignment.TopLeft)
+                result = result.AddImageAtCorner(Recursos.BitmapImage("/Resources/img/16x16/new_mark.png"))
             End If
             Return result
         End Get

@@ -31,7 +31,7 @@ Friend Module ExtensionesDeDirectoryInfo
             Else
                 ' Other kinds are created here and opened in an editor when control is given;
                 ' newfileHandler is not called for them.
-                CreateFile(fi)
+                Common.ExtensionesDeFileInfo.CreateFile(fi)
                 If control IsNot Nothing Then
                     Etl.View.ExtensionesDeTabla.AbrirEnEditor(control, fi)
                 End If
@@ -53,7 +53,7 @@ Friend Module ExtensionesDeDirectoryInfo
             ' The file is written only when the panel confirms; cancelling it leaves no file on
             ' disk.
             If Wpf.Paneles.PanelExportJob.Show(j, p.CatalogsDefinitions) Then
-                WriteText(fi, SydadexSerialize(j))
+                Sql.ExtensionesDeFileInfo.WriteText(fi, SydadexSerialize(j))
                 If newfileHandler IsNot Nothing Then
                     newfileHandler(fi)
                 End If
@@ -74,7 +74,7 @@ Friend Module ExtensionesDeDirectoryInfo
             ' The file is written only when the diagram panel returns True; it also receives the
             ' target file.
             If Etl.View.PanelDataModelDiagram.Show(j, fi, p) Then
-                WriteText(fi, SydadexSerialize(j))
+                Sql.ExtensionesDeFileInfo.WriteText(fi, SydadexSerialize(j))
                 If newfileHandler IsNot Nothing Then
                     newfileHandler(fi)
                 End If
@@ -110,7 +110,7 @@ Friend Module ExtensionesDeDirectoryInfo
             sb.AppendLine()
             sb.AppendLine($"{ValmeZo.Language.Literals.ThisIsASampleTextYouCanAddTablesToTheMailContentUsingTheButtonTablesBetweenQuotes}")
 
-            WriteText(fi, sb.ToString)
+            Sql.ExtensionesDeFileInfo.WriteText(fi, sb.ToString)
             If newfileHandler IsNot Nothing Then
                 newfileHandler(fi)
             End If
@@ -145,7 +145,7 @@ Friend Module ExtensionesDeDirectoryInfo
         ' The sequence holds a Nothing entry between the two folder commands, so consumers must
         ' accept Nothing items.
         yield Nothing
-        yield New Wpf.Comando(ValmeZo.Language.Literals.OpenLocation, Sub() Common.OpenInExplorer(dir), Function() dir IsNot Nothing)
+        yield New Wpf.Comando(ValmeZo.Language.Literals.OpenLocation, Sub() Common.ExtensionesDeDirectoryInfo.OpenInExplorer(dir), Function() dir IsNot Nothing)
     End Function
 End Module
 End Namespace

@@ -11,25 +11,25 @@ Public Module ExtensionesDeEtlOptions
     ''' </summary>
     <Runtime.CompilerServices.Extension>
     Public Function CheckFields(options As IEtlOptions) As Common.ExecutionResult
-        If options.InsertedDateColumnName.IsNotNullOrEmpty AndAlso options.InsertedDateColumnName.ContainsAny({"["c, "]"c}) Then
-            Return New Common.ExecutionResult(ValmeZo.Language.Literals.TheNameOfTheInsertDateColumnIsNotValid, Common.MessageStyle.ErrorStyle)
+        If options.InsertedDateColumnName.IsNotNullOrEmpty AndAlso options.InsertedDateColumnName.ContainsAny("[]") Then
+            Return New Common.ExecutionResult(ValmeZo.Language.Literals.TheNameOfTheInsertDateColumnIsNotValid, Sql.MessageStyle.ErrorStyle)
         End If
-        If options.UpdatedDateColumnName.IsNotNullOrEmpty AndAlso options.UpdatedDateColumnName.ContainsAny({"["c, "]"c}) Then
+        If options.UpdatedDateColumnName.IsNotNullOrEmpty AndAlso options.UpdatedDateColumnName.ContainsAny("[]") Then
             ' Only this check also shows a message box before returning its result.
             UserInteraction.Box(ValmeZo.Language.Literals.TheNameOfTheUpdateDateColumnIsNotValid)
-            Return New Common.ExecutionResult(ValmeZo.Language.Literals.TheNameOfTheUpdateDateColumnIsNotValid, Common.MessageStyle.ErrorStyle)
+            Return New Common.ExecutionResult(ValmeZo.Language.Literals.TheNameOfTheUpdateDateColumnIsNotValid, Sql.MessageStyle.ErrorStyle)
         End If
-        If options.DeletedDateColumnName.IsNotNullOrEmpty AndAlso options.DeletedDateColumnName.ContainsAny({"["c, "]"c}) Then
-            Return New Common.ExecutionResult(ValmeZo.Language.Literals.TheNameOfTheDeleteDateColumnIsNotValid, Common.MessageStyle.ErrorStyle)
+        If options.DeletedDateColumnName.IsNotNullOrEmpty AndAlso options.DeletedDateColumnName.ContainsAny("[]") Then
+            Return New Common.ExecutionResult(ValmeZo.Language.Literals.TheNameOfTheDeleteDateColumnIsNotValid, Sql.MessageStyle.ErrorStyle)
         End If
-        If options.StartDateColumnName.IsNotNullOrEmpty AndAlso options.StartDateColumnName.ContainsAny({"["c, "]"c}) Then
-            Return New Common.ExecutionResult(ValmeZo.Language.Literals.TheNameOfTheStartDateColumnIsNotValid, Common.MessageStyle.ErrorStyle)
+        If options.StartDateColumnName.IsNotNullOrEmpty AndAlso options.StartDateColumnName.ContainsAny("[]") Then
+            Return New Common.ExecutionResult(ValmeZo.Language.Literals.TheNameOfTheStartDateColumnIsNotValid, Sql.MessageStyle.ErrorStyle)
         End If
-        If options.EndDateColumnName.IsNotNullOrEmpty AndAlso options.EndDateColumnName.ContainsAny({"["c, "]"c}) Then
-            Return New Common.ExecutionResult(ValmeZo.Language.Literals.TheNameOfTheEndDateColumnIsNotValid, Common.MessageStyle.ErrorStyle)
+        If options.EndDateColumnName.IsNotNullOrEmpty AndAlso options.EndDateColumnName.ContainsAny("[]") Then
+            Return New Common.ExecutionResult(ValmeZo.Language.Literals.TheNameOfTheEndDateColumnIsNotValid, Sql.MessageStyle.ErrorStyle)
         End If
 
-        Return New Common.ExecutionResult(String.Empty, Common.MessageStyle.SuccessStyle)
+        Return New Common.ExecutionResult(String.Empty, Sql.MessageStyle.SuccessStyle)
     End Function
 End Module
 End Namespace

@@ -29,7 +29,7 @@ Module ExtensionesDeFileInfo
 
     <Runtime.CompilerServices.Extension()>
     Private Sub OpenJobExecutionPanel(file As FileInfo, proyecto As Proyecto)
-        Dim action = file.CronoDeserializeAction()
+        Dim action = file.ToFileLocation.CronoDeserializeAction()
         proyecto.ExecuteInteractive(action)
     End Sub
 
@@ -81,6 +81,46 @@ Module ExtensionesDeFileInfo
         End If
     End Sub
 
+    ''' <summary>
+    ''' Asks a new password (typed twice) and rewrites the file encrypted with it under the YAML header that
+    ''' IsEncrypted reads. False when the user cancels.
+    ''' </summary>
+    <Runtime.CompilerServices.Extension()>
+    Private Function EncryptFileAskingPassword(file As FileInfo) As Boolean
+        If Not UserInteraction.Question(Literals.TheFileWillBeEncryptedAndEnteringThePasswordWillBeRequiredToOpenItOrModifyItsContent) Then Return False
+        Dim password = Paneles.PanelSetPassword.Show()
+        If Not password.IsAccepted Then Return False
+        Sql.ExtensionesDeFileInfo.WriteText(file, file.ReadAllText.EncryptWithYamlHeader(password.Value))
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' Rewrites an encrypted file as plain text: a file encrypted without a password is decrypted at once, else the
+    ''' password is asked. False when the file is not encrypted, the user cancels or the password is wrong.
+    ''' </summary>
+    <Runtime.CompilerServices.Extension()>
+    Private Function DecryptFileAskingPasswordIfNeeded(file As FileInfo) As Boolean
+        If Not file.IsEncrypted Then UserInteraction.Box(Literals.TheFileIsNotEncrypted) : Return False
+        If Not UserInteraction.Question(String.Format(Literals.AskEnsureYouWantToDecryptFileParameterBetweenQuotes, file.Name)) Then Return False
+        Dim text = file.ReadAllText.RemoveYamlJoinAllLines
+        Dim plain As String
+        If text.IsEncryptedWithoutPassword Then
+            plain = text.Decrypt()
+        Else
+            Dim password = Paneles.PanelPasswordField.Show(New Paneles.PanelPasswordFieldOptions With {
+                                                             .WindowTitle = Literals.DocumentPassword,
+                                                             .Information = Literals.ThisDocumentIsProtectedWithPassword})
+            If Not password.IsAccepted Then Return False
+            Try
+                plain = text.Decrypt(password.Value)
+            Catch ex As BadPasswordException
+                UserInteraction.Box(ex) : Return False
+            End Try
+        End If
+        Sql.ExtensionesDeFileInfo.WriteText(file, plain)
+        Return True
+    End Function
+
     <Runtime.CompilerServices.Extension()>
     Public Function ReadFileHandlingEncryption(file As FileInfo, p As Proyecto) As ReadFileOutput
         Return New ReadFileOutput(file, p.PasswordManager)
@@ -88,20 +128,11 @@ Module ExtensionesDeFileInfo
 
     <Runtime.CompilerServices.Extension()>
     Private Sub GenerateApiServiceCache(file As FileInfo, p As Proyecto)
-        Dim apiService = file.CronoDeserialize(Of ApiService)
-        Dim action As New Data.GenerateApiCacheAction(apiService)
-        ' Prepend(Nothing) puts an empty first option in the list, so the user can pick no file
-        ' store.
-        Dim meta As New Dictionary(Of String, PropertyDisplayMetadata) From {
-                        {"FileStoreName", New PropertyDisplayMetadata With {
-                            .AvailableOptions = p.AvailableFileStoresNames.Prepend(Nothing)}
-                        }
-                   }
-        ' The dialog exposes only FileStoreName and DeleteAll, and the action runs only if the
-        ' dialog returns True.
+        ' The action reads the service from its file; the cache goes to the service's FileStoreCache store.
+        Dim action As New GenerateApiCacheAction With {.ServiceLocation = file.FullName}
+        ' The dialog exposes only DeleteAll, and the action runs only if the dialog returns True.
         If Paneles.PanelEditObject.ShowDialog(action, New Paneles.PanelEditObjectOptions With {.Title = Literals.Cache,
-                                                                                              .DisplayProperties = {"FileStoreName", "DeleteAll"},
-                                                                                              .PropertiesMetadata = meta
+                                                                                              .DisplayProperties = {"DeleteAll"}
                                                                                               }) Then
             p.ExecuteInteractive(action)
         End If
@@ -166,11 +197,11 @@ Module ExtensionesDeFileInfo
         End If
         Yield Nothing
 
-        Yield New Comando(Literals.CopyFileFullPath, Sub() File.CopyFullPath(), Function() File IsNot Nothing)
-        Yield New Comando(Literals.CopyFileName, Sub() File.CopyFileName, Function() File IsNot Nothing)
-        Yield New Comando(Literals.CopyFolderPath, Sub() Wpf.ExtensionesDeFileInfo.CopyDirectoryPath(File), Function() File IsNot Nothing)
+        Yield New Comando(Literals.CopyFileFullPath, Sub() SystemClipboard.Copy(File.FullName), Function() File IsNot Nothing)
+        Yield New Comando(Literals.CopyFileName, Sub() SystemClipboard.Copy(File.Name), Function() File IsNot Nothing)
+        Yield New Comando(Literals.CopyFolderPath, Sub() SystemClipboard.Copy(File.DirectoryName), Function() File IsNot Nothing)
         Yield Nothing
-        Yield New Comando(Literals.OpenFileLocation, Sub() File.AbrirUbicacion, Function() File IsNot Nothing AndAlso File.Directory?.ExistsNow())
+        Yield New Comando(Literals.OpenFileLocation, Sub() Common.ExtensionesDeFileInfo.OpenInExplorer(File), Function() File IsNot Nothing AndAlso File.Directory?.ExistsNow())
         Yield New Comando(Literals.OpenInTextEditor, Sub() File.OpenWithTextEditor(), Function() File IsNot Nothing AndAlso Sql.ExtensionesDeFileInfo.ExistsNow(File))
         Yield New Comando(Literals.OpenInDefaultApplication, Sub() File.Start, Function() File IsNot Nothing AndAlso Sql.ExtensionesDeFileInfo.ExistsNow(File))
 

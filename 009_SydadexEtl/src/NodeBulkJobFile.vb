@@ -91,7 +91,9 @@ Public Class NodeExportQuery
 
     Public ReadOnly Property NodeExportJobFile As NodeExportJobFile
         Get
-            Return Me.FindParentNode(Of NodeExportJobFile)()
+            Dim n = NodoPadre
+            Do While n IsNot Nothing AndAlso TypeOf n IsNot NodeExportJobFile : n = n.NodoPadre : Loop
+            Return n
         End Get
     End Property
     Public ReadOnly Property Project As Proyecto

@@ -18,8 +18,7 @@ Public Class NodeJobs
     End Sub
 
     Private Sub OnNewFileCreatedFromCommands(file As IO.FileInfo)
-        Dim nodo As Wpf.Nodo = NodeGenerator(file)
-        Me.AddNodo(nodo)
+        Me.AddChildNode(file)
     End Sub
 
 

@@ -89,12 +89,12 @@ Public Class NodeWorkflow
             lComandos = lComandos.Concat({Nothing, CollapseAllCommand})
         End If
         Comandos = lComandos.ToList
-        ComandoDobleClick = Comandos.FindCommandById("OpenInEditor")
+        ComandoDobleClick = Comandos.FirstOrDefault(Function(c) c?.Id = "OpenInEditor")
         ' Both commands are inserted right after EXECUTE, so the final order is EXECUTE, then
         ' ExecuteFromHere, then LastLogs.
         AddLastLogsCommand()
         AddExecuteFromHereCommand()
-        If wf.WorkflowType = WorkflowType.ExecuteProcess AndAlso Not wf.FileLocation().Exists Then Foreground = Brushes.Red
+        If wf.WorkflowType = WorkflowType.File AndAlso Not wf.FileLocation().Exists Then Foreground = Brushes.Red
 
         MyBase.AutoExpandir = True
         AutoLeerHijos = True
@@ -104,7 +104,7 @@ Public Class NodeWorkflow
 
     Private Sub AddExecuteFromHereCommand()
         Dim lComandos = Comandos.ToList
-        Dim cmdExecute = Comandos.FindCommandById("EXECUTE")
+        Dim cmdExecute = Comandos.FirstOrDefault(Function(c) c?.Id = "EXECUTE")
         ' The command stays available only when the parent holds more than one child; otherwise
         ' running from here equals a plain execute.
         Dim cmdExecuteFromHere = New Comando(ValmeZo.Language.Literals.ExecuteFromHere, AddressOf ExecuteFromHere, Function() NodoPadre IsNot Nothing AndAlso DirectCast(NodoPadre, ItemsControl).Items.Count > 1) With {
@@ -119,10 +119,10 @@ Public Class NodeWorkflow
 
     Private Sub AddLastLogsCommand()
         Dim lComandos = Comandos.ToList
-        Dim cmdLastLogs = Comandos.FindCommandById("LastLogs")
+        Dim cmdLastLogs = Comandos.FirstOrDefault(Function(c) c?.Id = "LastLogs")
         ' The workflow's own LastLogs command is kept when it already supplies one.
         If cmdLastLogs IsNot Nothing Then Exit Sub
-        Dim cmdExecute = Comandos.FindCommandById("EXECUTE")
+        Dim cmdExecute = Comandos.FirstOrDefault(Function(c) c?.Id = "EXECUTE")
         cmdLastLogs = New Comando(ValmeZo.Language.Literals.ShowLoadsHistory, Sub() PanelLoadsHistory.Show(Workflow.ShortDescription, Project.DefaultExecutionOptions)) With {
             .Id = "LastLogs",
             .Icono = Recursos.BitmapImage("/Resources/img/16x16/document_chart.png")

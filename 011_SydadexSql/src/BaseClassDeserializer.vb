@@ -17,10 +17,17 @@ Public Class BaseClassDeserializer(Of T) : Implements IDeserializer, IFileSystem
     ''' </summary>
     Private Function Create(obj As Object) As T
         If TypeOf obj Is T Then Return obj
+        ' A converter of T built from the value's own type comes first (FileLocationConverter: a
+        ' plain string is a file path); one built from a wider type only when no inheritor takes
+        ' the value (EngineActionConverter: a statement no SDL action takes runs as a query or
+        ' non-query action).
+        Dim converted As Object = Nothing
+        If TryConvert(obj, True, converted) Then Return converted
         For Each schema In GetType(T).InheritorsOrImplementatorsWithSdl
             schema.GetConstructorOf(obj.GetType)
             If schema.HasConstructorOf(obj.GetType) Then Return schema.CreateFrom(obj, BaseDirectory)
         Next
+        If TryConvert(obj, False, converted) Then Return converted
         If TypeOf obj Is String Then
             For Each schema In GetType(T).InheritorsOrImplementatorsWithSdl
                 If schema.HasConstructor(Of FileInfo)() Then
@@ -33,6 +40,34 @@ Public Class BaseClassDeserializer(Of T) : Implements IDeserializer, IFileSystem
             Return ossv.Value
         End If
         Return Nothing
+    End Function
+
+    ' The converter classes of T, with the type list they were read from (read again when assemblies load).
+    Private Shared Converters As Tuple(Of IEnumerable(Of Type), List(Of Type))
+
+    Private Shared Function ConverterTypes() As List(Of Type)
+        Dim types = CurrentDomain.AllTypes
+        Dim known = Converters
+        If known Is Nothing OrElse known.Item1 IsNot types Then
+            known = Tuple.Create(types, types.Where(Function(c) c.IsClass AndAlso Not c.IsAbstract AndAlso GetType(ITypeConverter(Of T)).IsAssignableFrom(c)).ToList)
+            Converters = known
+        End If
+        Return known.Item2
+    End Function
+
+    ''' <summary>The value through the first ITypeConverter(Of T) class whose constructor takes it.</summary>
+    Private Function TryConvert(obj As Object, ownType As Boolean, ByRef converted As Object) As Boolean
+        For Each converterType In ConverterTypes()
+            Dim constructor = If(ownType,
+                converterType.GetConstructors.FirstOrDefault(Function(c) c.GetParameters.Length = 1 AndAlso c.GetParameters(0).ParameterType Is obj.GetType),
+                converterType.GetConstructor(obj.GetType))
+            If constructor Is Nothing Then Continue For
+            Dim converter = constructor.InvokeConstructor(obj)
+            If TypeOf converter Is IFileSystemSerializer Then CType(converter, IFileSystemSerializer).BaseDirectory = BaseDirectory
+            converted = CType(converter, ITypeConverter(Of T)).Convert
+            Return True
+        Next
+        Return False
     End Function
 
     Public Function Deserialize() As Object Implements IDeserializer.Deserialize

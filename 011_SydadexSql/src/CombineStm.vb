@@ -108,27 +108,28 @@ Friend Class CombineStm
         ' A materialized subquery is referenced by its stored name, except when only the schema is
         ' wanted.
         Dim fromTableString As String = If(first.Materialize And Not config.OnlySchema, String.Format(first.MaterializedName), $"({first.UnionStatement.Code(config).TrimCrLf})")
-        Dim q = New ClausulaFrom(fromTableString, first.Nombre)
+        ' The alias goes with the table: ClausulaFrom would quote it the SQL Server way.
+        Dim q = New ClausulaFrom($"{fromTableString} {first.Nombre.EncorchetaSiToca(d)}")
         Dim camposCombinacion As IEnumerable(Of Column) = KeyColumns
 
-        Dim tablas = {first.Nombre.EncorchetaSiToca}.ToList
+        Dim tablas = {first.Nombre.EncorchetaSiToca(d)}.ToList
         For Each item In Me.WithList.Items.Skip(1)
             Dim ens = New List(Of String)
             For Each c In camposCombinacion
-                Dim campo = c.AliasName.EncorchetaSiToca
-                Dim itemCampo = $"{item.Nombre.EncorchetaSiToca}.{campo}"
-                Dim firstCampo = $"{first.Nombre.EncorchetaSiToca}.{campo}"
+                Dim campo = c.AliasName.EncorchetaSiToca(d)
+                Dim itemCampo = $"{item.Nombre.EncorchetaSiToca(d)}.{campo}"
+                Dim firstCampo = $"{first.Nombre.EncorchetaSiToca(d)}.{campo}"
                 ' In a full join a key can be missing from the first table, so the left side
                 ' coalesces the key over every table already joined. For the third table with key
                 ' K this gives coalesce([A].[K],[B].[K]).
-                If Me.CombineJoinType = CombineJoinType.FullJoin Then firstCampo = Me.Encadena(tablas, c)
+                If Me.CombineJoinType = CombineJoinType.FullJoin Then firstCampo = Me.Encadena(tablas, c, d)
                 ' Plain equality never matches two NULLs, so keys that allow NULL also match when
                 ' both sides are NULL.
                 Dim fmt = If(c.HasAllowNullRestriction, "({0}={1} OR {0} IS NULL AND {1} IS NULL)", "{0}={1}")
                 ens.Add(String.Format(fmt, firstCampo, itemCampo))
             Next
             Dim en = ens.JoinAND
-            fromTableString = If(item.Materialize And Not config.OnlySchema, item.MaterializedName & " " & item.Nombre.EncorchetaSiToca, $"{vbCrLf}({item.UnionStatement.SQL(d).TrimCrLf}) AS {item.Nombre.EncorchetaSiToca}".Tabulado)
+            fromTableString = If(item.Materialize And Not config.OnlySchema, item.MaterializedName & " " & item.Nombre.EncorchetaSiToca(d), $"{vbCrLf}({item.UnionStatement.SQL(d).TrimCrLf}) AS {item.Nombre.EncorchetaSiToca(d)}".Tabulado)
             ' The join type is matched by enum name, so each CombineJoinType reached here needs a
             ' JoinType of the same name.
             Dim joinType As JoinType = Me.CombineJoinType.ToString.ToEnum(Of JoinType)
@@ -136,13 +137,14 @@ Friend Class CombineStm
             q.ClausulasJoin.Add(join)
             ' The table is added only after its own join, so each ON clause refers only to tables
             ' already in the FROM.
-            tablas.Add(item.Nombre.ToUpperInvariant)
+            tablas.Add(item.Nombre)
         Next
         Return q
     End Function
-    Private Function Encadena(tablas As IEnumerable(Of String), [column] As Column) As String
+    ''' <summary>The dialect quotes the names: SQL Server by default, the RenreVo that AllColumns reads back.</summary>
+    Private Function Encadena(tablas As IEnumerable(Of String), [column] As Column, Optional dialect As SqlDialect = SqlDialect.SQLServer) As String
         Dim st As String
-        Dim encadenaTablas = tablas.Select(Function(t) $"{t.EncorchetaSiToca}.{[column].AliasName.EncorchetaSiToca}").ToList
+        Dim encadenaTablas = tablas.Select(Function(t) $"{t.EncorchetaSiToca(dialect)}.{[column].AliasName.EncorchetaSiToca(dialect)}").ToList
         If [column].HasDefault Then encadenaTablas.Add([column].DefaultExpression.SQL)
         ' A single reference with no default is returned as is. With tables A and B and a default
         ' of 0 this gives coalesce([A].[K],[B].[K],0).
@@ -169,17 +171,17 @@ Friend Class CombineStm
             End If
         End Get
     End Property
-    Private Iterator Function UnionColumnsFor(item As WithItem) As IEnumerable(Of String)
+    Private Iterator Function UnionColumnsFor(item As WithItem, dialect As SqlDialect) As IEnumerable(Of String)
         For Each col In Me.NotKeyColumns
             Dim crit = col.AliasName
             ' SingleOrDefault throws if one subquery has two columns with equivalent aliases.
             Dim c = item.Columns.Where(Function(c1) c1.AliasName.EsEquivalente(crit)).SingleOrDefault
             If c IsNot Nothing Then
-                Yield crit.EncorchetaSiToca
+                Yield crit.EncorchetaSiToca(dialect)
             Else
                 ' A subquery without this column gets a NULL in its place, so every UNION ALL
                 ' branch has the same columns in the same order.
-                Yield "NULL " & crit.EncorchetaSiToca
+                Yield "NULL " & crit.EncorchetaSiToca(dialect)
             End If
         Next
 
@@ -217,13 +219,13 @@ Friend Class CombineStm
             Next
         Else
             For Each c In Me.NotKeyColumns
-                Yield c.AliasName.EncorchetaSiToca
+                Yield c.AliasName.EncorchetaSiToca(config)
             Next
         End If
     End Function
     Public Iterator Function TablasUnionAll(config As Config) As IEnumerable(Of String)
         For Each item In WithList.Items
-            Yield $"SELECT {String.Join(",", Me.UnionColumnsFor(item))}{vbCrLf}FROM ({vbCrLf}{item.UnionStatement.Code(config).Tabulado}{vbCrLf}) {item.Nombre.EncorchetaSiToca}"
+            Yield $"SELECT {String.Join(",", Me.UnionColumnsFor(item, config.ActualDialect))}{vbCrLf}FROM ({vbCrLf}{item.UnionStatement.Code(config).Tabulado}{vbCrLf}) {item.Nombre.EncorchetaSiToca(config)}"
         Next
     End Function
 

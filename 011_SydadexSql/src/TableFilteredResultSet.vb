@@ -107,7 +107,7 @@ Friend Class TableFilteredResultSet
 				Dim c As New Config With {.OutputType = CodeType.RenreVo}
 				Dim sb As New Text.StringBuilder
                    sb.AppendLine($"SELECT {ColumnsRenreVo(c)}")
-                   sb.AppendLine($"FROM {TableName(config)}")
+                   sb.AppendLine($"FROM {TableName(c)}")
                    ' A filter without a predicate adds no WHERE clause.
                    Dim a = TableFilter?.Predicate
                    If a IsNot Nothing Then

@@ -214,6 +214,7 @@ Namespace DevExpress.Xpf.Bars
         Inherits Control
         Public ReadOnly Property Items As BarItemCollection = New BarItemCollection
         Public Property Placement As System.Windows.Controls.Primitives.PlacementMode
+        Public Property IsOpen As Boolean
     End Class
 
     Public Class GalleryControl

@@ -159,6 +159,15 @@ Namespace DevExpress.Xpf.Editors
             End Set
         End Property
         Public ReadOnly Property SelectedItems As List(Of Object) = New List(Of Object)
+        Public Shared ReadOnly DisplayMemberProperty As DependencyProperty = DependencyProperty.Register("DisplayMember", GetType(String), GetType(ListBoxEdit))
+        Public Property DisplayMember As String
+            Get
+                Return GetValue(DisplayMemberProperty)
+            End Get
+            Set(value As String)
+                SetValue(DisplayMemberProperty, value)
+            End Set
+        End Property
         Public Shared ReadOnly AllowMultipleSelectionProperty As DependencyProperty = DependencyProperty.Register("AllowMultipleSelection", GetType(Boolean), GetType(ListBoxEdit))
         Public Property AllowMultipleSelection As Boolean
             Get

@@ -244,6 +244,39 @@ Public Class DralaZaTests
         Assert.Contains(buckets.Rows.Cast(Of DataRow), Function(r) CStr(r("BucketName")) = bucket)
     End Sub
 
+    ''' <summary>A call to moto in the service's own protocol, to give it what the views then read.</summary>
+    Private Shared Sub SeedMoto(service As String, path As String, body As String, contentType As String)
+        Using http As New Net.Http.HttpClient, content As New Net.Http.StringContent(body, Text.Encoding.UTF8, contentType)
+            http.DefaultRequestHeaders.TryAddWithoutValidation("Authorization", $"AWS4-HMAC-SHA256 Credential=test/20260101/us-east-1/{service}/aws4_request, SignedHeaders=host, Signature=0")
+            http.PostAsync(UseMoto().TrimEnd("/"c) & path, content).GetAwaiter.GetResult().EnsureSuccessStatusCode()
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' The aws.* views of the services with no served SDK (IAM, Route 53, Elastic Beanstalk: the stubs/AwsServices clients)
+    ''' named in a query: the engine finds each view by its name and leaves its table for the bulk load that runs before
+    ''' the query (that load is SQL Server's); the table gives what moto holds.
+    ''' </summary>
+    <Fact>
+    Public Sub AwsViewsOnStandIns_GiveWhatTheServiceHolds()
+        Dim name = "dz-" & Guid.NewGuid.ToString("N").Substring(0, 8)
+        Dim form = "application/x-www-form-urlencoded"
+        SeedMoto("iam", "/", $"Action=CreateUser&UserName={name}&Version=2010-05-08", form)
+        SeedMoto("elasticbeanstalk", "/", $"Action=CreateApplication&ApplicationName={name}&Version=2010-12-01", form)
+        SeedMoto("route53", "/2013-04-01/hostedzone", $"<CreateHostedZoneRequest xmlns=""https://route53.amazonaws.com/doc/2013-04-01/""><Name>{name}.test.</Name><CallerReference>{name}</CallerReference></CreateHostedZoneRequest>", "application/xml")
+        Call New FileInfo(Path.Combine(AppContext.BaseDirectory, "DralaZa.dll")).LoadAssembly()
+        Dim ds As New DatasourceDuckDb With {.File = Path.Combine(TempDirectory().FullName, "aws.duckdb")}
+        Dim viewRows = Function(sql As String)
+                           Dim engine As New EngineContext With {.Connection = ds}
+                           Call New QueryExecutionAction(ds, sql).Transpile(engine)
+                           Return engine.PendingBulks.Single.Table.Table(New TranspileContext With {.EngineContext = engine}).Rows.Cast(Of DataRow)
+                       End Function
+
+        Assert.Contains(viewRows("SELECT UserName FROM aws.users"), Function(r) CStr(r("UserName")) = name AndAlso CStr(r("Arn")).EndsWith("user/" & name))
+        Assert.Contains(viewRows("SELECT * FROM aws.elastic_beanstalk_applications"), Function(r) CStr(r("ApplicationName")) = name AndAlso CStr(r("ApplicationArn")).EndsWith("application/" & name))
+        Assert.Contains(viewRows("SELECT Name FROM aws.hosted_zones"), Function(r) CStr(r("Name")) = name & ".test." AndAlso CStr(r("CallerReference")) = name)
+    End Sub
+
     <Fact>
     Public Sub RdsBackup_BuildsTheRequestOfEachDatabaseBackup()
         UseMoto()

@@ -273,4 +273,100 @@ Public Class EngineTests
         Assert.Contains(views.Rows.Cast(Of DataRow), Function(r) CStr(r(CronoViewsCronoView.FullNameColumnName)) = "crono.dialects")
     End Sub
 
+    <Fact>
+    Public Sub ExecuteSentences_RunsPlainStatementsAndQueriesInOrder()
+        Dim pg = Postgres()
+        Dim table = $"vz_sent_{Guid.NewGuid:N}"
+        Try
+            Dim action = $"[EXECUTE SENTENCES] (Sentences=(CREATE TABLE {table} (n INT); INSERT INTO {table} (n) VALUES (5); SELECT n FROM {table};))".SydadexDeserialize(Of EngineAction)()
+            action.Invoke(New EngineContext With {.Connection = pg})
+
+            Assert.Equal(5, Convert.ToInt32(Scalar(pg, $"select sum(n) from {table}")))
+        Finally
+            Scalar(pg, $"drop table if exists {table}")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ExecuteJob_APlainPathIsAFileOfTheDiskAndAnAddressAWebLocation()
+        Dim pg = Postgres()
+        Dim target = PgTable(pg, "vz_path")
+        Dim dir = TempDir()
+        File.WriteAllText(Path.Combine(dir.FullName, "inner.job"), $"[EXECUTE SQL] (Code=(INSERT INTO {target} (n) VALUES (4);))")
+        ' A relative path is read from the folder of the job that names it.
+        Dim job = Path.Combine(dir.FullName, "outer.job")
+        File.WriteAllText(job, "[EXECUTE JOB] ([File]='inner.job')")
+        Try
+            Dim action = $"[EXECUTE JOB] ([File]='{job}')".SydadexDeserialize(Of EngineAction)()
+            Assert.IsType(Of FileInfoLocation)(CType(action, ExecuteJobAction).File)
+            action.Invoke(New EngineContext With {.Connection = pg})
+
+            Assert.Equal(4, Convert.ToInt32(Scalar(pg, $"select sum(n) from {target}")))
+
+            ' A web address stays one through the form the program writes.
+            Dim web = New ExecuteJobAction With {.File = New UriLocation("http://example.com/jobs/a.job")}.SydadexSerialize.SydadexDeserialize(Of EngineAction)()
+            Dim location = Assert.IsType(Of UriLocation)(CType(web, ExecuteJobAction).File)
+            Assert.Equal(("http://example.com/jobs/a.job", "GET"), (location.Uri.ToString, location.Method.Method))
+        Finally
+            Scalar(pg, $"drop table if exists {target}")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ExecuteProcedure_CallsTheProcedureWithItsParameters()
+        Dim pg = Postgres()
+        Dim target = PgTable(pg, "vz_proc")
+        Dim procedure = $"{target}_add"
+        Scalar(pg, $"CREATE PROCEDURE {procedure}(a INT, b INT) LANGUAGE SQL AS $$ INSERT INTO {target} (n) VALUES (a * 10 + b) $$")
+        Try
+            Dim action = $"[EXECUTE PROCEDURE] (Name='{procedure}', Parameter1=3, Parameter2=4)".SydadexDeserialize(Of EngineAction)()
+            action.Invoke(New EngineContext With {.Connection = pg})
+
+            Assert.Equal(34, Convert.ToInt32(Scalar(pg, $"select sum(n) from {target}")))
+        Finally
+            Scalar(pg, $"drop procedure if exists {procedure}; drop table if exists {target}")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub BulkTable_CleanModesEmptyTheTargetOrAppendToIt()
+        Dim pg = Postgres()
+        Dim source = PgTable(pg, "vz_clean", 1, 2)
+        Dim target = $"{source}_copy"
+        Try
+            Dim engine As New EngineContext With {.Connection = pg, .Environment = New EtlEnvironment With {.Connections = New List(Of IDataSource) From {pg}}}
+            Dim bulk = Function(mode As String) $"[BULK TABLE] (SourceConnectionName='pg', SchemaName='public', TableName='{source}', TargetSchemaName='public', TargetTableName='{target}', CleanMode='{mode}')".SydadexDeserialize(Of EngineAction)()
+            bulk("Drop").Invoke(engine)
+            Dim total = Function() Convert.ToInt64(Scalar(pg, $"select count(*) from {target}"))
+            Assert.Equal(2L, total())
+
+            bulk("None").Invoke(engine)
+            Assert.Equal(4L, total())
+            bulk("Delete").Invoke(engine)
+            Assert.Equal(2L, total())
+            Scalar(pg, $"INSERT INTO {target} (n) VALUES (9)")
+            bulk("Truncate").Invoke(engine)
+            Assert.Equal(2L, total())
+        Finally
+            Scalar(pg, $"drop table if exists {source}; drop table if exists {target}")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Start_RunsTheProgramWithItsParametersAsSwitches()
+        Dim dir = TempDir()
+        Dim mark = Path.Combine(dir.FullName, "args.txt")
+        Dim script = Path.Combine(dir.FullName, "program.sh")
+        File.WriteAllText(script, $"#!/bin/sh{vbLf}printf '%s\n' ""$@"" > '{mark}'{vbLf}")
+        File.SetUnixFileMode(script, UnixFileMode.UserRead Or UnixFileMode.UserWrite Or UnixFileMode.UserExecute)
+
+        Dim action = $"[START] (Filename=FILE '{script}', Params=PARAMETER_LIST (@mode VARCHAR(10) = 'full', @quiet INT = 1))".SydadexDeserialize(Of EngineAction)()
+        action.Invoke(New EngineContext)
+        Assert.Equal({"/@mode:full", "/@quiet"}, File.ReadAllLines(mark))
+
+        ' Text on standard error is a failure.
+        File.WriteAllText(script, $"#!/bin/sh{vbLf}echo broken >&2{vbLf}")
+        Assert.Throws(Of SydadexException)(Sub() action.Invoke(New EngineContext))
+    End Sub
+
 End Class

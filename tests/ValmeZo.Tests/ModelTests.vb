@@ -16,12 +16,12 @@ Public Class ModelTests
         Dim providers = GetType(DralaZa.DataProviderPostgreSql).Assembly
     End Sub
 
-    Private Shared Function Postgres() As IDataSource
+    Friend Shared Function Postgres() As IDataSource
         Dim cs As New Npgsql.NpgsqlConnectionStringBuilder(If(Environment.GetEnvironmentVariable("BACKEND_PG"), "Host=127.0.0.1;Port=54329;Username=postgres;Database=postgres"))
         Return New DataSourcePostgreSql With {.Name = "pg", .Host = cs.Host, .Port = cs.Port, .Database = cs.Database, .Username = cs.Username, .Password = cs.Password}
     End Function
 
-    Private Shared Function Scalar(ds As IDataSource, sql As String) As Object
+    Friend Shared Function Scalar(ds As IDataSource, sql As String) As Object
         Using cn = DataProvider.Create(ds).OpenConnection()
             Using cmd = cn.CreateCommand()
                 cmd.CommandText = sql
@@ -114,7 +114,7 @@ Public Class ModelTests
     End Sub
 
     ''' <summary>A catalog on PostgreSQL over a new sales table (region, amount): Region and Amount (their sum).</summary>
-    Private Shared Function SalesCatalog(pg As IDataSource, table As String) As CommonCatalog
+    Friend Shared Function SalesCatalog(pg As IDataSource, table As String) As CommonCatalog
         Scalar(pg, $"create table {table} (region varchar(10), amount int); insert into {table} values ('N', 1), ('N', 2), ('S', 5)")
         Dim sales As New CommonTable With {.TableName = table, .TableAlias = "s",
             .TableColumns = New List(Of ITableColumn) From {Column("region", "varchar(10)"), Column("amount", "int")}}

@@ -300,8 +300,7 @@ Namespace Sydadex.Etl.View
                                                                         Project.CreateEngineContext())
 
                 Dim template = Recursos.ReadTextFile(Recursos.CreateResourceUri(
-                                                    GetType(StartEtl).Assembly.AssemblyName(),
-                                                     "Resources/swagger.html"))
+                                                    $"pack://application:,,,/{GetType(StartEtl).Assembly.AssemblyName()};component/Resources/swagger.html"))
 
                 ' The template must contain this exact marker; if it is missing, the page is
                 ' written without the OpenAPI document.

@@ -113,7 +113,7 @@ Public Class DiagramNodeProperties
         ConstructorHijos = Function(subDiagram) New DiagramNodeProperties(project, subDiagram)
 
         Dim vMenu = New DevExpress.Xpf.Bars.PopupMenu
-        AddDefaultInstructionCommandsToPopUp(Me, DefaultExecutionOptions(project), vMenu, Me.Text)
+        ExtensionesDeTabla.AddDefaultInstructionCommandsToPopUp(Me, DefaultExecutionOptions(project), vMenu, Me.Text)
 
         DevExpress.Xpf.Bars.BarManager.SetDXContextMenu(Me, vMenu)
     End Sub

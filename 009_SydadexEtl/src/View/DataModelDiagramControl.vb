@@ -39,7 +39,7 @@ Namespace Sydadex.Etl.View
         ''' <summary>
         ''' Nodo raíz del diagrama. Es un DiagramNodeTableModelEtl con la tabla seleccionada.
         ''' </summary>
-        Private Shared ReadOnly RootNodePropertyKey As DependencyPropertyKey = DependencyProperty.RegisterReadOnly("RootNode", GetType(DiagramNodeTableModel), GetType(DataModelDiagramControl), New FrameworkPropertyMetadata(Nothing))
+        Private Shared ReadOnly RootNodePropertyKey As DependencyPropertyKey = DependencyProperty.RegisterReadOnly("RootNode", GetType(DiagramNodeTableModel), GetType(DataModelDiagramControl), New FrameworkPropertyMetadata(Nothing, New PropertyChangedCallback(AddressOf OnRootNodePropertyChanged)))
         Public Shared ReadOnly RootNodeProperty As DependencyProperty = RootNodePropertyKey.DependencyProperty
         ''' <summary>
         ''' Lista de nodos hijos 
@@ -188,9 +188,26 @@ Namespace Sydadex.Etl.View
             TreeViewTables = FindTemplateElement(Of TreeViewExtendido)(Me, "PART_TreeViewTables")
             TreeViewDependantTables = FindTemplateElement(Of TreeViewExtendido)(Me, "PART_TreeViewDependantTables")
             DiagramView = FindTemplateElement(Of DiagramView)(Me, "PART_DiagramView")
+            ShowRootNode()
             ' Only a binding with another mode throws. With no binding, the ?. chain yields
             ' Nothing, the comparison yields Nothing, and If treats that as False.
             If GetBindingExpression(SelectedItemProperty)?.ParentBinding?.Mode <> BindingMode.OneWayToSource Then Throw New SydadexException(String.Format(ValmeZo.Language.Literals.ThePropertyParameterIsReadOnlyAndCannotBeSetByBinding, NameOf(SelectedDiagramTable)))
+        End Sub
+        ''' <summary>
+        ''' The diagram shows the root node (the selected table), expanded; a new root replaces the old diagram.
+        ''' </summary>
+        Private Shared Sub OnRootNodePropertyChanged(dmdc As DataModelDiagramControl, e As DependencyPropertyChangedEventArgs)
+            dmdc.ShowRootNode()
+        End Sub
+        Private Sub ShowRootNode()
+            If DiagramView Is Nothing Then Return
+            DiagramView.Nodes.Clear()
+            DiagramView.Links.Clear()
+            If RootNode IsNot Nothing Then
+                DiagramView.AddNodo(RootNode)
+                RootNode.Expandir()
+            End If
+            DiagramView.UpdateDiagramView()
         End Sub
         ''' <summary>
         ''' Actualiza el modelo de datos configurado

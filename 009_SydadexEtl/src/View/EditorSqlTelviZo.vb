@@ -207,7 +207,7 @@ Namespace Sydadex.Etl.View
         Protected Overrides Iterator Function GetInstructionCommands(i As IStatement, containerCodeBlock As CodeBlock) As IEnumerable(Of Comando)
             Yield New Comando(Literals.Execute, Sub() ValidExecutionOptions.CreateExecutionHandler.ExecuteNonQuery(i.RenreVo), Nothing)
 
-            If i.Type = InstructionType.Create_Process Then
+            If i.Type = InstructionType.CreateProcedure Then
                 Yield New Comando("DROP PROCEDURE", Sub() ValidExecutionOptions.CreateExecutionHandler.ExecuteNonQuery($"DROP PROCEDURE {i.MainIdentifier.FullName}"), Nothing)
             ElseIf i.Type = InstructionType.Insert Then
                 ' The row previews prefix the statement's own text with a select list. Only this

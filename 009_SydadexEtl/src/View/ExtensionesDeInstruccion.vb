@@ -61,7 +61,7 @@ Namespace Sydadex.Etl.View
 
                 Yield New Comando(Literals.StatisticsOfTheResult,
                                   Sub()
-                                      PanelDataTableStatistics.Show(i, p.CreateEngineContext())
+                                      PanelDataTableStatistics.ShowDialog(i, p.CreateEngineContext())
                                   End Sub)
             End If
 

@@ -57,7 +57,7 @@ Friend Module ExtensionesDeTabla
     <Runtime.CompilerServices.Extension>
     Public Sub AddDefaultInstructionCommandsToPopUp(desde As FrameworkElement, executionOptions As ProjectExecutionOptions, popUp As DevExpress.Xpf.Bars.PopupMenu, idText As String)
         ' An empty command sequence adds no items to the popup.
-        popUp.Items.AddRange(CreateDefaultInstructionCommands(desde, executionOptions, idText).CreateBarItems)
+        popUp.Items.AddRange(DXFunctions.CreateBarItems(CreateDefaultInstructionCommands(desde, executionOptions, idText)))
     End Sub
 
     ''' <summary>

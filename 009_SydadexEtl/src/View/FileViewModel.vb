@@ -326,11 +326,11 @@ Partial Public Class FileViewModel
     End Sub
 
     Public Property SoloLecturaCommand As Comando = New Comando(AddressOf CambiarSoloLectura)
-    Public Property CopiarNombreCompletoArchivoCommand As Comando = New Comando(CopyFileFullPath, Sub() FileInfo.CopyFullPath(), Function() FileInfo IsNot Nothing)
-    Public Property CopiarNombreArchivoCommand As Comando = New Comando(CopyFileName, Sub() FileInfo.CopyFileName(), Function() FileInfo IsNot Nothing)
-    Public Property CopiarRutaArchivoCommand As Comando = New Comando(CopyFolderPath, Sub() FileInfo.CopyDirectoryPath(), Function() FileInfo IsNot Nothing)
+    Public Property CopiarNombreCompletoArchivoCommand As Comando = New Comando(CopyFileFullPath, Sub() SystemClipboard.Copy(FileInfo.FullName), Function() FileInfo IsNot Nothing)
+    Public Property CopiarNombreArchivoCommand As Comando = New Comando(CopyFileName, Sub() SystemClipboard.Copy(FileInfo.Name), Function() FileInfo IsNot Nothing)
+    Public Property CopiarRutaArchivoCommand As Comando = New Comando(CopyFolderPath, Sub() SystemClipboard.Copy(FileInfo.DirectoryName), Function() FileInfo IsNot Nothing)
     Public Property RecargarDesdeDiscoCommand As Comando = New Comando(ReloadFromDisc, AddressOf RecargarDesdeDisco, Function() FileInfo IsNot Nothing AndAlso Modificado)
-    Public Property AbrirUbicacionCommand As Comando = New Comando(OpenFileLocation, Sub() FileInfo.AbrirUbicacion(), Function() FileInfo IsNot Nothing)
+    Public Property AbrirUbicacionCommand As Comando = New Comando(OpenFileLocation, Sub() Common.ExtensionesDeFileInfo.OpenInExplorer(FileInfo), Function() FileInfo IsNot Nothing)
     Public Property OpenWithTextEditorCommand As Comando = New Comando(OpenInTextEditor, Sub() FileInfo.OpenWithTextEditor(), Function() FileInfo IsNot Nothing)
     Public Property GuardarComoCommand As Comando = New Comando(SaveAs, AddressOf GuardarComo, Function() FileInfo IsNot Nothing)
     ''' <summary>
@@ -660,7 +660,7 @@ Partial Public Class FileViewModel
     Private Sub RenameOldBackupFile(oldBackupFile As IO.FileInfo)
         ' IsSameFile prevents renaming a backup onto itself, and a failed rename is ignored.
         If oldBackupFile IsNot Nothing AndAlso oldBackupFile.ExistsNow AndAlso Not oldBackupFile.IsSameFile(FileInfoBackup) Then
-            [Try](Sub() oldBackupFile.Renombrar(FileInfoBackup))
+            [Try](Sub() oldBackupFile.MoveTo(FileInfoBackup.FullName))
         End If
     End Sub
 

@@ -33,12 +33,12 @@ Public Class InstructionControl
 
     ''' <summary>
     ''' This runs on every Instruction change. A missing Instruction or an empty sub-instruction
-    ''' list yields Nothing. A subgrupoquery holding exactly one child is unwrapped to that child,
+    ''' list yields Nothing. A query (SelectStatement, the union of its selects) holding exactly one child is unwrapped to that child,
     ''' only one level deep. With zero or several children the group itself is kept.
     ''' </summary>
     Private Shared Sub OnInstructionChanged(ic As InstructionControl, e As DependencyPropertyChangedEventArgs)
         Dim sub0 = ic.Instruction?.SubInstrucciones?.FirstOrDefault
-        If sub0?.Type = InstructionType.subgrupoquery AndAlso sub0.SubInstrucciones.Count = 1 Then
+        If sub0?.Type = InstructionType.SelectStatement AndAlso sub0.SubInstrucciones.Count = 1 Then
             sub0 = sub0.SubInstrucciones.Single
         End If
         ic.FirstSubInstruction = sub0

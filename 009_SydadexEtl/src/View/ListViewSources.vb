@@ -79,7 +79,7 @@ Public Class ListViewSources
   ''' <summary>
   ''' The predicate limits Edit to IDataSource items. Catalog definitions can only be deleted.
   ''' </summary>
-  Public ReadOnly Property EditConnectionCommand As New Wpf.Comando(Literals.Edit, Sub(source As ISource) Edit(source), Function(source) TypeOf source Is IDataSource) With {.BindVisibility = True}
+  Public ReadOnly Property EditConnectionCommand As New Wpf.Comando(Literals.Edit, Sub(source As ISource) EditCommand.Execute(source), Function(source) TypeOf source Is IDataSource) With {.BindVisibility = True}
   Public ReadOnly Property NewCatalogCommand As New Wpf.Comando(Literals.NewCatalog, Sub() NewCatalog())
 
   Private Sub NewConnection()

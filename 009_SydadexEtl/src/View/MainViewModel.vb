@@ -742,7 +742,7 @@ Public Class MainViewModel
         Dim opt = New SaveFileDialogOptions()
         opt.DefaultExtension = FileExtensions.Csv
         opt.Extensions = {FileExtensions.Csv}
-        opt.DefaultFileName = ValmeZo.Language.Literals.Sources
+        opt.DefaultFileName = ValmeZo.Language.Literals.DataSources
         Dim csvFile = SaveFileDialog.SelectFile(opt)
         If csvFile Is Nothing Then Return
 

@@ -49,7 +49,7 @@ Public Class NodeApiCatalogDefinition
 
     Private Sub Delete()
         ' The node is removed only after the user confirms.
-        If UserInteraction.Question(ValmeZo.Language.Literals.AskDeleteParameterBetweenQuotes.FormatString(Item.Name)) Then Me.RemoveFromParent()
+        If UserInteraction.Question(ValmeZo.Language.Literals.AskDeleteParameterBetweenQuotes.ToFormatDotNet(Item.Name)) Then Me.RemoveFromParent()
     End Sub
 
 End Class

@@ -21,7 +21,7 @@ Public Class NodeApiService
         Comandos = {NewCategoryCommand}
     End Sub
 
-    Private ReadOnly _UpdateViewModeCommand As New Comando(Sub(mode As ApiServiceEditorViewMode) Me.TreeViewExtendido().TodosLosSubNodos(Of NodeEndpoint)(False).ForEach(Sub(node) node.UpdateViewMode(mode)))
+    Private ReadOnly _UpdateViewModeCommand As New Comando(Sub(mode As ApiServiceEditorViewMode) Me.TodosLosSubNodos(Of NodeEndpoint)(False).ForEach(Sub(node) node.UpdateViewMode(mode)))
     Public ReadOnly Property UpdateViewModeCommand As Comando
         Get
             Return _UpdateViewModeCommand

@@ -16,7 +16,7 @@ Public Class NodeDataModelEtl
     Public Sub New(model As IDataModel, p As Proyecto)
         MyBase.New(model)
         Me.Project = p
-        Me.Comandos = Commands(model, p, Me)
+        Me.Comandos = model.Commands(p, Me)
         If TypeOf model Is BulkAction Then
             Me.ConstructorNodos = Function(o) New NodeEditableTableModel(o, model, p)
         Else
@@ -28,7 +28,7 @@ Public Class NodeDataModelEtl
         If TypeOf DataModel Is BulkAction Then
             ' Tables gets a new list rather than being changed in place. A null list counts as
             ' empty.
-            DataModel.Cast(Of BulkAction).Tables = DataModel.Cast(Of BulkAction).Tables.EmptyIfNull.ConcatOne(Of TableModel)(item).ToList
+            DataModel.Cast(Of BulkAction).Tables = DataModel.Cast(Of BulkAction).Tables.EmptyIfNull.ConcatOne(item).ToList
         End If
     End Sub
 
@@ -43,13 +43,13 @@ Public Class NodeDataModelEtl
     End Sub
 
     Public Sub RemoveItemFromModel(item As ITableModel) Implements INodeContainer(Of ITableModel).RemoveItemFromModel
-        If TypeOf DataModel Is BulkAction Then DataModel.Cast(Of BulkAction).Tables = DataModel.Cast(Of BulkAction).Tables.ExceptOne(Of TableModel)(item).ToList
+        If TypeOf DataModel Is BulkAction Then DataModel.Cast(Of BulkAction).Tables = DataModel.Cast(Of BulkAction).Tables.ExceptOne(item).ToList
     End Sub
 
     Public Overrides Sub Actualizar()
         ' Commands are rebuilt and the popup items cleared before the base refresh, so the menu
         ' matches the current model.
-        Me.Comandos = Commands(Me.DataModel, Me.Project, Me)
+        Me.Comandos = Me.DataModel.Commands(Me.Project, Me)
         Me.PopupItems = Nothing
         MyBase.Actualizar()
     End Sub

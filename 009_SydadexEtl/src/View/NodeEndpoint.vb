@@ -91,7 +91,7 @@ Public Class NodeEndpoint
     End Sub
 
     Private Sub Delete()
-        If UserInteraction.Question(ValmeZo.Language.Literals.AskDeleteParameterBetweenQuotes.FormatString(Item.Path)) Then Me.RemoveFromParent()
+        If UserInteraction.Question(ValmeZo.Language.Literals.AskDeleteParameterBetweenQuotes.ToFormatDotNet(Item.Path)) Then Me.RemoveFromParent()
     End Sub
 
     Public Sub UpdateViewMode(newViewMode As ApiServiceEditorViewMode)

@@ -32,7 +32,7 @@ Namespace Sydadex.Etl.View
 		Public Sub New(p As Proyecto, routine As RoutineInfo, ds As Sql.IDataSource)
 			MyBase.New(routine)
 			' Instruction is looked up again each time the command is checked or run.
-			OpenFileCommand = New Comando(Literals.Open, Sub() AbrirEnEditor(Me, Instruction), Function() Instruction IsNot Nothing)
+			OpenFileCommand = New Comando(Literals.Open, Sub() Me.AbrirEnEditor(Instruction), Function() Instruction IsNot Nothing)
 			' Runs the procedure by name with no arguments, and is enabled only for procedures.
 			ExecuteCommand = New Comando(Literals.Execute, Sub() Project.ExecutionHandler(DataSource).ExecuteNonQuery($"EXEC {Me.Routine.FullName}"), Function() Not Me.Routine.IsFunction)
 			DropCommand = New Comando(Literals.Delete, AddressOf DropRoutine, Nothing) With {.Icono = Recursos.BitmapImage("/Resources/img/16x16/delete2.png")}

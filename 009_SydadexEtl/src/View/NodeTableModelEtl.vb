@@ -13,7 +13,7 @@ Public Class NodeTableModelEtl
         ' Tables here cannot receive dropped items. Their commands come from the project's
         ' execution options.
         Me.Dropable = False
-        Me.Comandos = CreateDefaultInstructionCommands(Me, table.ProjectExecutionOptions(p), table.Identifier.FullName)
+        Me.Comandos = Me.CreateDefaultInstructionCommands(table.ProjectExecutionOptions(p), table.Identifier.FullName)
     End Sub
 
 End Class

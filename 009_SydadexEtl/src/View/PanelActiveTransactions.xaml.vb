@@ -30,7 +30,7 @@ Public Class PanelActiveTransactions
             ' is shown in the SQL view and not retried.
             If SelectedView = PanelActiveTransactionsViews.Sql AndAlso _Sql.IsNullOrEmpty Then
                 Try
-                    _Sql = RenreVo.ToStatements(Nothing).Transpile(Nothing).JoinSpacedLines
+                    _Sql = RenreVo.ToStatements(Nothing).Transpile(CType(Nothing, EngineContext)).JoinSpacedLines
 
                 Catch ex As Exception
                     _Sql = ex.FullStackTrace.CommentSql

@@ -97,7 +97,7 @@ Partial Public Class PanelApiServiceProperties
                 ' Users are queried once per dialog; later visits to the Users view reuse the
                 ' table.
                 If Me.Users Is Nothing Then
-                    Me.Users = ValmeZo.ExtensionesDeString.ExecuteQuery(SydadexViewName.VIEW_API_SEARCH_PARAMETER.SelectAllSql(Nothing),
+                    Me.Users = ValmeZo.ExtensionesDeString.ExecuteQuery(SydadexViewName.Users.SelectAllSql(Nothing),
                                                                              Me.Project.ExecutionHandler.CreateEngineContext)
                 End If
             End If

@@ -84,13 +84,13 @@ Partial Public Class PanelEnvironment : Inherits PanelBase
     End Sub
 
     Public Overrides Function GuardarCambios() As Boolean
-        If IsNullOrEmpty(Me.Name) Then
+        If String.IsNullOrEmpty(Me.Name) Then
             Box(Literals.ANameForThisEnvironmentMustBeEstablished)
             Return False
         End If
         ' A missing default connection only warns. A default that names no existing connection
         ' blocks the save.
-        If IsNullOrEmpty(Me.DefaultConnectionName) Then
+        If String.IsNullOrEmpty(Me.DefaultConnectionName) Then
             BoxWarning(Literals.NoDefaultConnectionHasBeenSelected)
         Else
             ' The connection name must match exactly, by string equality.

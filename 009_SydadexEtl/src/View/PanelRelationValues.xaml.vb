@@ -98,7 +98,7 @@ Partial Public Class PanelRelationValues
     ''' </summary>
     Public Class NodeRowDescriptionsRoot
         Inherits Wpf.Nodo
-        Implements Wpf.INodeContainerRejectChildren(Of RowDescription)
+        Implements Wpf.INodeContainer(Of RowDescription), Wpf.INodeContainerRejectChildren(Of RowDescription)
 
         Public Sub New(panel As PanelRelationValues)
             MyBase.New
@@ -124,14 +124,14 @@ Partial Public Class PanelRelationValues
 
         Private ReadOnly OwnerPanel As PanelRelationValues
 
-        Public Sub AddItemInModel(item As RowDescription) Implements Wpf.INodeContainerRejectChildren(Of RowDescription).AddItemInModel
+        Public Sub AddItemInModel(item As RowDescription) Implements Wpf.INodeContainer(Of RowDescription).AddItemInModel
             OwnerPanel.ChangeRowParent(item, Nothing)
         End Sub
 
         ''' <summary>
         ''' The index row is ignored: only the parent changes, and sibling order is not kept.
         ''' </summary>
-        Public Sub InsertItemInModel(item As RowDescription, indexItem As RowDescription) Implements Wpf.INodeContainerRejectChildren(Of RowDescription).InsertItemInModel
+        Public Sub InsertItemInModel(item As RowDescription, indexItem As RowDescription) Implements Wpf.INodeContainer(Of RowDescription).InsertItemInModel
             OwnerPanel.ChangeRowParent(item, Nothing)
         End Sub
 
@@ -139,7 +139,7 @@ Partial Public Class PanelRelationValues
         ''' Nothing is done on removal; the receiving container's Add or Insert call already
         ''' reassigns the parent.
         ''' </summary>
-        Public Sub RemoveItemFromModel(item As RowDescription) Implements Wpf.INodeContainerRejectChildren(Of RowDescription).RemoveItemFromModel
+        Public Sub RemoveItemFromModel(item As RowDescription) Implements Wpf.INodeContainer(Of RowDescription).RemoveItemFromModel
 
         End Sub
 

@@ -102,7 +102,7 @@ Partial Public Class PanelTableProperties
                 ' {Table.Identifier} is inserted through its string form. For example, translated
                 ' SQL "X" yields "SELECT X FROM " followed by that text.
                 Dim testquery = $"SELECT {executableExpression.RenreVo} FROM {Table.Identifier}"
-                DataSource.ExecuteQuery(testquery, Nothing, Nothing)
+                DataSource.ExecuteQuery(testquery)
                 DataSource.SetExtendedPropertyOnTable(Table.Identifier, "DESCRIPTION_EXPRESSION", DescriptionExpression)
             Else
                 DataSource.DropTableExtendedPropertyIfExists(Table.Identifier, "DESCRIPTION_EXPRESSION")

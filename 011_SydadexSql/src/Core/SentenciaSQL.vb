@@ -86,7 +86,7 @@ Friend Class SentenciaSQL
         Dim withs = TodosLosWithsLimpios(config).ToList
         If withs.Count = 0 Then Return cuerpo
         ' A WITH item is a query inside parentheses: its statement terminator stays out.
-        Dim items = withs.Select(Function(w) $"{w.Nombre.EncorchetaSiToca} AS ({vbCrLf}{w.SqlSinWith(config).TrimCrLf.TrimEnd(";"c).Tabulado}{vbCrLf})")
+        Dim items = withs.Select(Function(w) $"{w.Nombre.EncorchetaSiToca(config)} AS ({vbCrLf}{w.SqlSinWith(config).TrimCrLf.TrimEnd(";"c).Tabulado}{vbCrLf})")
         Return $"WITH {String.Join("," & vbCrLf, items)}{vbCrLf}{cuerpo}"
     End Function
 

@@ -99,6 +99,11 @@ Friend Class ExecuteStm
     End Sub
 
     Friend Overrides Function SqlCode(config As Config) As SqlString
+        ' PostgreSQL and the dialects like it call a procedure as CALL name(parameters).
+        If config.IsSql AndAlso Result Is Nothing AndAlso config.Dialect.CallsProcedures Then
+            Dim arguments = If(Parameters Is Nothing OrElse Parameters.Count = 0, "", Parameters.Code(config).SQL)
+            Return $"CALL {ProcedureName.Code(config).SQL}({arguments})"
+        End If
         Dim sb As New Text.StringBuilder("EXECUTE ")
         If Result IsNot Nothing Then sb.Append($"{Result.Code(config)}=")
         sb.Append(ProcedureName.Code(config).SQL)

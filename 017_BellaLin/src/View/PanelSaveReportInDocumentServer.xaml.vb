@@ -30,8 +30,9 @@ Partial Public Class PanelSaveReportInDocumentServer
         OriginalServer = AvailableServers.FirstOrDefault(Function(s) root IsNot Nothing AndAlso s.Reports Is root)
         SelectedServer = If(OriginalServer, AvailableServers.FirstOrDefault())
         If OriginalServer IsNot Nothing Then SelectedReportDefinition = dashboard.ReportDefinition
-        AddHandler Config.AvailableDocumentServersChanged, AddressOf OnAvailableDocumentServerChanged
-        AddHandler Unloaded, Sub() RemoveHandler Config.AvailableDocumentServersChanged, AddressOf OnAvailableDocumentServerChanged
+        Dim serversChanged As EventHandler = Sub(s, e) OnAvailableDocumentServerChanged()
+        AddHandler Config.AvailableDocumentServersChanged, serversChanged
+        AddHandler Unloaded, Sub() RemoveHandler Config.AvailableDocumentServersChanged, serversChanged
         EstablecerViewModel(Me, False)
     End Sub
 

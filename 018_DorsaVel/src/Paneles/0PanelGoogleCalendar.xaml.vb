@@ -22,7 +22,7 @@ Namespace Paneles
             DeleteAccessTokenCommand = New Comando("Delete Token", Sub() DeleteAccessToken())
         End Sub
 
-        <Commands.ModelProperty>
+        <ModelProperty>
         Public ReadOnly Property CalendarID As String
             Get
                 Return SelectedCalendar?.Id
@@ -45,7 +45,7 @@ Namespace Paneles
             Get
                 If SelectedCalendar IsNot Nothing Then
                     ' The ID is URL-encoded before being placed in the query string.
-                    Return String.Format("https://calendar.google.com/calendar/embed?src={0}", SelectedCalendar.Id.UrlEncoded).ToUri
+                    Return String.Format("https://calendar.google.com/calendar/embed?src={0}", SelectedCalendar.Id.UrlQueryParameterEncode).ToUri
                 End If
                 Return Nothing
             End Get
@@ -69,7 +69,7 @@ Namespace Paneles
             If AccessToken.IsNullOrEmpty Then
                 CalendarList = {}
             Else
-                CalendarList = Data.GoogleCalendar.CreateCalendarService.CalendarList.List().Execute.Items
+                CalendarList = DralaZa.GoogleCalendar.CreateCalendarService.CalendarList.List().Execute.Items
             End If
         End Sub
 
@@ -79,14 +79,14 @@ Namespace Paneles
 
         Private Sub ChangeAccesToken()
             ' The list is reloaded so it reflects the account of the new token.
-            Data.GoogleCalendar.CreateNewToken()
+            DralaZa.GoogleCalendar.CreateNewToken()
             UpdateCalendarList()
         End Sub
 
         Public ReadOnly Property DeleteAccessTokenCommand As Comando
 
         Private Sub DeleteAccessToken()
-            Data.GoogleCalendar.DeleteCurrentToken()
+            DralaZa.GoogleCalendar.DeleteCurrentToken()
             UpdateCalendarList()
         End Sub
 

@@ -31,7 +31,7 @@ Namespace Paneles
 
         Public ReadOnly Property AccessString As String
             Get
-                Return If(IsPrivate, _Private, _Public)
+                Return If(IsPrivate, Literals._Private, Literals._Public)
             End Get
         End Property
 
@@ -58,11 +58,11 @@ Namespace Paneles
             Get
                 Dim sb As New StringBuilder()
                 If LastEventDetailed Is Nothing Then
-                    sb.AppendLine(String.Format("{0} {1}", StartDateColon, LastEvent?.StartDate))
-                    sb.AppendLine(String.Format("{0} {1}", EndDateColon, LastEvent?.EndDate))
+                    sb.AppendLine(String.Format("{0} {1}", Literals.StartDateColon, LastEvent?.StartDate))
+                    sb.AppendLine(String.Format("{0} {1}", Literals.EndDateColon, LastEvent?.EndDate))
                 Else
-                    sb.AppendLine(String.Format("{0} {1}", StartDateColon, LastEventDetailed?.StartDate))
-                    sb.AppendLine(String.Format("{0} {1}", EndDateColon, LastEventDetailed?.EndDate))
+                    sb.AppendLine(String.Format("{0} {1}", Literals.StartDateColon, LastEventDetailed?.StartDate))
+                    sb.AppendLine(String.Format("{0} {1}", Literals.EndDateColon, LastEventDetailed?.EndDate))
                 End If
                 Return sb.ToString().TrimAllWhitespace
             End Get

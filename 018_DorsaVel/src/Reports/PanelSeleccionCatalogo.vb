@@ -297,9 +297,9 @@ Partial Public Class PanelSeleccionCatalogo
         Catch ex As Exception
             CatalogString = Nothing
             Dim docEx = New ReadingCatalogException(ex, CatalogDefinitionSeleccionado.Location, CatalogDefinitionSeleccionado.FileName)
-            ' If default credentials could be configured, the whole check runs again from the
+            ' If a sign-in gave new credentials, the whole check runs again from the
             ' start, including validating the selection.
-            If docEx.TryConfigureDefaultCredentials Then
+            If docEx.SignInWithSydadexIfNeeded().SyncResult() Then
                 Return Me.GuardarCambios()
             Else
                 UserInteraction.Box(docEx)

@@ -7,7 +7,7 @@ Imports DorsaVel.Controls
 Namespace RestApi
 Public Class ListViewApiEndpoints
 
-    Inherits ListViewBase(Of ApiEndpoint)
+    Inherits ListViewBase(Of Endpoint)
 
     ''' <summary>
     ''' Catalog is a dependency property so it can be bound; the panel receives it on both create
@@ -31,7 +31,7 @@ Public Class ListViewApiEndpoints
     ''' </summary>
     Shared Sub New()
 
-        ListViewBase(Of ApiEndpoint).OverrideTemplate(GetType(ListViewApiEndpoints))
+        ListViewBase(Of Endpoint).OverrideTemplate(GetType(ListViewApiEndpoints))
 
         Dim vis As New FrameworkElementFactory(GetType(ImagenConTexto))
         vis.SetValue(ImagenConTexto.ImageSourceProperty, Recursos.BitmapImage("/Resources/img/16x16/cube_green.png"))
@@ -41,7 +41,7 @@ Public Class ListViewApiEndpoints
         Dim template As New DataTemplate
         template.VisualTree = vis
 
-        ListViewBase(Of ApiEndpoint).ItemTemplatePropertyKey.OverrideMetadata( _
+        ListViewBase(Of Endpoint).ItemTemplatePropertyKey.OverrideMetadata( _
             GetType(ListViewApiEndpoints), New FrameworkPropertyMetadata(template))
     End Sub
 
@@ -57,8 +57,8 @@ Public Class ListViewApiEndpoints
         Me.EditCommand.Name = Literals.EditEndpoint
     End Sub
 
-    Protected Overrides Function CreateNewItem() As ApiEndpoint
-        Dim de As New ApiEndpoint
+    Protected Overrides Function CreateNewItem() As Endpoint
+        Dim de As New Endpoint
         ' Returns the new endpoint only when the panel's Show returns True; otherwise Nothing.
         If PanelApiEndpoint.Show(de, Catalog) Then Return de
         Return Nothing
@@ -66,7 +66,7 @@ Public Class ListViewApiEndpoints
     ''' <summary>
     ''' The panel edits the item in place; this always returns Nothing, whatever the panel's result.
     ''' </summary>
-    Protected Overrides Function EditItem(item As ApiEndpoint) As ApiEndpoint
+    Protected Overrides Function EditItem(item As Endpoint) As Endpoint
         PanelApiEndpoint.Show(item, Catalog)
         Return Nothing
     End Function

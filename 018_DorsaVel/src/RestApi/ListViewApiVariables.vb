@@ -6,7 +6,7 @@ Imports DorsaVel.Controls
 Namespace RestApi
 Public Class ListViewApiVariables
 
-    Inherits ListViewBase(Of ApiVariable)
+    Inherits ListViewBase(Of SqlVariable)
 
     Public Shared ReadOnly CatalogProperty As DependencyProperty = DependencyProperty.Register("Catalog", GetType(Common.ICommonCatalog), GetType(ListViewApiVariables))
 
@@ -25,7 +25,7 @@ Public Class ListViewApiVariables
     ''' </summary>
     Shared Sub New()
 
-        ListViewBase(Of ApiVariable).OverrideTemplate(GetType(ListViewApiVariables))
+        ListViewBase(Of SqlVariable).OverrideTemplate(GetType(ListViewApiVariables))
 
         Dim vis As New FrameworkElementFactory(GetType(ImagenConTexto))
         vis.SetValue(ImagenConTexto.ImageSourceProperty, Recursos.BitmapImage("/Resources/img/16x16/message.png"))
@@ -35,7 +35,7 @@ Public Class ListViewApiVariables
         Dim template As New DataTemplate
         template.VisualTree = vis
 
-        ListViewBase(Of ApiVariable).ItemTemplatePropertyKey.OverrideMetadata( _
+        ListViewBase(Of SqlVariable).ItemTemplatePropertyKey.OverrideMetadata( _
            GetType(ListViewApiVariables), New FrameworkPropertyMetadata(template))
 
     End Sub
@@ -59,8 +59,8 @@ Public Class ListViewApiVariables
 
     End Sub
 
-    Protected Overrides Function CreateNewItem() As ApiVariable
-        Dim de As New ApiVariable
+    Protected Overrides Function CreateNewItem() As SqlVariable
+        Dim de As New SqlVariable
         ' Returns the new variable only when the panel's Show returns True; otherwise Nothing.
         If PanelApiVariable.Show(de, Catalog) Then Return de
         Return Nothing
@@ -69,7 +69,7 @@ Public Class ListViewApiVariables
     ''' <summary>
     ''' The panel edits the item in place; the result is ignored and Nothing is returned.
     ''' </summary>
-    Protected Overrides Function EditItem(item As ApiVariable) As ApiVariable
+    Protected Overrides Function EditItem(item As SqlVariable) As SqlVariable
         PanelApiVariable.Show(item, Catalog)
 
         Return Nothing
@@ -78,7 +78,7 @@ Public Class ListViewApiVariables
     ''' <summary>
     ''' Removes the item straight from DataTarget; this override asks nothing first.
     ''' </summary>
-    Public Overrides Sub Delete(item As ApiVariable)
+    Public Overrides Sub Delete(item As SqlVariable)
         MyBase.DataTarget.Remove(item)
     End Sub
 

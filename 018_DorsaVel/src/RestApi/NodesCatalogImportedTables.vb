@@ -70,7 +70,7 @@ Friend Class NodeCatalogImportedField
         ' An empty data type leaves the type icon Nothing. Icons always has two slots, and either
         ' may be Nothing.
         If Field.DataType.NotIsNullOrEmpty Then
-            ImageType = Field.DataType.ToSqlDbDatatype.Icon
+            ImageType = Field.DataType.ToDataType.Icon
         End If
 
         Icons = {ImageColumn, ImageType}

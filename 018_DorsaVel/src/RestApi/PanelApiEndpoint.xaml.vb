@@ -17,10 +17,10 @@ Namespace RestApi
         Implements IBusinessItemReceiver
 
         <ModelProperty> Public Property Name As String
-        <ModelProperty> Public Property Route As String
+        <ModelProperty> Public Property Path As String
         <ModelProperty> Public Property Data As ApiData
 
-        Public Property Variables As IEnumerable(Of ApiVariable)
+        Public Property Variables As IEnumerable(Of SqlVariable)
 
         Public ReadOnly Property VariablesText As String
             Get
@@ -48,9 +48,9 @@ Namespace RestApi
 
         Public ReadOnly Property Catalog As ICommonCatalog
 
-        Private ReadOnly ApiEndpoint As ApiEndpoint
+        Private ReadOnly ApiEndpoint As Endpoint
 
-        Private Sub New(api As ApiEndpoint, cat As ICommonCatalog)
+        Private Sub New(api As Endpoint, cat As ICommonCatalog)
             MyBase.New("Endpoint")
             InitializeComponent()
             ApiEndpoint = api
@@ -75,7 +75,7 @@ Namespace RestApi
             Return MyBase.GuardarCambios
         End Function
 
-        Public Shared Function Show(apiEndpoint As ApiEndpoint, cat As ICommonCatalog) As Boolean
+        Public Shared Function Show(apiEndpoint As Endpoint, cat As ICommonCatalog) As Boolean
             Return VentanaBase.MostrarVentana(New PanelApiEndpoint(apiEndpoint, cat))
         End Function
 

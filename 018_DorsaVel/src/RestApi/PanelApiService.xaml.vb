@@ -34,7 +34,7 @@ Namespace RestApi
             End Set
         End Property
         Public Property Catalog As ICommonCatalog
-        Public ReadOnly Property Endpoints As ObservableCollection(Of ApiEndpoint)
+        Public ReadOnly Property Endpoints As ObservableCollection(Of Endpoint)
 
         Private ReadOnly ApiService As ApiService
 
@@ -44,13 +44,13 @@ Namespace RestApi
             InitializeComponent()
             ' The panel edits its own collection. ApiService.Endpoints is replaced by it only in
             ' GuardarCambios.
-            _Endpoints = New ObservableCollection(Of ApiEndpoint)(api.Endpoints.EmptyIfNull.SydadexClone)
+            _Endpoints = New ObservableCollection(Of Endpoint)(api.Endpoints.EmptyIfNull.SydadexClone)
             StartSize = New Size(500, 500)
             EstablecerViewModel(api, False)
         End Sub
 
         Public Overrides Function GuardarCambios() As Boolean
-            ApiService.Endpoints = Endpoints
+            ApiService.Endpoints = Endpoints.ToList
             Return MyBase.GuardarCambios
         End Function
 

@@ -19,7 +19,7 @@ Class PanelApiVariable
     Public Property ExpressionRenreVo As String
     Public ReadOnly Property Catalog As Common.ICommonCatalog
 
-    Private Sub New(variable As ApiVariable, cat As Common.ICommonCatalog)
+    Private Sub New(variable As SqlVariable, cat As Common.ICommonCatalog)
         MyBase.New(Literals.Variable)
 
         InitializeComponent()
@@ -50,7 +50,7 @@ Class PanelApiVariable
 
     End Function
 
-    Public Shared Function Show(variable As ApiVariable, cat As Common.ICommonCatalog) As Boolean
+    Public Shared Function Show(variable As SqlVariable, cat As Common.ICommonCatalog) As Boolean
         Return VentanaBase.MostrarVentana(New PanelApiVariable(variable, cat))
     End Function
 

@@ -56,10 +56,15 @@ Namespace Controls
             End If
         End Sub
 
+        ''' <summary>
+        ''' Saves into a document server when one is registered for the document's type (RegisterCustomSaveAsInDocumentServer);
+        ''' else in a file the user chooses.
+        ''' </summary>
         Public Sub SaveAs()
+            RaiseEvent BeforeSave(Me, EventArgs.Empty)
+            If Document.SaveAsInDocumentServer() IsNot Nothing Then Return
             Dim file = SaveFileDialog.SelectFile(New SaveFileDialogOptions With {.Title = Literals.SaveAs, .DefaultFileName = Document.DefaultFileName})
             If file Is Nothing Then Return
-            RaiseEvent BeforeSave(Me, EventArgs.Empty)
             Document.SaveAs(file.ToFileLocation)
         End Sub
 
