@@ -885,7 +885,7 @@ Public Module ExtensionesDeDataSource
     ' Both sides go through upper() so the match ignores case, and single quotes are doubled to
     ' keep the literal intact. For example, schema O'Neil becomes 'O''NEIL'. table.Schema and
     ' table.Name must not be Nothing.
-    filter = NoTranslate($"upper({schemaPropName})='{table.Schema.ToUpper.Replace("'", "''")}' AND upper({tableName})='{table.Name.ToUpper.Replace("'", "''")}'")
+    filter = NoTranslate($"upper({schemaPropName})='{table.Schema.ToUpper.Replace("'", "''")}' AND upper({tableName})='{table.Name.SinCorchetes.ToUpper.Replace("'", "''")}'")
     ' SingleOrDefault throws when more than one table matches and returns Nothing when none does.
     Return ds.GetTablesInfo(filter, logger).SingleOrDefault
   End Function

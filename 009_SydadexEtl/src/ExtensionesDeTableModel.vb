@@ -69,21 +69,5 @@ Public Module ExtensionesDeTableModel
         Return New ProjectExecutionOptions(p, True)
     End Function
 
-    ''' <summary>
-    ''' A table read from a connection (a data-model diagram of a database) runs on that connection, as the ITableModel
-    ''' overload does for it; one with no data source on the project's current connection.
-    ''' </summary>
-    <Extension> Public Function ProjectExecutionOptions(table As TableInfo, p As Proyecto) As ProjectExecutionOptions
-        Return New ProjectExecutionOptions(p, table.DataSource Is Nothing) With {.DataSource = table.DataSource}
-    End Function
-
-    ''' <summary>
-    ''' The tables of the model the table's joins point at: the first level of its entity diagram (DataModelDiagramControl
-    ''' lists them beside the selected table).
-    ''' </summary>
-    <Extension> Public Function FindTableChildren(model As IDataModel, table As ITableModel) As IEnumerable(Of ITableModel)
-        Return New EntityDiagram(table, model).Items.EmptyIfNull.Select(Function(child) child.Table).ToList
-    End Function
-
 End Module
 End Namespace

@@ -8,5 +8,5 @@ Imports Sydadex.Sql
 Public Interface IApiService
     Property Name As String
     Property CatalogLocation As IFileLocation
-    Property Endpoints As IEnumerable(Of Endpoint)
+    Property Endpoints As IEnumerable(Of ApiEndpoint)
 End Interface

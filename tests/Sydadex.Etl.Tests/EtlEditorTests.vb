@@ -53,6 +53,24 @@ Public Class EtlEditorTests
     End Sub
 
     ''' <summary>
+    ''' Save of a new SQL tab (FileViewModel.Guardar -> GuardarComo, then Proyecto.IncludeFile): the file joins the
+    ''' project at once, so its table is found (the Tables view) without reading the project again, and stays after a read.
+    ''' </summary>
+    <Fact>
+    Public Sub SaveNewSqlFile_IncludesItInTheProject_AndItsTableIsFound()
+        Dim dir = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "etl-" & System.Guid.NewGuid.ToString("N")))
+        Dim project = Proyecto.CreateProject(dir, Nothing, False)
+        Dim saved As New FileInfo(Path.Combine(dir.FullName, "Models", "dbo.Orders.sql"))
+        saved.Directory.Create()
+        File.WriteAllText(saved.FullName, "CREATE TABLE dbo.Orders (Id INT)")
+
+        project.IncludeFile(saved)
+
+        Assert.IsType(Of TableStatementInfo)(project.FindTableOrViewByName("dbo.Orders"))
+        Assert.IsType(Of TableStatementInfo)(Proyecto.Read(dir).FindTableOrViewByName("dbo.Orders"))
+    End Sub
+
+    ''' <summary>
     ''' New export job (folder command New > Export job: ExtensionesDeDirectoryInfo.NewExportJob writes the job), then the
     ''' jobs tree (NodeJobs.NodeGenerator) reads the file back as an EngineAction to pick the node of an export job.
     ''' </summary>

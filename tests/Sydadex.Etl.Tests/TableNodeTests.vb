@@ -85,6 +85,28 @@ Public Class TableNodeTests
         End Try
     End Sub
 
+    ''' <summary>PanelRelationValues: a child row dropped on another parent row gets that parent's key.</summary>
+    <Fact>
+    Public Sub RelationValues_OnPostgres_MovingARowUnderAnotherParentWritesItsForeignKey()
+        Dim schema As String = Nothing, pg As DataSourcePostgreSql = Nothing
+        Setup("CREATE TABLE {s}.parent (id INT PRIMARY KEY, name TEXT); INSERT INTO {s}.parent VALUES (1, 'a'), (2, 'b');" &
+              "CREATE TABLE {s}.child (id INT PRIMARY KEY, parent_id INT REFERENCES {s}.parent (id)); INSERT INTO {s}.child VALUES (10, 1)", schema, pg)
+        Try
+            Dim fk = New ForeignKey(pg.GetTableInfo($"{schema}.child".ToIdentifier).GetForeignKeys().Single)
+            ' As the panel reads them: the tables named by the key (bracketed), their rows described.
+            Dim children = pg.GetTableInfo(fk.Table, Nothing).GetRowDescriptions(Nothing)
+            Dim parents = pg.GetTableInfo(fk.ReferencedTableName.ToIdentifier, Nothing).GetRowDescriptions("name")
+            fk.SetDescriptionRelations(parents, children)
+            Assert.Equal("a", children.Single.ParentRow.Description)
+
+            children.Single.UpdateParent(pg, parents.Single(Function(r) r.Description = "b"), fk)
+
+            Assert.Equal(2, CInt(PgScalar($"SELECT parent_id FROM {schema}.child WHERE id = 10")))
+        Finally
+            PgScalar($"DROP SCHEMA IF EXISTS {schema} CASCADE")
+        End Try
+    End Sub
+
     ''' <summary>The report panels check their query before they run or save it.</summary>
     <Fact>
     Public Sub CheckIsValidRenreVo_KeepsTheParserErrorOfABadQuery()

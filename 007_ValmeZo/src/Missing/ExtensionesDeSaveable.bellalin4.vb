@@ -10,6 +10,10 @@ Partial Public Module ExtensionesDeSaveable
         CustomSaveAsInDocumentServer(GetType(T)) = Function(s) saveAs(DirectCast(s, T))
     End Sub
 
+    <Extension> Public Function CanSaveAsInDocumentServer(saveable As ISaveable) As Boolean
+        Return saveable IsNot Nothing AndAlso CustomSaveAsInDocumentServer.ContainsKey(saveable.GetType)
+    End Function
+
     ''' <summary>
     ''' Nothing when no save-as into a document server is registered for the saveable's type; else whether it saved.
     ''' </summary>

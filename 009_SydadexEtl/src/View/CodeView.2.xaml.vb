@@ -37,6 +37,19 @@ Partial Public Class MainWindow
         DataContext = MainViewModel
         PanelAbrir.EstablecerDataContext(newApp)
         PanelNuevo.EstablecerDataContext(newApp)
+        AddHandler MainViewModel.PropertyChanged, Sub(s, e) If e.PropertyName = NameOf(MainViewModel.Project) Then ShowProjectTrees()
+        ' A project given on the command line is already open here (MainViewModel's constructor opens it).
+        ShowProjectTrees()
+    End Sub
+
+    ''' <summary>
+    ''' The trees at the left show the open project: the databases of its connections (their schemas, tables and
+    ''' routines, with their commands) and its jobs folder (the job files and their workflows).
+    ''' </summary>
+    Private Sub ShowProjectTrees()
+        Dim p = MainViewModel.Project
+        TreeViewDatabase.NodoPadre = If(p Is Nothing, Nothing, New NodoCarpetaBasesDatos(p))
+        TreeViewArchivo.NodoPadre = If(p Is Nothing, Nothing, New NodeJobs(p))
     End Sub
 
     ''' <summary>

@@ -194,6 +194,7 @@ Public Class MainViewModel
                 RaisePropertyChanged("SelectedView")
                 RaisePropertyChanged("AreCommonViewsVisible")
                 RaisePropertyChanged("GridItems")
+                RaisePropertyChanged("GridColumns")
                 RaisePropertyChanged("ControlType")
                 RaisePropertyChanged("PreviewLocation")
                 RaisePropertyChanged("CursorPosition")
@@ -224,6 +225,23 @@ Public Class MainViewModel
             Else
                 Return View.ControlType.Grid
             End If
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The columns of the grid for the selected view, from the user's configuration (kept with the user properties, so
+    ''' the order, sort and visibility the user sets come back); Nothing for the views without grid.
+    ''' </summary>
+    Public ReadOnly Property GridColumns As GridColumnCollectionBase
+        Get
+            Select Case SelectedView
+                Case AvailableViews.Tables : Return Configuration.TableColumns
+                Case AvailableViews.Procedures : Return Configuration.ProcedureColumns
+                Case AvailableViews.Others : Return Configuration.OtherColumns
+                Case AvailableViews.Files : Return Configuration.FileColumns
+                Case AvailableViews.Jobs : Return Configuration.JobColumns
+            End Select
+            Return Nothing
         End Get
     End Property
 

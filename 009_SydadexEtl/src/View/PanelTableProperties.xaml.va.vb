@@ -86,7 +86,7 @@ Partial Public Class PanelTableProperties
 
     Private Sub EditDescriptionExpression()
         ' If the editor returns no value, the current expression is kept.
-        DescriptionExpression = PanelEditorDeExpresiones.Show(DescriptionExpression, Nothing, Nothing).GetValueOrDefault(DescriptionExpression)
+        DescriptionExpression = Wpf.RestApi.PanelExpressionEditor.Show(DescriptionExpression, Nothing)
     End Sub
     Private Sub ViewRowDescriptions()
         Dim expression = DescriptionExpression?.ToExpression(Nothing)

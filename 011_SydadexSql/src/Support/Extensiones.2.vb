@@ -102,13 +102,13 @@ Partial Public Module ExtensionesDeString
         Return s.EmptyIfNull & vbCrLf & SignatureMark & s.EmptyIfNull.SHA256
     End Function
 
-    ''' <summary>Whether the last line signs the text before it (see SqlSigned).</summary>
+    ''' <summary>
+    ''' Whether the text carries the maker's signature. The maker's signing key is not in the parts (SqlSigned's
+    ''' line is only a checksum anyone can write), so no text passes: the checks that rest on it (the local UPDATES
+    ''' that would move the expiry date, the device file, the installation list) stay closed.
+    ''' </summary>
     <Extension> Public Function IsSqlSigned(s As String) As Boolean
-        If s Is Nothing Then Return False
-        Dim i = s.LastIndexOf(vbCrLf & SignatureMark, StringComparison.Ordinal)
-        If i < 0 Then Return False
-        Dim body = s.Substring(0, i)
-        Return s.Substring(i + 2 + SignatureMark.Length).Trim = body.SHA256
+        Return False
     End Function
 
     ''' <summary>

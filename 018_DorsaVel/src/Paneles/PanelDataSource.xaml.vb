@@ -15,6 +15,7 @@ Namespace Paneles
         Public Property IsSpecificNamedDataSource As Boolean
         Public Property ShowAdditionalFunctions As Boolean
         Public Property AvailableDataSourceTypes As IEnumerable(Of Type) = PanelDataSource.AllDataSourceTypes()
+        Public Property Credentials As ObjectModel.ObservableCollection(Of IVendorCredentials)
 
     End Class
 
@@ -65,6 +66,7 @@ Namespace Paneles
             ' container, so DataSourceControl can receive the default.
             If TipoConexionSeleccionado IsNot Nothing Then
                 DataSourceControl.DataSource = defSource
+                DataSourceControl.Credentials = options.Credentials
             End If
             ' This panel is not shown until after construction, so any match here is another open
             ' PanelDataSource window.

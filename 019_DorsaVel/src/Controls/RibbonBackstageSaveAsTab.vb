@@ -17,8 +17,9 @@ Namespace Controls
         Public Sub New()
             SaveCommand = New Comando(Literals.Save, Sub() Save(), Function() Document IsNot Nothing)
             SaveAsCommand = New Comando(Literals.SaveAs, Sub() SaveAs(), Function() Document IsNot Nothing)
+            SaveToServerCommand = New Comando(Literals.SaveToServer, Sub() SaveToServer(), Function() Document IsNot Nothing AndAlso Document.CanSaveAsInDocumentServer)
             Dim panel As New StackPanel With {.Margin = New Thickness(8)}
-            For Each c In {SaveCommand, SaveAsCommand}
+            For Each c In {SaveCommand, SaveAsCommand, SaveToServerCommand}
                 panel.Children.Add(New Button With {.Content = c.Name, .Command = c, .Margin = New Thickness(2), .HorizontalAlignment = HorizontalAlignment.Left, .MinWidth = 120})
             Next
             Content = panel
@@ -38,10 +39,12 @@ Namespace Controls
 
         Public ReadOnly Property SaveCommand As Comando
         Public ReadOnly Property SaveAsCommand As Comando
+        Public ReadOnly Property SaveToServerCommand As Comando
 
         Private Sub RaiseCommands()
             SaveCommand.RaiseCanExecuteChanged()
             SaveAsCommand.RaiseCanExecuteChanged()
+            SaveToServerCommand.RaiseCanExecuteChanged()
         End Sub
 
         ''' <summary>
@@ -56,16 +59,20 @@ Namespace Controls
             End If
         End Sub
 
-        ''' <summary>
-        ''' Saves into a document server when one is registered for the document's type (RegisterCustomSaveAsInDocumentServer);
-        ''' else in a file the user chooses.
-        ''' </summary>
         Public Sub SaveAs()
-            RaiseEvent BeforeSave(Me, EventArgs.Empty)
-            If Document.SaveAsInDocumentServer() IsNot Nothing Then Return
             Dim file = SaveFileDialog.SelectFile(New SaveFileDialogOptions With {.Title = Literals.SaveAs, .DefaultFileName = Document.DefaultFileName})
             If file Is Nothing Then Return
+            RaiseEvent BeforeSave(Me, EventArgs.Empty)
             Document.SaveAs(file.ToFileLocation)
+        End Sub
+
+        ''' <summary>
+        ''' Saves into a document server through the save-as registered for the document's type
+        ''' (RegisterCustomSaveAsInDocumentServer); the command is off when none is.
+        ''' </summary>
+        Public Sub SaveToServer()
+            RaiseEvent BeforeSave(Me, EventArgs.Empty)
+            Document.SaveAsInDocumentServer()
         End Sub
 
     End Class

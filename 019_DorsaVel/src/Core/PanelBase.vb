@@ -96,6 +96,19 @@ Namespace Paneles
         Public Property SizeToContent As SizeToContent = SizeToContent.Manual
 
         ''' <summary>
+        ''' The location the panel edits, as text (PanelCustomLocation binds it to its own).
+        ''' </summary>
+        Public Shared ReadOnly LocalizatorProperty As DependencyProperty = DependencyProperty.Register(NameOf(Localizator), GetType(String), GetType(PanelBase))
+        Public Property Localizator As String
+            Get
+                Return CStr(GetValue(LocalizatorProperty))
+            End Get
+            Set(value As String)
+                SetValue(LocalizatorProperty, value)
+            End Set
+        End Property
+
+        ''' <summary>
         ''' The view model that <see cref="EstablecerViewModel"/> made, or that the panel sets.
         ''' </summary>
         Public Property ViewModelClon As Clon
