@@ -12,7 +12,7 @@ Public Module AvailableViews
     Public ReadOnly Tables As New AvailableView(Literals.Tables, NameOf(Tables))
     Public ReadOnly Procedures As New AvailableView(Literals.Procedures, NameOf(Procedures))
     Public ReadOnly Others As New AvailableView(Literals.Others, NameOf(Others))
-    Public ReadOnly Sources As New AvailableView(Literals.DataSources, NameOf(Sources))
+    Public ReadOnly Sources As New AvailableView(Literals.Sources, NameOf(Sources))
     Public ReadOnly Files As New AvailableView(Literals.Files, NameOf(Files))
     Public ReadOnly Jobs As New AvailableView(Literals.Jobs, NameOf(Jobs))
 

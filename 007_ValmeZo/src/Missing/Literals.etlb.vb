@@ -5,6 +5,13 @@ Namespace Language
 Partial Public Class Literals
 
 
+    Public Shared ReadOnly Property Sources() As String
+        Get
+            Return ResourceManager.GetString("Sources", resourceCulture)
+        End Get
+    End Property
+
+
     Public Shared ReadOnly Property DataSources() As String
         Get
             Return ResourceManager.GetString("DataSources", resourceCulture)

@@ -760,7 +760,7 @@ Public Class MainViewModel
         Dim opt = New SaveFileDialogOptions()
         opt.DefaultExtension = FileExtensions.Csv
         opt.Extensions = {FileExtensions.Csv}
-        opt.DefaultFileName = ValmeZo.Language.Literals.DataSources
+        opt.DefaultFileName = ValmeZo.Language.Literals.Sources
         Dim csvFile = SaveFileDialog.SelectFile(opt)
         If csvFile Is Nothing Then Return
 
