@@ -15,6 +15,12 @@ Public Class PanelTableDiagram
         MyBase.New(Literals.Diagram)
         InitializeComponent()
         Me.RootNode = node
+        ' The diagram shows the root node (the table), expanded.
+        If node IsNot Nothing Then
+            diagram.AddNodo(node)
+            node.Expandir()
+            diagram.UpdateDiagramView()
+        End If
         ' The diagram opens at a fixed size of 935 by 580.
         StartSize = New Size(935, 580)
         AcceptIconVisible = False
