@@ -9,6 +9,8 @@ Public Class GenerateApiCacheAction
     Public Property ServiceLocation As String
     Public Property CacheLocation As String
     Public Property DeleteAll As Boolean
+    ''' <summary>The file store the cache goes to, instead of the service's FileStoreCache.</summary>
+    Public Property FileStoreName As String
 
     Public Overrides Sub Invoke(engine As EngineContext)
         Dim apiService As ApiService = Me.GetFileLocation(ServiceLocation, engine).SydadexDeserialize(Of ApiService)
@@ -19,7 +21,8 @@ Public Class GenerateApiCacheAction
         If Not apiService.Cacheable Then Throw New SydadexException("El servicio no está configurado para mantener cache")
         If cacheableEndpoints.Count = 0 Then Throw New SydadexException("El servicio no tiene ningún endpoint con cache")
 
-        Dim apiCacheLocation As IDirectoryLocation = If(apiService.FileStoreCache.IsNullOrEmpty, Nothing, engine.GetFileStoreDirectoryByName(apiService.FileStoreCache))
+        Dim storeName = If(FileStoreName.IsNullOrEmpty, apiService.FileStoreCache, FileStoreName)
+        Dim apiCacheLocation As IDirectoryLocation = If(storeName.IsNullOrEmpty, Nothing, engine.GetFileStoreDirectoryByName(storeName))
         ' An explicit CacheLocation overrides the cache folder named in the service.
         If CacheLocation IsNot Nothing Then apiCacheLocation = Me.GetDirectoryLocation(CacheLocation, engine)
         If DeleteAll Then apiCacheLocation.DeleteAllContent

@@ -128,11 +128,19 @@ Module ExtensionesDeFileInfo
 
     <Runtime.CompilerServices.Extension()>
     Private Sub GenerateApiServiceCache(file As FileInfo, p As Proyecto)
-        ' The action reads the service from its file; the cache goes to the service's FileStoreCache store.
         Dim action As New GenerateApiCacheAction With {.ServiceLocation = file.FullName}
-        ' The dialog exposes only DeleteAll, and the action runs only if the dialog returns True.
+        ' Prepend(Nothing) puts an empty first option in the list, so the user can pick no file
+        ' store.
+        Dim meta As New Dictionary(Of String, PropertyDisplayMetadata) From {
+                        {"FileStoreName", New PropertyDisplayMetadata With {
+                            .AvailableOptions = p.AvailableFileStoresNames.Prepend(Nothing)}
+                        }
+                   }
+        ' The dialog exposes only FileStoreName and DeleteAll, and the action runs only if the
+        ' dialog returns True.
         If Paneles.PanelEditObject.ShowDialog(action, New Paneles.PanelEditObjectOptions With {.Title = Literals.Cache,
-                                                                                              .DisplayProperties = {"DeleteAll"}
+                                                                                              .DisplayProperties = {"FileStoreName", "DeleteAll"},
+                                                                                              .PropertiesMetadata = meta
                                                                                               }) Then
             p.ExecuteInteractive(action)
         End If

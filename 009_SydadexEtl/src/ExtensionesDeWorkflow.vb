@@ -33,7 +33,7 @@ Public Module ExtensionesDeWorkflow
 
         ' An external flow with no matching statement takes its commands from the file at its
         ' location. It returns Nothing if that location gives no file info.
-        If wf.WorkflowType = WorkflowType.File Then
+        If wf.WorkflowType = WorkflowType.External Then
             Return wf.FileLocation.TryToFileInfo()?.Commands(from.MainWindow()?.CodeView, p, Nothing)
         End If
 
@@ -48,24 +48,24 @@ Public Module ExtensionesDeWorkflow
 
     <Extension> Public Function Icon(wf As Workflow, p As Proyecto) As ImageSource
         ' Workflow types not listed here return Nothing.
-        If wf.WorkflowType = WorkflowType.Workflow Then
+        If wf.WorkflowType = WorkflowType.Query Then
             Return Recursos.BitmapImage("/Resources/img/16x16/elements1.png")
 
-        ElseIf wf.WorkflowType = WorkflowType.File Then
+        ElseIf wf.WorkflowType = WorkflowType.External Then
             Return wf.FileLocation.TryToFileInfo()?.Icono
 
-        ElseIf wf.WorkflowType = WorkflowType.Bulk Then
+        ElseIf wf.WorkflowType = WorkflowType.LoadTable Then
             Return Recursos.BitmapImage("/Resources/img/16x16/elements2.png")
 
-        ElseIf wf.WorkflowType = WorkflowType.Procedure Then
+        ElseIf wf.WorkflowType = WorkflowType.StoredProcedure Then
             Return Recursos.BitmapImage("/Resources/img/16x16/package.png")
 
-        ElseIf wf.WorkflowType = WorkflowType.Table Then
+        ElseIf wf.WorkflowType = WorkflowType.ViewExtraction Then
             ' The view icon is used only when the project resolves the name to a view. Anything
             ' else, including a name that is not found, gets the table icon.
             Return If(TypeOf p.FindTableOrViewByName(wf.Table.FullName) Is ViewStatementInfo, Recursos.BitmapImage("/Resources/img/16x16/icon_databaseview.gif"), Recursos.BitmapImage("/Resources/img/16x16/table_sql.png"))
 
-        ElseIf wf.WorkflowType = WorkflowType.Parallel Then
+        ElseIf wf.WorkflowType = WorkflowType.Conditional Then
             Return Recursos.BitmapImage("/Resources/img/16x16/branch.png")
         End If
     End Function
@@ -77,13 +77,13 @@ Public Module ExtensionesDeWorkflow
     <Extension> Public Function LastLogsSql(wf As Workflow) As String
         ' External flows return Nothing. Types other than these two read the logs under "WORKFLOW"
         ' plus the flow name.
-        If wf.WorkflowType = WorkflowType.Table Then
+        If wf.WorkflowType = WorkflowType.ViewExtraction Then
             Return wf.Table.LastLogsSql
 
-        ElseIf wf.WorkflowType = WorkflowType.Procedure Then
+        ElseIf wf.WorkflowType = WorkflowType.StoredProcedure Then
             Return wf.ProcedureName.EncorchetaSiToca.LastLogsSql
 
-        ElseIf wf.WorkflowType <> WorkflowType.File Then
+        ElseIf wf.WorkflowType <> WorkflowType.External Then
             Return $"WORKFLOW {wf.Name}".NoTranslate.LastLogsSql
         End If
     End Function

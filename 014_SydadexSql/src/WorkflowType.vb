@@ -16,4 +16,11 @@ Wait
 	Storeprocedure = Procedure
 	Trigger = Table
 	NoWaitContainer = Async
+	' Names the ETL editor gives them.
+	Query = Workflow
+	Conditional = Parallel
+	ViewExtraction = Table
+	StoredProcedure = Procedure
+	External = File
+	LoadTable = Bulk
 End Enum
